@@ -1,0 +1,56 @@
+Partial Class frmAddDrill
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents txtMachineDia4 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineTool4 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineOperation4 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDepth5 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDia5 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineTool5 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineOperation5 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDepth6 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDia6 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineTool6 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineOperation6 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDepth7 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDia7 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineTool7 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineOperation7 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDia2 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineTool1 As System.Windows.Forms.TextBox
+    Public WithEvents txtMachineDepth1 As System.Windows.Forms.TextBox
+    Public WithEvents Label13 As System.Windows.Forms.Label
+    Public WithEvents Label34 As System.Windows.Forms.Label
+    Public WithEvents Label35 As System.Windows.Forms.Label
+    Public WithEvents Label37 As System.Windows.Forms.Label
+    Public WithEvents Label39 As System.Windows.Forms.Label
+    Public WithEvents Frame1 As System.Windows.Forms.GroupBox
+    Public WithEvents cmdOK As System.Windows.Forms.Button
+    Public WithEvents cmdCancel As System.Windows.Forms.Button
+    Public WithEvents TextMSOperation As System.Windows.Forms.TextBox
+    Public WithEvents TextMSDia As System.Windows.Forms.TextBox
+    Public WithEvents TextMSToolName As System.Windows.Forms.TextBox
+    Public WithEvents TextMSDepth As System.Windows.Forms.TextBox
+    Public WithEvents CheckFlatBottomDrill As System.Windows.Forms.CheckBox
+    Public WithEvents TextDia As System.Windows.Forms.TextBox
+    Public WithEvents TextDepth As System.Windows.Forms.TextBox
+    Public WithEvents TextAngle As System.Windows.Forms.TextBox
+    Public WithEvents cmdDrillTool As Button
+    Public WithEvents lblCurrentDia As Label
+    Public WithEvents Label14 As Label
+    Public WithEvents lblGr8Val As Label
+    Public WithEvents lblLessValue As Label
+    Public WithEvents lblMaxDia As Label
+    Public WithEvents Label4 As Label
+    Public WithEvents Label10 As Label
+    Public WithEvents Label11 As Label
+    Public WithEvents Label12 As Label
+    Public WithEvents Label2 As Label
+    Public WithEvents lblDrillDepth As Label
+    Public WithEvents ToolTipAngle As Label
+    Public WithEvents Label5 As Label
+    Public WithEvents Label6 As Label
+    Public WithEvents lblLess As Label
+    Public WithEvents lblGr8 As Label
+    Public WithEvents fDrillSize As GroupBox
+End Class

@@ -1,0 +1,5 @@
+Partial Public Class frmAddModifyCavity
+    Inherits System.Windows.Forms.Form
+
+
+End Class
