@@ -1,22 +1,22 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports WELRITOReadCavityData980.Extensions
+Imports VESTReadCavityData980.Extensions
 Imports CavityXSectionControl980
-Imports WELRITOCreateSlot980
-Imports WELRITONetColor980
-Imports WELRITOLockCheck980
-Imports WELRITOReadCavityData980
-Imports WELRITOManifold980
-Imports WELRITODatabaseUtility980
-Imports WELRITOCavityGraphics980
+Imports VESTCreateSlot980
+Imports VESTNetColor980
+Imports VESTLockCheck980
+Imports VESTReadCavityData980
+Imports VESTManifold980
+Imports VESTDatabaseUtility980
+Imports VESTCavityGraphics980
 Imports VESTDRC980
-Imports WELRITOCavityStructure980
+Imports VESTCavityStructure980
 Imports VESTORingGroove980
-Imports WELRITOEmbossText980
-Imports WELRITOAssyEnvelope980
-Imports WELRITOCavityBrowser980
+Imports VESTEmbossText980
+Imports VESTAssyEnvelope980
+Imports VESTCavityBrowser980
 Imports TeltaTo980
-Imports WELRITOVirtualFeature980
+Imports VESTVirtualFeature980
 
 Partial Public Class CavityByRevolution
     ''' <summary>
@@ -26,14 +26,14 @@ Partial Public Class CavityByRevolution
     ''' True. orificePlugCavity is changed in place: depths, and in a merge also its name, type and
     ''' IDs.
     ''' </summary>
-    Private Function CreatePlaneOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As frmSelectOrificeCavity, ByRef orificePlugCavity As WELRITOManifold980.Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oEmbossText As WELRITOManifold980.EmbossText = Nothing) As Boolean
+    Private Function CreatePlaneOrificePlugOnCavityHI(ByRef oOrificePlugFormObj As frmSelectOrificeCavity, ByRef orificePlugCavity As VESTManifold980.Cavity, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oEmbossText As VESTManifold980.EmbossText = Nothing) As Boolean
         Dim FaceObj As Face2 = Nothing
         If (Not selectedCavityData.GetCavityFace(FaceObj)) Then
             MsgBox(resManager.GetString("CouldNotFindFaceObject"), MsgBoxStyle.Critical, "MDTools")
             Return False
         End If
 
-        Dim oCavity As WELRITOReadCavityData980.Extensions.classes.CavityData = selectedCavityData
+        Dim oCavity As VESTReadCavityData980.Extensions.classes.CavityData = selectedCavityData
         Dim swMath As SolidWorks.Interop.sldworks.MathUtility = swApp.GetMathUtility()
         Dim InsertionPointObj As MathPoint = oCavity.getCavityCenterPointOnFace(swMath)
         If InsertionPointObj Is Nothing Then
@@ -108,7 +108,7 @@ Partial Public Class CavityByRevolution
         Dim oFeature As Feature = Nothing
         Dim oCavityStructs As New CCavityStructs()
         Dim SelectCircle As Entity
-        Dim ocav As WELRITOReadCavityData980.Extensions.classes.CavityData
+        Dim ocav As VESTReadCavityData980.Extensions.classes.CavityData
 
         If oOrificePlugFormObj.optMergeCavities.CheckState = CheckState.Checked Then
 
@@ -321,7 +321,7 @@ Partial Public Class CavityByRevolution
                     selectedCavityData.GetFootPrintParentCavity(oFeature)
                     ' For a footprint child, the structure and the insertion point come from the
                     ' parent cavity feature in model coordinates.
-                    ocav = New WELRITOReadCavityData980.Extensions.classes.CavityData(swApp, oFeature, partDoc, LengthUnit)
+                    ocav = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, oFeature, partDoc, LengthUnit)
                     CopyDataInStructureFromCavity(ocav, CodeData, True, False)
                     CodeData.FPEnvelopeAngle = ocav.GetFootprintRotationAngle
                     ocav.CavityCenterModelCord(InsertionPointObj)

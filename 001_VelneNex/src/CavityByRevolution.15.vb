@@ -30,7 +30,7 @@ Partial Public Class CavityByRevolution
 #Region "Variables"
 #End Region
 
-    Private Sub CreatePlaneAngularConnection(ByVal oCavity As Cavity, ByRef oface As Face2, ByRef oPoint As MathPoint, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0)
+    Private Sub CreatePlaneAngularConnection(ByVal oCavity As VESTManifold980.Cavity, ByRef oface As Face2, ByRef oPoint As MathPoint, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0)
         ' Errors are ignored so the restore steps and UnLock still run after a failing call. Err
         ' is cleared at the end.
         On Error Resume Next

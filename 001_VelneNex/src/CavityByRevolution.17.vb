@@ -7,7 +7,7 @@ Partial Public Class CavityByRevolution
 
 #Region " Create Cavity with parameterized dimensions "
     'To create interliner semi-parameterized, I need to get the location of each parameter
-    Public Function CreateCavityWithParam(ByRef oCavityStruct As WELRITOCavityStructure980.CCavityStructure, ByRef oPt1 As SolidWorks.Interop.sldworks.SketchPoint, ByRef Axis As SolidWorks.Interop.sldworks.SketchSegment, ByRef oLnForPl As SolidWorks.Interop.sldworks.SketchSegment) As Boolean
+    Public Function CreateCavityWithParam(ByRef oCavityStruct As VESTCavityStructure980.CCavityStructure, ByRef oPt1 As SolidWorks.Interop.sldworks.SketchPoint, ByRef Axis As SolidWorks.Interop.sldworks.SketchSegment, ByRef oLnForPl As SolidWorks.Interop.sldworks.SketchSegment) As Boolean
         ' Draws the revolved cavity profile into the active sketch, starting at oPt1. Each
         ' driving dimension's name is stored in oParametersName as "name;Tag_index" and, for
         ' ports, in oPortDimParametersName. Any failing call here is passed over and execution

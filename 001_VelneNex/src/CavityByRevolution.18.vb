@@ -14,7 +14,7 @@ Partial Public Class CavityByRevolution
     ''' belongs to an advanced hole, emboss or revolved cut, when the diameter data is rejected, or
     ''' when the feature is not created; in that last case ToShift is set to 1.
     ''' </summary>
-    Private Function CreateCavityWithParamHole(ByRef oCavityStruct As CyvaRen.CCavityStructure, _
+    Private Function CreateCavityWithParamHole(ByRef oCavityStruct As VESTCavityStructure980.CCavityStructure, _
                 ByRef oPt1 As MathPoint, _
                 ByRef Axis As SketchSegment, _
                 ByRef oLnForPl As SketchSegment, _

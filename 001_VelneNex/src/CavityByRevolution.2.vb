@@ -1,22 +1,22 @@
 Imports SolidWorks.Interop.sldworks
 Imports MDTools
-Imports WelritoLocalization
-Imports WELRITOCavityObjects980
-Imports WELRITOReadCavityData980
-Imports WELRITOReadCavityData980.Extensions.classes
-Imports WELRITODatabaseUtility980
+Imports VestLocalization
+Imports VESTCavityObjects980
+Imports VESTReadCavityData980
+Imports VESTReadCavityData980.Extensions.classes
+Imports VESTDatabaseUtility980
 Imports VESTMDToolsSettings980
 Imports TeltaTo980
-Imports WELRITOColorCavity980
-Imports WELRITOEmbossText980
-Imports WELRITOCavityStructure980
+Imports VESTColorCavity980
+Imports VESTEmbossText980
+Imports VESTCavityStructure980
 Imports CavityXSectionControl980
 Imports VESTDRC980
-Imports WELRITOCavityBrowser980
+Imports VESTCavityBrowser980
 Imports SolidWorks.Interop.swconst
-Imports WELRITOVirtualFeature980
-Imports WELRITOAssyEnvelope980
-Imports WELRITOLockCheck980
+Imports VESTVirtualFeature980
+Imports VESTAssyEnvelope980
+Imports VESTLockCheck980
 Imports VESTORingGroove980
 
 Partial Public Class CavityByRevolution
@@ -25,7 +25,7 @@ Partial Public Class CavityByRevolution
     ''' Returns True on every exit, including when no face or point was chosen or the cavity could
     ''' not be created, so callers cannot use the result to tell whether anything was inserted.
     ''' </summary>
-    Friend Function InsertCavity(ByRef oCavityStruct As CCavityStructure, ByRef oFootPrintStructure As CCavityStructs, ByRef strCavityName As String, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByVal EmbossText As WELRITOManifold980.EmbossText = Nothing) As Boolean
+    Friend Function InsertCavity(ByRef oCavityStruct As CCavityStructure, ByRef oFootPrintStructure As CCavityStructs, ByRef strCavityName As String, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByVal EmbossText As VESTManifold980.EmbossText = Nothing) As Boolean
 
         ' Any failing call is skipped and the next line runs, so the restore block at the end
         ' still executes after an error in an earlier step.
@@ -278,7 +278,7 @@ Partial Public Class CavityByRevolution
             If oCavityStruct.CavityType.ToLowerInvariant <> "BH".ToLowerInvariant Or oCavityStruct.IsFootPrint = True Then
                 If oCavityStruct.Free9 Is Nothing Then oCavityStruct.Free9 = String.Empty
                 If oCavityStruct.Free9 <> String.Empty Then
-                    Dim oEnve As New WELRITOAssyEnvelope980.CreateEnvelope(swApp, partDoc, LengthUnit)
+                    Dim oEnve As New VESTAssyEnvelope980.CreateEnvelope(swApp, partDoc, LengthUnit)
 
                     oEnve.CreateEnvelope(oCavFeat, oCavityStruct.Free9, False, True)
 
@@ -300,7 +300,7 @@ Partial Public Class CavityByRevolution
 
         If EmbossText IsNot Nothing Then
             oModelView.EnableGraphicsUpdate = False
-            Dim oStamping As WELRITOEmbossText980.Stamping = New WELRITOEmbossText980.Stamping(swApp, partDoc, partDoc, LengthUnit)
+            Dim oStamping As VESTEmbossText980.Stamping = New VESTEmbossText980.Stamping(swApp, partDoc, partDoc, LengthUnit)
 
             oStamping.StampingTextSize = EmbossText.TextHeight
             ' An empty font name falls back to Arial.

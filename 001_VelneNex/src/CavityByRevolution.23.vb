@@ -9,22 +9,22 @@ Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swcommands
 Imports SelroLio
 Imports EvteVex
-Imports SelreVo
+Imports VESTReadCavityData980
 
-Imports CyvaRen
-Imports GarroRa
+Imports VESTCavityStructure980
+Imports VESTDatabaseutility980
 Imports CavityXSectionControl980
 Imports IxnoTra
 Imports CALVAVIA
-Imports ZendaLia
+Imports VESTColorCavity980
 Imports EldeRa
-Imports ObvaVex
-Imports RenneRo
+Imports VESTVirtualFeature980
+Imports VestLocalization
 
 Imports CybeTo
 Imports TelleNia
 
-Imports EvviVia
+Imports VESTCreateSlot980
 
 
 Partial Public Class CavityByRevolution
@@ -32,8 +32,8 @@ Partial Public Class CavityByRevolution
     ''' Copies only the used slots (1 to 12) of the structure's added operations onto the cavity; a
     ''' StepIndex of -1 marks an empty slot. Nothing is written if PrepareCavityForRead fails.
     ''' </summary>
-    Private Sub UpdateAddedOperations(ByVal oFeature As SolidWorks.Interop.sldworks.Feature, ByVal oStructure As CyvaRen.CCavityStructure)
-        Dim tmpCavitydata As SelreVo.Extensions.classes.CavityData = New SelreVo.Extensions.classes.CavityData(swApp, oFeature, swApp.ActiveDoc, LengthUnit)
+    Private Sub UpdateAddedOperations(ByVal oFeature As SolidWorks.Interop.sldworks.Feature, ByVal oStructure As VESTCavityStructure980.CCavityStructure)
+        Dim tmpCavitydata As VESTReadCavityData980.Extensions.classes.CavityData = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, oFeature, swApp.ActiveDoc, LengthUnit)
         If (tmpCavitydata.PrepareCavityForRead = True) Then
             ' write operations and data structure
             For indx As Integer = 1 To 12
@@ -47,7 +47,7 @@ Partial Public Class CavityByRevolution
     ''' <summary>
     ''' Same as the overload above, but for a CavityData the caller has already built.
     ''' </summary>
-    Private Sub UpdateAddedOperations(ByVal tmpCavitydata As SelreVo.Extensions.classes.CavityData, ByVal oStructure As CyvaRen.CCavityStructure)
+    Private Sub UpdateAddedOperations(ByVal tmpCavitydata As VESTReadCavityData980.Extensions.classes.CavityData, ByVal oStructure As VESTCavityStructure980.CCavityStructure)
         If (tmpCavitydata.PrepareCavityForRead = True) Then
             ' write operations and data structure
             For indx As Integer = 1 To 12
@@ -198,8 +198,8 @@ Partial Public Class CavityByRevolution
             Exit Function
         End If
 
-        Dim tmpCavityData As ZalsaTec.Cavity
-        tmpCavityData = New ZalsaTec.Cavity
+        Dim tmpCavityData As VESTManifold980.Cavity
+        tmpCavityData = New VESTManifold980.Cavity
 
         tmpCavityData.SetCircleDia(0, Math.Round(drillDia, 6))
         ' Depth is rounded to the document's length precision, then extended by

@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System
+Imports Attribute = SolidWorks.Interop.sldworks.Attribute
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swpublished

@@ -1,7 +1,7 @@
 #Region "Imports"
 Imports myConstants = VelneNex.EnumAndConst
 Imports VelneNex.MOrificePlug
-Imports SelreVo.Extensions.classes
+Imports VESTReadCavityData980.Extensions.classes
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports System.Runtime.InteropServices
@@ -9,13 +9,13 @@ Imports System.Collections.ObjectModel
 Imports system.IO
 Imports System.Text
 Imports System.Data
-Imports RenneRo
-Imports CyvaRen
-Imports SelreVo
-Imports ZendaLia
-Imports GarroRa
-Imports ZalsaTec
-Imports TelleNia
+Imports VestLocalization
+Imports VESTCavityStructure980
+Imports VESTReadCavityData980
+Imports VESTColorCavity980
+Imports VESTDatabaseutility980
+Imports VESTManifold980
+Imports VESTORingGroove980
 
 
 #End Region
@@ -199,7 +199,7 @@ Partial Public Class CavityByRevolution
 
 
                         If oDestinationCavData.IsVirtual Then
-                            Dim ovirtUC As New ObvaVex.VirtualUC(swApp, swApp.ActiveDoc, LengthUnit, oDestinationCavData, ucDia, ucHeight, ucOffset, ucDepth, evaluateCircleDia(oUC.Rotation),
+                            Dim ovirtUC As New VESTVirtualFeature980.VirtualUC(swApp, swApp.ActiveDoc, LengthUnit, oDestinationCavData, ucDia, ucHeight, ucOffset, ucDepth, evaluateCircleDia(oUC.Rotation),
                        ucComponentID, oUC.MachiningID, oUC.NetName, oUC.IsBuiltInCavity)
                             ovirtUC.CavityID = FREE9
                             swUCATure = ovirtUC.CreateUC(True)
@@ -208,14 +208,14 @@ Partial Public Class CavityByRevolution
                             ' Only the non-virtual path converts values to the internal unit. The
                             ' diameter is halved into a radius, so a 10 mm diameter becomes a 5 mm
                             ' radius before conversion.
-                            Dim oUtil As New SelreVo.Extensions.classes.Utility
+                            Dim oUtil As New VESTReadCavityData980.Extensions.classes.Utility
                             ucOffset = oUtil.ChangeValueInInternalUnit(ucOffset, LengthUnit)
                             ucDia = oUtil.ChangeValueInInternalUnit(ucDia, LengthUnit) / 2
                             ucDepth = oUtil.ChangeValueInInternalUnit(ucDepth, LengthUnit)
                             ucHeight = oUtil.ChangeValueInInternalUnit(ucHeight, LengthUnit)
                             oUtil = Nothing
 
-                            Dim oCreateSlot As New EvviVia.Slots(swApp, swApp.ActiveDoc, "1000")
+                            Dim oCreateSlot As New VESTCreateSlot980.Slots(swApp, swApp.ActiveDoc, "1000")
                             oCreateSlot.DrawUndercutFeature(oDestinationCavData.swFeature, ucComponentID, ucOffset, ucHeight, ucDepth, ucDia, oUC.Rotation,
                                                             oUC.NetName, FREE9, oUC.MachiningID, False, swUCATure, oUC.IsBuiltInCavity, False)
                             oCreateSlot = Nothing
@@ -362,7 +362,7 @@ Partial Public Class CavityByRevolution
     ''' (110,5,0).
     ''' </summary>
     Public Sub ChangeSlotCPAccordingToOffset(ByVal ParentCavityData As CavityData, ByVal cSlotData As CSlot, ByVal TargetPoint As SolidWorks.Interop.sldworks.MathPoint)
-        Dim oUtil As New SelreVo.Extensions.classes.Utility
+        Dim oUtil As New VESTReadCavityData980.Extensions.classes.Utility
         Dim oMathUtility As SolidWorks.Interop.sldworks.MathUtility = swApp.GetMathUtility
         Dim pPoint, pWorldCode As SolidWorks.Interop.sldworks.MathPoint
         ParentCavityData.CavityCenterModelCord(pPoint)

@@ -2,7 +2,6 @@ Imports SolidWorks.Interop
 
 Partial Public Class CavityByRevolution
     Inherits object
-    Public Property IsFeatureFailedCCR As Boolean
 
     Private Function PopulateBHs(ByRef BHs() As BoltHole, ByVal IndexofBH As Short, ByVal BHCavityStructure As VESTCavityStructure980.CCavityStructure) As Object
         If IndexofBH > UBound(BHs, 1) Then ReDim Preserve BHs(IndexofBH)

@@ -1,9 +1,9 @@
-Imports SelreVo
+Imports VESTReadCavityData980
 Imports MDTools
 Imports System.Windows.Forms
 Imports VelneNex.CommonFunctions
 Imports QuadeRex
-Imports CyvaRen
+Imports VESTCavityStructure980
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swcommands
@@ -14,17 +14,17 @@ Imports CreateSlotFeature980
 Imports CALVAVIA
 Imports teltaTo
 Imports BriraVel
-Imports ObvaVex
+Imports VESTVirtualFeature980
 Imports TelleNia
 
-Imports ZalsaTec
+Imports VESTManifold980
 Imports ZaldeNor
 Imports System.Windows.Controls
 Imports System.Windows.Media
 Imports CavityXSectionControl980
-Imports GarroRa
+Imports VESTDatabaseutility980
 Imports EvteVex
-Imports RenneRo
+Imports VestLocalization
 
 Partial Public Class CavityByRevolution
 
@@ -37,7 +37,7 @@ Partial Public Class CavityByRevolution
     ''' the part. ByRef outputs include both planes, the first sketch (altFeature, SketchName), the
     ''' final attribute name and the incremented fCount.
     ''' </summary>
-    Private Function CreateIntoRevolveIfAdvancefailed(ByRef oSelectionFace As SolidWorks.Interop.sldworks.Face2, ByRef oSelectionPoint As SolidWorks.Interop.sldworks.MathPoint, ByRef cavityStructure As CyvaRen.CCavityStructure, ByRef strComponentFootprintID As String, ByRef Attname As String, ByRef oMathPt As SolidWorks.Interop.sldworks.MathPoint, ByRef oOffsetPlane As SolidWorks.Interop.sldworks.RefPlane, ByRef oOffsetPlaneFeature As SolidWorks.Interop.sldworks.Feature, ByRef oFaceNorm As SolidWorks.Interop.sldworks.MathVector, ByRef oAxis As SolidWorks.Interop.sldworks.SketchSegment, ByVal strPAN As String, ByRef fCount As Integer, ByRef altFeature As SolidWorks.Interop.sldworks.Feature, ByRef oWorkPlaneFeature As Feature, ByVal strFootPID As String, ByVal bIsFootprint As Boolean, Optional ByVal oCavityStructColl As CCavityStructs = Nothing, Optional ByRef IsDataFromXML As Boolean = False, Optional ByRef strFPcavitiesNames As Object = Nothing, Optional ByRef SketchName As String = "", Optional ByVal SuppressCavityFailureMsg As Boolean = False, Optional ByVal skipRebuild As Boolean = False) As Boolean
+    Private Function CreateIntoRevolveIfAdvancefailed(ByRef oSelectionFace As SolidWorks.Interop.sldworks.Face2, ByRef oSelectionPoint As SolidWorks.Interop.sldworks.MathPoint, ByRef cavityStructure As VESTCavityStructure980.CCavityStructure, ByRef strComponentFootprintID As String, ByRef Attname As String, ByRef oMathPt As SolidWorks.Interop.sldworks.MathPoint, ByRef oOffsetPlane As SolidWorks.Interop.sldworks.RefPlane, ByRef oOffsetPlaneFeature As SolidWorks.Interop.sldworks.Feature, ByRef oFaceNorm As SolidWorks.Interop.sldworks.MathVector, ByRef oAxis As SolidWorks.Interop.sldworks.SketchSegment, ByVal strPAN As String, ByRef fCount As Integer, ByRef altFeature As SolidWorks.Interop.sldworks.Feature, ByRef oWorkPlaneFeature As Feature, ByVal strFootPID As String, ByVal bIsFootprint As Boolean, Optional ByVal oCavityStructColl As CCavityStructs = Nothing, Optional ByRef IsDataFromXML As Boolean = False, Optional ByRef strFPcavitiesNames As Object = Nothing, Optional ByRef SketchName As String = "", Optional ByVal SuppressCavityFailureMsg As Boolean = False, Optional ByVal skipRebuild As Boolean = False) As Boolean
 
         Const PI As Double = 3.14159265358979
 
@@ -726,7 +726,7 @@ Partial Public Class CavityByRevolution
         If IsCallFromConvert = False Then
 
 
-            Dim coloring As New ZendaLia.Coloring(swApp, partDoc, LengthUnit)
+            Dim coloring As New VESTColorCavity980.Coloring(swApp, partDoc, LengthUnit)
             ' Color the Revolved Cut Cavity
             If coloring.ColorCavityWithCavityObject(oRevfeature) Then
 
@@ -749,7 +749,7 @@ Partial Public Class CavityByRevolution
 
         partDoc.BlankSketch()
 
-        Dim reftemp1 As New SelreVo.Extensions.classes.CavityData(swApp, parentFeature, partDoc, LengthUnit)
+        Dim reftemp1 As New VESTReadCavityData980.Extensions.classes.CavityData(swApp, parentFeature, partDoc, LengthUnit)
 
         ' Alpha is written only when it is non-zero at one decimal, so 0.04 rounds to 0 and is
         ' skipped.

@@ -1,17 +1,17 @@
-Imports WELRITOCavityStructure980
+Imports VESTCavityStructure980
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports WELRITOVirtualFeature980
-Imports WELRITOReadCavityData980.DrawingAnnotations
-Imports WELRITOReadCavityData980.Extensions
-Imports WELRITOReadCavityData980.Extensions.classes
+Imports VESTVirtualFeature980
+Imports VESTReadCavityData980.DrawingAnnotations
+Imports VESTReadCavityData980.Extensions
+Imports VESTReadCavityData980.Extensions.classes
 
 Imports VESTDRC980
 Imports WindowsFormsIntegration
 Imports system.windows.forms
 Imports CavityXSectionControl980
-Imports WELRITOColorCavity980
-Imports WelritoLocalization
+Imports VESTColorCavity980
+Imports VestLocalization
 
 Partial Public Class CavityByRevolution
 
@@ -25,8 +25,8 @@ Partial Public Class CavityByRevolution
     ''' </summary>
     Public Function SwapTwoCavities(ByRef CavityObj1 As Feature, ByRef FacePoint1 As MathPoint, ByRef FaceObj1 As Face2, ByRef CavityObj2 As Feature, ByRef FacePoint2 As MathPoint, ByRef FaceObj2 As Face2) As Boolean
 
-        Dim CavityData1 As New WELRITOReadCavityData980.Extensions.classes.CavityData(swApp, CavityObj1, partDoc, LengthUnit)
-        Dim CavityData2 As New WELRITOReadCavityData980.Extensions.classes.CavityData(swApp, CavityObj2, partDoc, LengthUnit)
+        Dim CavityData1 As New VESTReadCavityData980.Extensions.classes.CavityData(swApp, CavityObj1, partDoc, LengthUnit)
+        Dim CavityData2 As New VESTReadCavityData980.Extensions.classes.CavityData(swApp, CavityObj2, partDoc, LengthUnit)
         ' Both cavities must be readable before anything in the model changes.
         If Not CavityData1.PrepareCavityForRead() Then
             MsgBox(resManager.GetString("TheSelectedCavityIsNotAValidCavity"), MsgBoxStyle.Critical, "MDTools")
@@ -73,7 +73,7 @@ Partial Public Class CavityByRevolution
         ' The embossing count is read once. When it is zero, no stamping lookups are made for
         ' either cavity.
         intNoOfEmbossings = GetNumberOfEmbossings(partDoc)
-        If layoutVariables Is Nothing Then layoutVariables = New WELRITOReadCavityData980.Extensions.classes.LayoutVariables(swApp, partDoc)
+        If layoutVariables Is Nothing Then layoutVariables = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, partDoc)
         ' All cavity data in the part is gathered while both originals still exist. O-rings,
         ' undercuts and borings are looked up from it.
         collAllCavityinStep = layoutVariables.GetAllCavityDataCollection(swApp, partDoc, CType(-1, swLengthUnit_e))
@@ -615,7 +615,7 @@ Partial Public Class CavityByRevolution
                 If iCavity.CavityType.ToLowerInvariant <> "BH".ToLowerInvariant Or iCavity.IsFootPrint Then
                     If iCavity.Free9 Is Nothing Then iCavity.Free9 = String.Empty
                     If iCavity.Free9 <> String.Empty Then
-                        Dim obCreateEnv = New WELRITOAssyEnvelope980.CreateEnvelope(swApp, partDoc, LengthUnit)
+                        Dim obCreateEnv = New VESTAssyEnvelope980.CreateEnvelope(swApp, partDoc, LengthUnit)
                         obCreateEnv.CreateEnvelope(swFeature1, iCavity.Free9, False, True)
                         obCreateEnv = Nothing
                     End If
@@ -630,7 +630,7 @@ Partial Public Class CavityByRevolution
 
                     If iCavity2.Free9 Is Nothing Then iCavity2.Free9 = String.Empty
                     If iCavity2.Free9 <> String.Empty Then
-                        Dim objSecondEnvelope = New WELRITOAssyEnvelope980.CreateEnvelope(swApp, partDoc, LengthUnit)
+                        Dim objSecondEnvelope = New VESTAssyEnvelope980.CreateEnvelope(swApp, partDoc, LengthUnit)
                         objSecondEnvelope.CreateEnvelope(swFeature2, iCavity2.Free9, False, True)
                         objSecondEnvelope = Nothing
                     End If

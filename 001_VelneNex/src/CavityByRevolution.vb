@@ -50,7 +50,7 @@ Partial Public Class CavityByRevolution
     Dim swSelData As SelectData
     Dim swDisplayDimension As DisplayDimension
     Dim oSkAttSets As AttributeDef
-    Dim oSkAtt As Attribute
+    Dim oSkAtt As SolidWorks.Interop.sldworks.Attribute
     Dim oSkParam As Parameter
     Dim otempFeat As Feature
     Dim oWorkPlaneFeature As Feature

@@ -1,14 +1,14 @@
 Imports System.Runtime.InteropServices
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports RenneRo
+Imports VestLocalization
 Imports System.Math
 Partial Public Class CavityByRevolution
 
 #Region "Port Tags Intialization"
 #End Region
 
-    Public Function InsertCavityNew(ByVal oCavityStruct As CyvaRen.CCavityStructure, ByVal oFootPrintStructure As CyvaRen.CCavityStructs, ByVal strCavityName As String, Optional ByVal dAngleBeta As Double = 0, Optional ByVal dAngleAlpha As Double = 0) As Boolean
+    Public Function InsertCavityNew(ByVal oCavityStruct As VESTCavityStructure980.CCavityStructure, ByVal oFootPrintStructure As VESTCavityStructure980.CCavityStructs, ByVal strCavityName As String, Optional ByVal dAngleBeta As Double = 0, Optional ByVal dAngleAlpha As Double = 0) As Boolean
         ' Every failing call below is skipped, not raised. The function returns True only when the
         ' success branch reaches its end. No face, no point, or a failed cavity build leaves the
         ' default False.
@@ -164,10 +164,10 @@ Partial Public Class CavityByRevolution
                     bIsWarning = True
                     If oFeature.GetErrorCode2(bIsWarning) <> 0 Then
                         If Not bIsWarning Then
-                            Dim oLayoutVar As New SelreVo.Extensions.classes.LayoutVariables(swApp, partDoc)
+                            Dim oLayoutVar As New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, partDoc)
                             oLayoutVar.ShiftCavityCenterPointToResolveFeatureError(oFeature, LengthUnit)
                             oLayoutVar = Nothing
-                            Dim oColoring As New ZendaLia.Coloring(swApp, partDoc, LengthUnit)
+                            Dim oColoring As New VESTColorCavity980.Coloring(swApp, partDoc, LengthUnit)
                             oColoring.ColorCavityWithCavityObject(oFeature, "", Nothing, Nothing, True)
                             oColoring = Nothing
                         End If
@@ -185,14 +185,14 @@ Partial Public Class CavityByRevolution
         End If
     End Function
 
-    Public Sub InsertMandatoryUnderCutIfExistForCavity(ByVal oCavityStruct As CyvaRen.CCavityStructure, Optional ByVal oCavityStructColl As CyvaRen.CCavityStructs = Nothing)
-        Dim oCavityLibrary As GarroRa.CavityLibrary
-        Dim oCavityAddon As GarroRa.CavityAddOns
+    Public Sub InsertMandatoryUnderCutIfExistForCavity(ByVal oCavityStruct As VESTCavityStructure980.CCavityStructure, Optional ByVal oCavityStructColl As VESTCavityStructure980.CCavityStructs = Nothing)
+        Dim oCavityLibrary As VESTDatabaseutility980.CavityLibrary
+        Dim oCavityAddon As VESTDatabaseutility980.CavityAddOns
         Try
             Dim bParentFound As Boolean = False
-            Dim oLayoutVar As New SelreVo.Extensions.classes.LayoutVariables(Nothing, Nothing)
-            oCavityLibrary = New GarroRa.CavityLibrary(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
-            oCavityAddon = New GarroRa.CavityAddOns(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
+            Dim oLayoutVar As New VESTReadCavityData980.Extensions.classes.LayoutVariables(Nothing, Nothing)
+            oCavityLibrary = New VESTDatabaseutility980.CavityLibrary(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
+            oCavityAddon = New VESTDatabaseutility980.CavityAddOns(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
             If oCavityStruct.IsFootPrint Then
                 If featureColl IsNot Nothing Then
                     ' Apart from hole-wizard features, featureColl(n) pairs one-to-one with entry
@@ -250,9 +250,9 @@ Partial Public Class CavityByRevolution
         End Try
     End Sub
 
-    Public Sub CheckAndInsertUnderCutForCavity(ByVal oCavityStruct As CyvaRen.CCavityStructure, ByRef oCavity As Object, ByVal oCavityLibrary As GarroRa.CavityLibrary, ByVal oCavityAddon As GarroRa.CavityAddOns)
-        Dim oLayoutVar As New SelreVo.Extensions.classes.LayoutVariables(Nothing, Nothing)
-        Dim oUnderCutProp As New GarroRa.CavityUnderCutProperty
+    Public Sub CheckAndInsertUnderCutForCavity(ByVal oCavityStruct As VESTCavityStructure980.CCavityStructure, ByRef oCavity As Object, ByVal oCavityLibrary As VESTDatabaseutility980.CavityLibrary, ByVal oCavityAddon As VESTDatabaseutility980.CavityAddOns)
+        Dim oLayoutVar As New VESTReadCavityData980.Extensions.classes.LayoutVariables(Nothing, Nothing)
+        Dim oUnderCutProp As New VESTDatabaseutility980.CavityUnderCutProperty
         Dim strPortAppName As String = oCavityStruct.PortApplicationName
         ' BH footprint entries are looked up by the type "BH" rather than by their own port
         ' application name.
@@ -275,7 +275,7 @@ Partial Public Class CavityByRevolution
                         If strUnderCutIndices IsNot Nothing Then
                             For nIndex As Short = 0 To strUnderCutIndices.Length - 1
                                 oUnderCutProp.UnderCutIndex = CLng(strUnderCutIndices(nIndex))
-                                Dim oUnderCut As New GarroRa.UnderCutProperty
+                                Dim oUnderCut As New VESTDatabaseutility980.UnderCutProperty
                                 oUnderCut = oCavityAddon.GetUnderCutInfo(CInt(oUnderCutProp.UnderCutIndex))
                                 Dim dCenterOffset As Double = oUnderCut.UnderCutCenterOffset
                                 Dim dHeight As Double = oUnderCut.UnderCutHeight
@@ -286,7 +286,7 @@ Partial Public Class CavityByRevolution
                                 ' undercut of "C7" becomes "C7_UC_2".
                                 Dim strUnderCutName As String = oCavityStruct.ComponentID & "_UC_" & (nIndex + 1).ToString()
                                 Dim strGUID As String = EnumAndConst.GetGUID()
-                                Dim oUtility As New SelreVo.Extensions.classes.Utility
+                                Dim oUtility As New VESTReadCavityData980.Extensions.classes.Utility
                                 dCenterOffset = oUtility.ChangeValueInInternalUnit(dCenterOffset, LengthUnit)
                                 dHeight = oUtility.ChangeValueInInternalUnit(dHeight, LengthUnit)
                                 Dim strNetName As String = ""
@@ -300,8 +300,8 @@ Partial Public Class CavityByRevolution
                                 dDepth = oUtility.ChangeValueInInternalUnit(dDepth, LengthUnit)
                                 dDiameter = oUtility.ChangeValueInInternalUnit(dDiameter, LengthUnit)
                                 oUtility = Nothing
-                                Dim oSlots As EvviVia.Slots
-                                oSlots = New EvviVia.Slots(swApp, swApp.ActiveDoc, "1000")
+                                Dim oSlots As VESTCreateSlot980.Slots
+                                oSlots = New VESTCreateSlot980.Slots(swApp, swApp.ActiveDoc, "1000")
                                 ' The diameter is halved to a radius here. The rotation angle is
                                 ' passed without unit conversion.
                                 oSlots.DrawUndercutFeature(oCavity, strUnderCutName, dCenterOffset, dHeight, dDepth, dDiameter / 2, dRotationAngle, strNetName, strGUID, "", False, Nothing, bMandatory, True)
@@ -320,7 +320,7 @@ Partial Public Class CavityByRevolution
     ''' CavityInfo is late-bound. It needs settable LibraryCode, CavityIndex and FootprintIndex
     ''' members.
     ''' </summary>
-    Private Function FindInformationNeededForThisCavity(ByVal CavityName As String, ByVal LibraryName As String, ByVal PortApplicationName As String, ByRef CavityInfo As Object, ByVal oCavityLibrary As GarroRa.CavityLibrary) As Boolean
+    Private Function FindInformationNeededForThisCavity(ByVal CavityName As String, ByVal LibraryName As String, ByVal PortApplicationName As String, ByRef CavityInfo As Object, ByVal oCavityLibrary As VESTDatabaseutility980.CavityLibrary) As Boolean
         Dim bFound As Boolean = False
         Try
             Dim strInfo As String = oCavityLibrary.GetLibraryCodeCavityIndexAndFootPrintIndex(LibraryName, CavityName, PortApplicationName)
@@ -344,14 +344,14 @@ Partial Public Class CavityByRevolution
     ''' This mirrors the undercut routine but handles DH entries instead of CV. Any error in the
     ''' outer Try is dropped without a message.
     ''' </summary>
-    Public Sub InsertMandatoryORingIfExistForCavity(ByVal oCavityStruct As CyvaRen.CCavityStructure, Optional ByVal oCavityStructColl As CyvaRen.CCavityStructs = Nothing)
+    Public Sub InsertMandatoryORingIfExistForCavity(ByVal oCavityStruct As VESTCavityStructure980.CCavityStructure, Optional ByVal oCavityStructColl As VESTCavityStructure980.CCavityStructs = Nothing)
         Dim bParentFound As Boolean = False
-        Dim oCavityLibrary As GarroRa.CavityLibrary
-        Dim oCavityAddon As GarroRa.CavityAddOns
+        Dim oCavityLibrary As VESTDatabaseutility980.CavityLibrary
+        Dim oCavityAddon As VESTDatabaseutility980.CavityAddOns
         Try
-            Dim oLayoutVar As New SelreVo.Extensions.classes.LayoutVariables(Nothing, Nothing)
-            oCavityLibrary = New GarroRa.CavityLibrary(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
-            oCavityAddon = New GarroRa.CavityAddOns(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
+            Dim oLayoutVar As New VESTReadCavityData980.Extensions.classes.LayoutVariables(Nothing, Nothing)
+            oCavityLibrary = New VESTDatabaseutility980.CavityLibrary(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
+            oCavityAddon = New VESTDatabaseutility980.CavityAddOns(oLayoutVar.LibraryPath, oLayoutVar.GetDatabaseUnit(swApp, Nothing, True))
             If oCavityStruct.IsFootPrint Then
                 If featureColl IsNot Nothing Then
                     If featureColl(1).GetTypeName2().ToUpperInvariant() <> "AdvHoleWzd".ToUpperInvariant() Then

@@ -486,9 +486,9 @@ Partial Public Module CommonFunctions
                         GetSlotDimValues = InValue.Replace("$DIA", Outval)
                     ElseIf InStr(InValue, "$WIDTH") > 0 Then
                         If ShowTrailingZero = 1 Then
-                            Outval = CStr(Format(System.Math.Round(GetSlotWidth(PartDocumentObj, oCavityData), Decimalvalue), FormattedString))
+                            Outval = CStr(Format(System.Math.Round(CDbl(GetSlotWidth(PartDocumentObj, oCavityData)), Decimalvalue), FormattedString))
                         Else
-                            Outval = CStr(System.Math.Round(GetSlotWidth(PartDocumentObj, oCavityData), Decimalvalue))
+                            Outval = CStr(System.Math.Round(CDbl(GetSlotWidth(PartDocumentObj, oCavityData)), Decimalvalue))
                         End If
 
                         GetSlotDimValues = InValue.Replace("$WIDTH", Outval)

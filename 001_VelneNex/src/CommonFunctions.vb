@@ -577,9 +577,20 @@ Partial Public Module CommonFunctions
 
     End Sub
 
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As Integer) As IntPtr
+    ' The host's windows are this program's own forms under Mono, which has no user32: they are
+    ' found by handle and activated or measured.
+    Public Function SetForegroundWindow(ByVal hWnd As Integer) As IntPtr
+        Dim oForm As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
+        If Not oForm Is Nothing Then oForm.Activate()
+        Return IntPtr.Zero
+    End Function
 
-    Public Declare Function GetWindowRect Lib "user32" (ByVal HWND As Integer, ByRef lpRect As RECT) As Integer
+    Public Function GetWindowRect(ByVal HWND As Integer, ByRef lpRect As RECT) As Integer
+        Dim oCtl As Control = Control.FromHandle(New IntPtr(HWND))
+        If oCtl Is Nothing Then Return 0
+        lpRect.Left = oCtl.Left : lpRect.Top = oCtl.Top : lpRect.Right = oCtl.Right : lpRect.Bottom = oCtl.Bottom
+        Return 1
+    End Function
 
 
 End Module

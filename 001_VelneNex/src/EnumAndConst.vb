@@ -44,7 +44,12 @@ Public Module EnumAndConst
         zPlus = 5
         zMinus = 6
     End Enum
-    Public Declare Function SetParent Lib "user32" (ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
+    ' Under Mono, which has no user32, the child form is owned by the host's main window.
+    Public Function SetParent(ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
+        Dim oChild As Form = TryCast(Control.FromHandle(New IntPtr(hWndChild)), Form)
+        If Not oChild Is Nothing Then oChild.Owner = TryCast(Control.FromHandle(New IntPtr(hWndNewParent)), Form)
+        Return hWndNewParent
+    End Function
     ''' <summary>
     ''' Before any attribute routine runs, SOFTWAREVERSION reads "MDTools"; each of those routines
     ''' sets it to "980.0".

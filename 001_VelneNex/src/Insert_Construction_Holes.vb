@@ -4,12 +4,12 @@ Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.swpublished
 Imports System.Text
 Imports System.Windows.Forms.Application
-Imports WELRITOCavityStructure980.FileUtils
-Imports WELRITOCavityStructure980
-Imports WelritoLocalization
-Imports WELRITOEnumAndConst980.EnumAndConst
-Imports WELRITOReadCavityData980
-Imports WELRITOReadCavityData980.CommonFunctions
+Imports VESTCavityStructure980.FileUtils
+Imports VESTCavityStructure980
+Imports VestLocalization
+Imports VESTEnumAndConst980.EnumAndConst
+Imports VESTReadCavityData980
+Imports VESTReadCavityData980.CommonFunctions
 Imports System.Windows.Interop
 Imports System.Drawing.Color
 
@@ -38,7 +38,7 @@ Public Class Insert_Construction_Holes
     Dim objEEOptOnlyPart As EEOptions
     Dim swSelectionlMgr As SelectionMgr
 
-    Dim oCavityLibrary As WELRITODatabaseutility980.CavityLibrary
+    Dim oCavityLibrary As VESTDatabaseutility980.CavityLibrary
 
     ''' <summary>
     ''' Held WithEvents so this dialog learns when placement ends.
@@ -54,7 +54,7 @@ Public Class Insert_Construction_Holes
     ''' Shared and cleared when the form closes, so SetResourceManager must be called before each
     ''' new instance. The shared sizing functions also use it for their prompts.
     ''' </summary>
-    Private Shared resManager As WelritoLocalization.ResManager
+    Private Shared resManager As VestLocalization.ResManager
 
     Dim CheckXportRatingAtInsertion As Boolean
 
@@ -70,8 +70,8 @@ Public Class Insert_Construction_Holes
     ''' name.
     ''' </summary>
     Private Class ListCavity
-        Public vmCavity As WELRITOManifold980.Cavity
-        Public ChildCavities() As WELRITOManifold980.Cavity
+        Public vmCavity As VESTManifold980.Cavity
+        Public ChildCavities() As VESTManifold980.Cavity
 
         Public Overrides Function ToString() As String
             Return vmCavity.CavityName
@@ -114,7 +114,7 @@ Public Class Insert_Construction_Holes
         ' Add any initialization after the InitializeComponent() call.
         swApp = _swApp
         swDoc = _swDoc
-        oLVar = New WELRITOReadCavityData980.Extensions.classes.LayoutVariables(swApp, swDoc)
+        oLVar = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, swDoc)
         lUnit = oLVar.getMDToolsUnitOfMeasurement(swApp, swDoc, True)
         objEEOpt = oLVar.GetEnergyEfficiencyOptionsFromPart(swApp, swDoc)
         objEEOptOnlyPart = oLVar.GetEnergyEfficiencyOptionsOnlyFromPart(swApp, swDoc)
@@ -123,7 +123,7 @@ Public Class Insert_Construction_Holes
         swSelectionlMgr = swDoc.SelectionManager
 
         Try
-            oCavityLibrary = New WELRITODatabaseutility980.CavityLibrary(oLVar.LibraryPath, IIf(lUnit = swLengthUnit_e.swMM, "MM", "INCH"))
+            oCavityLibrary = New VESTDatabaseutility980.CavityLibrary(oLVar.LibraryPath, IIf(lUnit = swLengthUnit_e.swMM, "MM", "INCH"))
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
         End Try
@@ -399,7 +399,7 @@ Public Class Insert_Construction_Holes
     ''' when both are off. Exceptions are swallowed so a failed read is not raised back into
     ''' SolidWorks.
     ''' </summary>
-    Private Function swDoc_NewSelectionNotify() As Integer
+    Private Function swDoc_NewSelectionNotify() As Integer Handles swDoc.NewSelectionNotify
         Try
             If chkConnectingCavity1.Checked = False And chkConnectingCavity2.Checked = False Then
                 Exit Function
@@ -433,7 +433,7 @@ Public Class Insert_Construction_Holes
                 ConnSwFace = Nothing
             End If
             If Not ConnSwFeature Is Nothing Then
-                Dim ConnCavity As WELRITOReadCavityData980.Extensions.classes.CavityData = New WELRITOReadCavityData980.Extensions.classes.CavityData(swApp, ConnSwFeature, swDoc, lUnit)
+                Dim ConnCavity As VESTReadCavityData980.Extensions.classes.CavityData = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, ConnSwFeature, swDoc, lUnit)
                 If ConnCavity.PrepareCavityForRead Then
                     If UCaseN(ConnCavity.CavityType) <> UCaseN("CV") And _
                         UCaseN(ConnCavity.CavityType) <> UCaseN("Port") And _
@@ -1378,9 +1378,9 @@ Public Class Insert_Construction_Holes
             If (CheckXportRatingAtInsertion = True) Then
                 Try
                     Dim ManifoldData As String = GetStoredManifoldDataHI(swDoc)
-                    Dim mnfld As WELRITOManifold980.Manifold
+                    Dim mnfld As VESTManifold980.Manifold
                     If ManifoldData.Trim <> String.Empty Then
-                        mnfld = New WELRITOManifold980.Manifold
+                        mnfld = New VESTManifold980.Manifold
                         If mnfld.ReadFromXMLString(ManifoldData.Trim) Then
                             IsMDtoolUsesImperialUnits = True
                             PassLengthUnit = mnfld.LengthUnit.Trim
@@ -1391,7 +1391,7 @@ Public Class Insert_Construction_Holes
                     ' The construction cavity's MaxPressure is converted to the part's pressure
                     ' unit, so both sides of each comparison are shown in PartPressUnit.
                     Dim RatedPressure As Double = ConvertPressureToCurrentUnit(swApp, ConstructionCavity.MaxPressure, PartPressUnit, IsMDtoolUsesImperialUnits, PassLengthUnit)
-                    Dim oEndColor As WELRITONetColor980.CNetColor = New WELRITONetColor980.CNetColor
+                    Dim oEndColor As VESTNetColor980.CNetColor = New VESTNetColor980.CNetColor
                     ' This branch needs a rated pressure as well as a net name. With both nets
                     ' named, cavity 1's net pressure is used unless it is 0.
                     If (ConnCav1Net1.Trim <> "" Or ConnCav2Net1.Trim <> "") And ConstructionCavity.MaxPressure.Trim <> "" Then
@@ -1574,13 +1574,13 @@ Public Class Insert_Construction_Holes
         Try
             cmbCavity.Items.Clear()
 
-            oLVar = New WELRITOReadCavityData980.Extensions.classes.LayoutVariables(swApp, swDoc)
+            oLVar = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, swDoc)
             lUnit = oLVar.getMDToolsUnitOfMeasurement(swApp, swDoc, True)
             objEEOpt = oLVar.GetEnergyEfficiencyOptionsFromPart(swApp, swDoc)
             EEUnitImp = objEEOpt.ImperialUnit
 
             Try
-                oCavityLibrary = New WELRITODatabaseutility980.CavityLibrary(oLVar.LibraryPath, IIf(lUnit = swLengthUnit_e.swMM, "MM", "INCH"))
+                oCavityLibrary = New VESTDatabaseutility980.CavityLibrary(oLVar.LibraryPath, IIf(lUnit = swLengthUnit_e.swMM, "MM", "INCH"))
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
             End Try
@@ -1680,7 +1680,7 @@ Public Class Insert_Construction_Holes
     ''' <summary>
     ''' Call before GetInstance and before any shared sizing function that may show a prompt.
     ''' </summary>
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As WelritoLocalization.ResManager)
+    Public Shared Sub SetResourceManager(ByVal oResourceManager As VestLocalization.ResManager)
         resManager = oResourceManager
     End Sub
     ''' <summary>

@@ -1,11 +1,11 @@
 Option Strict Off
 Option Explicit On
-Imports RenneRo
-Imports ZaltaTorStructure980
-Imports GarreLin980
+Imports VestLocalization
+Imports VESTCavityStructure980
+Imports VESTManifold980
 Imports WelnoLixUtility980
-Imports BelbeBex980
-Imports BelbeBex980.Extensions
+Imports VESTReadCavityData980
+Imports VESTReadCavityData980.Extensions
 
 
 ''' <summary>

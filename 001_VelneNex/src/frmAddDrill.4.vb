@@ -19,7 +19,7 @@ Partial Public Class frmAddDrill
       On Error GoTo ErrHndl
       Dim j As Short
       j = 1
-      oCavData = New WELRITOReadCavityData980.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
+      oCavData = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, oCav, partDoc, LengthUnit)
 
       ' If the cavity cannot be prepared, nothing is read or shown, but the steps after this block
       ' still run.
@@ -312,8 +312,8 @@ Partial Public Class frmAddDrill
       End Select
 
 
-      Dim layoutVar As WELRITOReadCavityData980.Extensions.classes.LayoutVariables
-      layoutVar = New WELRITOReadCavityData980.Extensions.classes.LayoutVariables(swApp, partDoc)
+      Dim layoutVar As VESTReadCavityData980.Extensions.classes.LayoutVariables
+      layoutVar = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, partDoc)
       ' The check box shows the inverse of the layout's full-bore-depth setting.
       depthToTipCheckBox.Checked = Not layoutVar.IsFullBoreDepth
 

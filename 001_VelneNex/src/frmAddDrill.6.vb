@@ -1,13 +1,13 @@
-Imports WELRITOCavityStructure980.CavityDataStructDef
-Imports WELRITODatabaseutility980
-Imports WELRITOReadCavityData980
-Imports WELRITOCavityStructure980
-Imports WELRITONetColor980
-Imports WELRITOCreateSlot980
+Imports VESTCavityStructure980.CavityDataStructDef
+Imports VESTDatabaseutility980
+Imports VESTReadCavityData980
+Imports VESTCavityStructure980
+Imports VESTNetColor980
+Imports VESTCreateSlot980
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports WELRITOReadCavityData980.Extensions
-Imports WelritoLocalization
+Imports VESTReadCavityData980.Extensions
+Imports VestLocalization
 
 Partial Public Class frmAddDrill
     Inherits System.Windows.Forms.Form
@@ -422,7 +422,7 @@ Partial Public Class frmAddDrill
         Try
             If Not oPoint Is Nothing And Not oCavityAxis Is Nothing Then
                 If drillDia > 0 And drillDepth > 0 Then
-                    CreateGraphics_WELRITO(swApp, partDoc, oPreviewCenterPoint, oCavityAxis, NetColor)
+                    CreateGraphics_VEST(swApp, partDoc, oPreviewCenterPoint, oCavityAxis, NetColor)
                 End If
             End If
         Catch ex As Exception
@@ -434,7 +434,7 @@ Partial Public Class frmAddDrill
     ''' Builds the preview as a cylinder along the cavity axis plus a cone at its far end, joined
     ''' into one body. The previous preview is hidden first so only one is ever shown.
     ''' </summary>
-    Private Sub CreateGraphics_WELRITO(ByVal swApp As SldWorks, ByVal swModel As ModelDoc2, ByVal ocavityCenterPoint As MathPoint, ByVal oCavityAxisDir As MathVector, ByVal netColor As Integer)
+    Private Sub CreateGraphics_VEST(ByVal swApp As SldWorks, ByVal swModel As ModelDoc2, ByVal ocavityCenterPoint As MathPoint, ByVal oCavityAxisDir As MathVector, ByVal netColor As Integer)
         ' Add drill body temporarily
         If Not oGraphics Is Nothing Then
             ' Temporary bodies are hidden through the model; other bodies through HideBody.
@@ -605,14 +605,14 @@ Partial Public Class frmAddDrill
         End Select
     End Function
     Private Function ChangeValAccToDPI(ByVal InpVal As Double) As Double
-        ChangeValAccToDPI = WELRITOReadCavityData980.Extensions.classes.CavityData.ChangeDimValueAccordingToDPI(InpVal, Me)
+        ChangeValAccToDPI = VESTReadCavityData980.Extensions.classes.CavityData.ChangeDimValueAccordingToDPI(InpVal, Me)
     End Function
     ''' <summary>
     ''' Takes the angle of circle 12 if it has a diameter, else circle 0 when circle 1 is empty;
     ''' otherwise the angle stays 0. Depth is the radius times tan(90 - angle). Example: diameter
     ''' 10, angle 45 gives 5, rounded to 4 decimals.
     ''' </summary>
-    Private Function GetCavityDrillTipDepth(ByVal SelectedCavity As WELRITOReadCavityData980.Extensions.classes.CavityData, ByVal ForDrillDia As Double) As Double
+    Private Function GetCavityDrillTipDepth(ByVal SelectedCavity As VESTReadCavityData980.Extensions.classes.CavityData, ByVal ForDrillDia As Double) As Double
         Dim cSelectedCavAngle As Double
         If SelectedCavity.Circle12Dia <> "" Then
             cSelectedCavAngle = SelectedCavity.Circle12Angle

@@ -5,12 +5,12 @@ Imports System.ComponentModel
 Imports CalbeFen.Utilities
 Imports CalbeFen
 Imports CalbeFen.CustomMsgBox
-Imports SelreVo.Extensions.classes
-Imports CyvaRen.Extensions.classes
-Imports CyvaRen
+Imports VESTReadCavityData980.Extensions.classes
+Imports VESTCavityStructure980.Extensions.classes
+Imports VESTCavityStructure980
 Imports EvteVex.Extensions.classes
 Imports IxnoTra.My
-Imports ZalsaTec
+Imports VESTManifold980
 
 Partial Public Class frmAddModifyCavity
     Inherits System.Windows.Forms.Form
@@ -29,10 +29,10 @@ Partial Public Class frmAddModifyCavity
             ' Features whose name contains "BHGroup" are read from the bolt-hole face rather than
             ' from the feature.
             If swFeat.Name.Contains("BHGroup") Then
-                Me.CavityDataToEdit = New SelreVo.Extensions.classes.CavityData(oBoltHoleFace, swApp, LengthUnit, partDoc)
+                Me.CavityDataToEdit = New VESTReadCavityData980.Extensions.classes.CavityData(oBoltHoleFace, swApp, LengthUnit, partDoc)
 
             Else
-                Me.CavityDataToEdit = New SelreVo.Extensions.classes.CavityData(swApp, feature, partDoc, LengthUnit)
+                Me.CavityDataToEdit = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, feature, partDoc, LengthUnit)
 
             End If
 

@@ -1,21 +1,21 @@
 Option Strict Off
 Option Explicit On
 
-Imports WELRITOReadCavityData980
-Imports WELRITOCavityStructure980
-Imports WELRITOEmbossText980
-Imports WELRITOManifold980
-Imports WELRITOCreateSlot980
-Imports WELRITOColorCavity980
-Imports WELRITOAssyEnvelope980
+Imports VESTReadCavityData980
+Imports VESTCavityStructure980
+Imports VESTEmbossText980
+Imports VESTManifold980
+Imports VESTCreateSlot980
+Imports VESTColorCavity980
+Imports VESTAssyEnvelope980
 Imports VESTORingGroove980
-Imports WELRITONetColor980
-Imports WELRITOCavityGraphics980
+Imports VESTNetColor980
+Imports VESTCavityGraphics980
 Imports VESTMDToolsSettings980
-Imports WELRITODatabaseUtility980
+Imports VESTDatabaseUtility980
 Imports TeltaTo980
-Imports WELRITOCavityBrowser980
-Imports WELRITOLockCheck980
+Imports VESTCavityBrowser980
+Imports VESTLockCheck980
 Imports VESTDRC980
 Imports System.ComponentModel
 
@@ -127,22 +127,22 @@ Partial Public Class frmAddModifyCavity
     ''' Builds one Net per port, with port n stored at index n-1. When NumberOfPorts is 0, ReDim
     ''' with -1 gives an empty array.
     ''' </summary>
-    Private Function getNets() As WELRITOManifold980.Net()
+    Private Function getNets() As VESTManifold980.Net()
         Dim PortCount As Integer
-        Dim aNet As WELRITOManifold980.Net
+        Dim aNet As VESTManifold980.Net
         Dim NetColor As Integer
-        Dim ObjColors As WELRITONetColor980.CNetColor
+        Dim ObjColors As VESTNetColor980.CNetColor
 
         ReDim getNets(CavityDataToEdit.NumberOfPorts - 1)
         For PortCount = 1 To CavityDataToEdit.NumberOfPorts
-            aNet = New WELRITOManifold980.Net
+            aNet = New VESTManifold980.Net
             Try
                 ' The net name is read from column 5 of the grid row for this port. A missing row
                 ' or cell is ignored, and the name keeps the Net default.
                 aNet.NetName = dataGridNetInfo.Rows(PortCount - 1).Cells(5).Value
             Catch ex As Exception
             End Try
-            ObjColors = New WELRITONetColor980.CNetColor
+            ObjColors = New VESTNetColor980.CNetColor
             ' The color is looked up from the net name for every port, even when reading the name
             ' failed.
             ObjColors.GetNetColor(aNet.NetName, NetColor, swApp, partDoc)

@@ -5,7 +5,6 @@ Imports CavityXSectionControl980
 Partial Public Class frmAddModifyCavity
     Inherits System.Windows.Forms.Form
 
-    Private Property cavityXSectionControl As CavityXSectionControl
 
     ''' <summary>
     ''' Copies the trimmed text of every field and the port grid into cavity, then hands cavity and

@@ -13,7 +13,7 @@ Partial Public Class frmAddModifyCavity
     Private oScreenGraphics As System.Drawing.Graphics
     Private feature As Object
     Private oBoltHoleFace As SolidWorks.Interop.sldworks.Face
-    Dim cavity As ZalsaTec.Cavity
+    Dim cavity As VESTManifold980.Cavity
     ''' <summary>
     ''' This holds a SolidWorks length unit value from the swLengthUnit_e enumeration.
     ''' </summary>
@@ -32,7 +32,7 @@ Partial Public Class frmAddModifyCavity
     ''' <summary>
     ''' Also Shared: every instance of this form uses the same resource manager object.
     ''' </summary>
-    Private Shared resManager As RenneRo.ResManager
+    Private Shared resManager As VestLocalization.ResManager
 
     Private LocOffsetX As Integer
     Private LocOffsetY As Integer

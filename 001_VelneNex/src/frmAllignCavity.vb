@@ -996,7 +996,7 @@ Partial Public Class frmAllignCavity
     ''' Each selection in the part goes to whichever pick mode is on. To takes precedence when both
     ''' toggles are checked.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If cmdCavityTo.Checked = True Then
             cmdCavityTo_CheckedChanged()
         Else

@@ -22,7 +22,6 @@ Friend Class frmChangeOrigin
     Public IsAutomatic, IsOK As Boolean
     Public isCancel As Boolean
 #Region "Set window to foreground"
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hWnd As Integer) As IntPtr
 #End Region
 
     ''' <summary>

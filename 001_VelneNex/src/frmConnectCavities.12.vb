@@ -36,7 +36,7 @@ Partial Friend Class frmConnectCavities
     ''' A Nothing cavity skips its check. A port with zero or negative flow, or a blank port type,
     ''' is rejected.
     ''' </summary>
-    Private Function ValidateFlownType(ByVal ConnCavity1 As SelreVo.Extensions.classes.CavityData, ByVal ConnCavity2 As SelreVo.Extensions.classes.CavityData, _
+    Private Function ValidateFlownType(ByVal ConnCavity1 As VESTReadCavityData980.Extensions.classes.CavityData, ByVal ConnCavity2 As VESTReadCavityData980.Extensions.classes.CavityData, _
                                         ByVal Port1Index As Integer, ByVal Port2Index As Integer) As Boolean
 
         'Prevent connection of Cavity with no flow, Inlet and Outlet flowtype
@@ -132,7 +132,7 @@ Partial Friend Class frmConnectCavities
 
     End Function
     Private Sub GetPortDiaAndDepth(ByVal PortNumber As Short, ByRef PortDia As Double, ByRef PortDepthFormSurface As Double, _
-                                    ByRef CavityDiaAtPortDepth As Double, ByRef isBottomPort As Boolean, ByRef oCavity As SelreVo.Extensions.classes.CavityData, _
+                                    ByRef CavityDiaAtPortDepth As Double, ByRef isBottomPort As Boolean, ByRef oCavity As VESTReadCavityData980.Extensions.classes.CavityData, _
                                     ByRef LengthUnit As Integer)
 
         Dim tempUnit As Double
@@ -241,8 +241,8 @@ Partial Friend Class frmConnectCavities
             Else
                 dWallThick = CDbl(txtWallThickness.Text) * UnitConverter
             End If
-            Dim oCavityData As SelreVo.Extensions.classes.CavityData
-            oCavityData = New SelreVo.Extensions.classes.CavityData(swApp, WallThickCavity, partDoc, LengthUnit)
+            Dim oCavityData As VESTReadCavityData980.Extensions.classes.CavityData
+            oCavityData = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, WallThickCavity, partDoc, LengthUnit)
             If oCavityData.PrepareCavityForRead = True Then
                 ' Slots, O-ring grooves and undercuts have no drilled tip to offset from, so the
                 ' command stops with a message.

@@ -96,7 +96,7 @@ Partial Friend Class frmConnectCavities
     ''' Re-runs the handler of the first checked box. The boxes clear one another, so at most one
     ''' should match. No return value is assigned, so this returns 0.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If chkSlectCavity.CheckState = CheckState.Checked Then
             chkSlectCavity_CheckStateChanged()
         ElseIf chkConnectingCavity1.CheckState = CheckState.Checked Then

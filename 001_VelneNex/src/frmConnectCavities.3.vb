@@ -1,4 +1,4 @@
-Imports SelreVo
+Imports VESTReadCavityData980
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Partial Friend Class frmConnectCavities
@@ -106,7 +106,7 @@ Partial Friend Class frmConnectCavities
 	Public Sub InitalizeData()
 		Dim StrTemp As String
 		
-		oCavDataConnCavity = New SelreVo.Extensions.classes.CavityData(swApp, ConnectingCavity, partDoc, LengthUnit)
+		oCavDataConnCavity = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, ConnectingCavity, partDoc, LengthUnit)
 		If oCavDataConnCavity.PrepareCavityForRead() Then
 			Try
 				' A built-in cavity without a GUID in Free1 is rejected. Otherwise its data is
@@ -118,8 +118,8 @@ Partial Friend Class frmConnectCavities
 						Me.Close()
 						Exit Sub
 					Else
-						Dim oLayoutVar As SelreVo.Extensions.classes.LayoutVariables
-						oLayoutVar = New SelreVo.Extensions.classes.LayoutVariables(swApp, partDoc)
+						Dim oLayoutVar As VESTReadCavityData980.Extensions.classes.LayoutVariables
+						oLayoutVar = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, partDoc)
 						oCavDataConnCavity = oLayoutVar.GetCavityDataWithGUID(swApp, partDoc, oCavDataConnCavity.Free1)
 						oLayoutVar = Nothing
 					End If
@@ -280,13 +280,13 @@ Partial Friend Class frmConnectCavities
     ''' in those cases.
     ''' </summary>
     Private Function CheckWallThkForParallelCavities() As Boolean
-        Dim oCol_Cav1 As SelreVo.Extensions.classes.CavityData
-        Dim oCol_Cav2 As SelreVo.Extensions.classes.CavityData
+        Dim oCol_Cav1 As VESTReadCavityData980.Extensions.classes.CavityData
+        Dim oCol_Cav2 As VESTReadCavityData980.Extensions.classes.CavityData
         Dim CavityAxis1 As MathVector, CavityAxis2 As MathVector
 
         If Not ConnectingCavity Is Nothing And Not WallThickCavity Is Nothing Then
-            oCol_Cav1 = New SelreVo.Extensions.classes.CavityData(swApp, ConnectingCavity, partDoc, LengthUnit)
-            oCol_Cav2 = New SelreVo.Extensions.classes.CavityData(swApp, WallThickCavity, partDoc, LengthUnit)
+            oCol_Cav1 = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, ConnectingCavity, partDoc, LengthUnit)
+            oCol_Cav2 = New VESTReadCavityData980.Extensions.classes.CavityData(swApp, WallThickCavity, partDoc, LengthUnit)
 
             If oCol_Cav1.PrepareCavityForRead() Then
                 oCol_Cav1.CavityAxis(CavityAxis1)

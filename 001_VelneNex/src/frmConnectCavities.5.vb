@@ -1,6 +1,6 @@
-Imports WELRITOReadCavityData980.Extensions
-Imports WELRITOReadCavityData980.Extensions.classes
-Imports WELRITOColorCavity980
+Imports VESTReadCavityData980.Extensions
+Imports VESTReadCavityData980.Extensions.classes
+Imports VESTColorCavity980
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 

@@ -602,7 +602,7 @@ Public Class frmCopyCavity
     ''' <summary>
     ''' Forwards to the selection logic only while pick mode is on, and always returns 0.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If chkSelectCavity.CheckState = CheckState.Checked Then
             chkSelectCavity_CheckedChanged()
         End If

@@ -451,7 +451,7 @@ Partial Public Class frmCutPaste
     ''' Events come from the document that was active when the form was built. A pick is processed
     ''' only while the select button is checked.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
 
         If cmdSelectCavity.Checked Then Call cmdSelectCavity_CheckedChanged()
     End Function

@@ -7,14 +7,14 @@ Partial Class frmDisplayFPEnvelope
         'This call is required by the designer.
         InitializeComponent()
         If resManager Is Nothing Then
-            resManager = New RenneRo.ResManager
+            resManager = New VestLocalization.ResManager
         End If
         resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
         resManager.UpdateToolTipFromResourseFile(Me.Controls, Me.ToolTip1)
         swApp = Value
         partDoc = oDocument
         LengthUnit = nLengthUnit
-        olayoutVariable = New SelreVo.Extensions.classes.LayoutVariables(swApp, Nothing)
+        olayoutVariable = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp, Nothing)
     End Sub
 	'Form overrides dispose to clean up the component list.
 	<System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports SelreVo
+Imports VESTReadCavityData980
 
 #Region "Imports"
 Imports System.Windows.Forms
@@ -9,7 +9,7 @@ Imports System.Runtime.InteropServices
 Imports System.Data
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports RenneRo
+Imports VestLocalization
 #End Region
 
 Friend Class frmDisplayFPEnvelope
@@ -52,7 +52,7 @@ Friend Class frmDisplayFPEnvelope
             partDoc.Extension.StartRecordingUndoObject()
             ' In virtual mode the envelopes are features listed in a part attribute and are
             ' suppressed or unsuppressed; otherwise sketches are blanked or unblanked per cavity.
-            If SelreVo.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False) Then
+            If VESTReadCavityData980.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False) Then
                 ShowHideVirtualEnvelopes(Option1.Checked, chkFootprintEnv.Checked, chkAssyEnv.Checked)
             Else
                 If chkFootprintEnv.CheckState = System.Windows.Forms.CheckState.Checked Then ShowHideFootprintEnvelope()
@@ -149,7 +149,7 @@ Friend Class frmDisplayFPEnvelope
 
     Private Sub ShowHideFootprintEnvelope()
         Dim oCaveties As Collection = New Microsoft.VisualBasic.Collection
-        Dim oCavity As SelreVo.Extensions.classes.CavityData
+        Dim oCavity As VESTReadCavityData980.Extensions.classes.CavityData
         Dim oEnvSketch As Sketch = Nothing
 
         ' With the last argument False the items are read as CavityData; ShowHideAssyEnvelope
@@ -206,14 +206,14 @@ Friend Class frmDisplayFPEnvelope
 
     Private Sub ShowHideAssyEnvelope()
         Dim oCaveties As Collection = New Microsoft.VisualBasic.Collection
-        Dim oCavity As SelreVo.Extensions.classes.CavityData
+        Dim oCavity As VESTReadCavityData980.Extensions.classes.CavityData
         Dim oEnvSketch As Sketch
 
         oCaveties = olayoutVariable.GetCavitiesOnlyCollection(swApp, partDoc, -1, True)
 
 
         Dim oFeature As SolidWorks.Interop.sldworks.Feature
-        Dim isVirtual As Boolean = SelreVo.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False)
+        Dim isVirtual As Boolean = VESTReadCavityData980.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False)
         For Each oFeature In oCaveties
             If isVirtual Then
                 '' virtual 
@@ -268,7 +268,7 @@ Friend Class frmDisplayFPEnvelope
     Public Function ManageAssyEnvelop(ByVal ObjModelDoc As SolidWorks.Interop.sldworks.ModelDoc2, ByVal ShowEnevelope As Boolean)
 
         Dim oCaveties As Collection = New Microsoft.VisualBasic.Collection
-        Dim oCavity As SelreVo.Extensions.classes.CavityData
+        Dim oCavity As VESTReadCavityData980.Extensions.classes.CavityData
         Dim oEnvSketch As Sketch
 
         oCaveties = olayoutVariable.GetCavitiesOnlyCollection(swApp, ObjModelDoc, -1, True)
@@ -294,7 +294,7 @@ Friend Class frmDisplayFPEnvelope
     Public Function ManageFootprintEnvelop(ByVal ObjModelDoc As ModelDoc2, ByVal ShowEnevelope As Boolean)
 
         Dim oCaveties As Collection = New Microsoft.VisualBasic.Collection
-        Dim oCavity As SelreVo.Extensions.classes.CavityData
+        Dim oCavity As VESTReadCavityData980.Extensions.classes.CavityData
         Dim oEnvSketch As Sketch = Nothing
 
         oCaveties = olayoutVariable.GetCavitiesOnlyCollection(swApp, ObjModelDoc, -1, False)
@@ -325,7 +325,7 @@ Friend Class frmDisplayFPEnvelope
     ''' no child matches.
     ''' </summary>
     Private Function GetEnvelopeSketch(ByRef oCavToDelete As SolidWorks.Interop.sldworks.Feature) As SolidWorks.Interop.sldworks.Sketch
-        Dim oCavity As New SelreVo.Extensions.classes.CavityData(swApp, oCavToDelete, partDoc, LengthUnit)
+        Dim oCavity As New VESTReadCavityData980.Extensions.classes.CavityData(swApp, oCavToDelete, partDoc, LengthUnit)
         Dim oCavSkt As SolidWorks.Interop.sldworks.Sketch = Nothing
         Dim oFeat As SolidWorks.Interop.sldworks.Feature
         Dim oAttrib As SolidWorks.Interop.sldworks.Attribute
@@ -419,7 +419,7 @@ Friend Class frmDisplayFPEnvelope
         Me.Focus()
     End Sub
 
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As RenneRo.ResManager)
+    Public Shared Sub SetResourceManager(ByVal oResourceManager As VestLocalization.ResManager)
         resManager = oResourceManager
     End Sub
 

@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Imports WelritoLocalization
+Imports VestLocalization
 
 Public Class frmInsertCavity
     Inherits System.Windows.Forms.Form
@@ -10,10 +10,10 @@ Public Class frmInsertCavity
     Private lengthUnit As SolidWorks.Interop.swconst.swLengthUnit_e
     Private swApp As SolidWorks.Interop.sldworks.SldWorks
     Private partDoc As SolidWorks.Interop.sldworks.PartDoc
-    Private cavityStructures As WELRITOCavityStructure980.CCavityStructs
+    Private cavityStructures As VESTCavityStructure980.CCavityStructs
     Private Shared myInstance As frmInsertCavity
-    Private cavityLibrary As WELRITODatabaseutility980.CavityLibrary      ' Cavity library object 
-    Dim oEmbossText As WELRITOManifold980.EmbossText = Nothing
+    Private cavityLibrary As VESTDatabaseutility980.CavityLibrary      ' Cavity library object 
+    Dim oEmbossText As VESTManifold980.EmbossText = Nothing
     ''' <summary>
     ''' This is assigned only in cmdOK_Click. Schematic insertion passes whatever it holds, which is
     ''' Nothing if OK has not run since the add-in loaded.
@@ -30,10 +30,10 @@ Public Class frmInsertCavity
         InitializeComponent()
         swApp = value
         partDoc = CType(oDocument, SolidWorks.Interop.sldworks.PartDoc)
-        layoutVariable = New WELRITOReadCavityData980.Extensions.classes.LayoutVariables(swApp)
-        utility = New WELRITOReadCavityData980.Extensions.classes.Utility
-        cavityStruct = New WELRITOCavityStructure980.CCavityStructure
-        cavityStructures = New WELRITOCavityStructure980.CCavityStructs
+        layoutVariable = New VESTReadCavityData980.Extensions.classes.LayoutVariables(swApp)
+        utility = New VESTReadCavityData980.Extensions.classes.Utility
+        cavityStruct = New VESTCavityStructure980.CCavityStructure
+        cavityStructures = New VESTCavityStructure980.CCavityStructs
         lengthUnit = nLengthUnit
     End Sub
     ''' <summary>
@@ -101,7 +101,7 @@ Public Class frmInsertCavity
                     MsgBox("The Library path could not be found.", MsgBoxStyle.Information, "MDTools")
                     Exit Sub
                 End If
-                cavityLibrary = New WELRITODatabaseutility980.CavityLibrary(LibraryPath, vestlengthunit)
+                cavityLibrary = New VESTDatabaseutility980.CavityLibrary(LibraryPath, vestlengthunit)
             Catch
                 MsgBox("Invalid library path." & vbNewLine & "Please specify the correct library path.", MsgBoxStyle.Critical, "MDTools")
                 Exit Sub
@@ -226,8 +226,8 @@ Public Class frmInsertCavity
     ''' </summary>
     Private Sub lstCavityName_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstCavityName.SelectedIndexChanged
         UpdateNetNameFeilds()
-        Dim oCavity As WELRITOManifold980.Cavity
-        Dim oCavityArray() As WELRITOManifold980.Cavity
+        Dim oCavity As VESTManifold980.Cavity
+        Dim oCavityArray() As VESTManifold980.Cavity
         Try
             oCavity = cavityLibrary.GetSelectedCavity(lstLibraryName.SelectedItem.ToString, lstCavityName.SelectedItem.ToString, oCavityArray)
             chkISConstruction.Checked = oCavity.IsConstructionPort
@@ -297,8 +297,8 @@ Public Class frmInsertCavity
         If cavityStructures Is Nothing = False Then
             cavityStructures = Nothing
         End If
-        Dim oCavity As WELRITOManifold980.Cavity
-        Dim oCavityArray() As WELRITOManifold980.Cavity
+        Dim oCavity As VESTManifold980.Cavity
+        Dim oCavityArray() As VESTManifold980.Cavity
         If cavityLibrary Is Nothing Then
             Try
                 Dim LibraryPath As String = UnqualifyPath(layoutVariable.LibraryPath)
@@ -309,7 +309,7 @@ Public Class frmInsertCavity
                     Exit Sub
                 End If
                 ' This passes "INCH" or "MM", while Load passes "Inch" or "MM".
-                cavityLibrary = New WELRITODatabaseutility980.CavityLibrary(LibraryPath, CStr(IIf(lengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES, "INCH", "MM")))
+                cavityLibrary = New VESTDatabaseutility980.CavityLibrary(LibraryPath, CStr(IIf(lengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES, "INCH", "MM")))
             Catch
                 MsgBox("Invalid library path." & vbNewLine & "Please specify the correct library path.", MsgBoxStyle.Critical, "MDTools")
                 Exit Sub
@@ -319,11 +319,11 @@ Public Class frmInsertCavity
         ' oCavityArray receives the sub-cavities. When it is Nothing, cavityStructures stays
         ' empty.
         oCavity = cavityLibrary.GetSelectedCavity(LibName, cavName, oCavityArray)
-        cavityStruct = New WELRITOCavityStructure980.CCavityStructure
+        cavityStruct = New VESTCavityStructure980.CCavityStructure
         CopyDataFromWELRITOCavity(oCavity, cavityStruct)
         cavityStruct.LibraryName = LibName
-        cavityStructures = New WELRITOCavityStructure980.CCavityStructs
-        Dim oCavityStruct As WELRITOCavityStructure980.CCavityStructure
+        cavityStructures = New VESTCavityStructure980.CCavityStructs
+        Dim oCavityStruct As VESTCavityStructure980.CCavityStructure
         If oCavityArray Is Nothing Then
             If cavityLibrary Is Nothing = False Then
                 cavityLibrary.CloseConn()
@@ -335,7 +335,7 @@ Public Class frmInsertCavity
             Index1 = LBound(oCavityArray)
             Index2 = UBound(oCavityArray)
             For i = Index1 To Index2
-                oCavityStruct = New WELRITOCavityStructure980.CCavityStructure
+                oCavityStruct = New VESTCavityStructure980.CCavityStructure
                 CopyDataFromWELRITOCavity(oCavityArray(i), oCavityStruct)
                 oCavityStruct.LibraryName = LibName
                 cavityStructures.Add(oCavityStruct)
@@ -354,7 +354,7 @@ Public Class frmInsertCavity
     ''' circles 0 to 12, ports 1 to 6 and machining operations 1 to 7. Values that are Nothing leave
     ''' the target unchanged.
     ''' </summary>
-    Public Shared Sub CopyDataFromWELRITOCavity(ByVal welritoCavity As WELRITOManifold980.Cavity, ByRef CavityStruct As WELRITOCavityStructure980.CCavityStructure)
+    Public Shared Sub CopyDataFromWELRITOCavity(ByVal welritoCavity As VESTManifold980.Cavity, ByRef CavityStruct As VESTCavityStructure980.CCavityStructure)
         Dim intIntterupt As Short
         CavityStruct.CavityID = GetGUID()
         CavityStruct.CavityName = welritoCavity.CavityName
@@ -538,8 +538,8 @@ Public Class frmInsertCavity
         Dim intBasicCount As Short
         Dim strPortCavityType As String
         Dim strPortApplication As String
-        Dim oCavity As WELRITOManifold980.Cavity
-        Dim oCavityArray() As WELRITOManifold980.Cavity
+        Dim oCavity As VESTManifold980.Cavity
+        Dim oCavityArray() As VESTManifold980.Cavity
         Dim isFootprint As Boolean
         Try
             LabelNet.Visible = False
@@ -684,7 +684,7 @@ Public Class frmInsertCavity
     ''' and must exist; later entries are its sub-cavities. Net names, flows and port types are then
     ''' copied from the schematic onto the library structures by matching port application names.
     ''' </summary>
-    Public Sub InsertCavityforSchmInt(ByVal CavityName As String, ByVal LibraryName As String, ByVal objCavity() As WELRITOManifold980.Cavity, ByRef success As Boolean, ByVal UseLibraryData As Boolean, Optional ByVal EmbossText As WELRITOManifold980.EmbossText = Nothing, Optional ByVal FlushXDrill As Boolean = False)
+    Public Sub InsertCavityforSchmInt(ByVal CavityName As String, ByVal LibraryName As String, ByVal objCavity() As VESTManifold980.Cavity, ByRef success As Boolean, ByVal UseLibraryData As Boolean, Optional ByVal EmbossText As VESTManifold980.EmbossText = Nothing, Optional ByVal FlushXDrill As Boolean = False)
         ' When library data is used, the geometry comes from the library, but the schematic's
         ' CavityID is kept and becomes the FootPrintID that every sub-structure shares.
         If UseLibraryData Then
@@ -696,16 +696,16 @@ Public Class frmInsertCavity
                 cavityStructures(i).FootPrintID = cavityStruct.FootPrintID
             Next
         Else
-            cavityStruct = New WELRITOCavityStructure980.CCavityStructure
+            cavityStruct = New VESTCavityStructure980.CCavityStructure
             CopyDataFromWELRITOCavity(objCavity(0), cavityStruct)
             cavityStruct.LibraryName = objCavity(0).LibraryName
             cavityStruct.FootPrintID = cavityStruct.CavityID
 
-            cavityStructures = New WELRITOCavityStructure980.CCavityStructs
-            Dim oCavityStruct As WELRITOCavityStructure980.CCavityStructure
+            cavityStructures = New VESTCavityStructure980.CCavityStructs
+            Dim oCavityStruct As VESTCavityStructure980.CCavityStructure
             If UBound(objCavity) > 0 Then
                 For i As Integer = 1 To UBound(objCavity)
-                    oCavityStruct = New WELRITOCavityStructure980.CCavityStructure
+                    oCavityStruct = New VESTCavityStructure980.CCavityStructure
                     CopyDataFromWELRITOCavity(objCavity(i), oCavityStruct)
                     oCavityStruct.LibraryName = objCavity(i).LibraryName
                     oCavityStruct.FootPrintID = cavityStruct.FootPrintID
@@ -1068,6 +1068,7 @@ Public Class frmInsertCavity
         layoutVariable.SetActiveLibraryName(sLibName, swApp)
 
         Call CollectCavDiameterData(lstCavityName.SelectedItem.ToString, lstLibraryName.SelectedItem.ToString)
+        cavityStruct.ComponentID = Trim(txtComponentID.Text)
 
         If chkISConstruction.Checked Then
             cavityStruct.Free6 = "1"
@@ -1128,7 +1129,7 @@ Public Class frmInsertCavity
             End If
         End If
 
-        Dim cavitystructs() As WELRITOCavityStructure980.CCavityStructure
+        Dim cavitystructs() As VESTCavityStructure980.CCavityStructure
         Try
 
             If isSchematic Then
@@ -1146,7 +1147,7 @@ Public Class frmInsertCavity
                     If cavityStructures Is Nothing = False And cavityStruct.IsFootPrint Then
                         Dim intTotalCount As Integer = cavityStructures.Count
                         For i As Integer = 1 To intTotalCount
-                            Dim objCavityStrutc As New WELRITOCavityStructure980.CCavityStructure
+                            Dim objCavityStrutc As New VESTCavityStructure980.CCavityStructure
                             objCavityStrutc = cavityStructures(i)
                             ReDim Preserve cavitystructs(i - 1)
                             changePortInformation(objCavityStrutc)
@@ -1155,7 +1156,7 @@ Public Class frmInsertCavity
                         Next
                     End If
 					changePortInformation(cavityStruct)
-                    Dim virtualCavity As WELRITOVirtualFeature980.VirtualFootprint = New WELRITOVirtualFeature980.VirtualFootprint(swApp, partDoc, lengthUnit, cavityStruct, cavitystructs)
+                    Dim virtualCavity As VESTVirtualFeature980.VirtualFootprint = New VESTVirtualFeature980.VirtualFootprint(swApp, partDoc, lengthUnit, cavityStruct, cavitystructs)
                     If virtualCavity IsNot Nothing Then
                         virtualCavity.ComponetID = cavityStruct.ComponentID
                         Call virtualCavity.InsertCavity(oFaceToInsert, oPointToInsert, FootPrintRotation)
@@ -1366,7 +1367,7 @@ Public Class frmInsertCavity
     ''' The orifice starts at the centre line of port 2. Example: a port 2 depth of 1.0 and a
     ''' diameter of 0.25 give a start depth of 1.125. The result can be -1 when no step follows.
     ''' </summary>
-    Private Function GetStartStepIndexOfOrifice(ByVal CavityStruct As WELRITOCavityStructure980.CCavityStructure) As Short
+    Private Function GetStartStepIndexOfOrifice(ByVal CavityStruct As VESTCavityStructure980.CCavityStructure) As Short
         Dim startDepth As Double = MOrificePlug.evaluateCircleDia(CavityStruct.GetPortDepth(CShort(2))) + MOrificePlug.evaluateCircleDia(CavityStruct.GetPortDiameter(CShort(2))) / 2
         Dim stepdepth As Double = GetStepIndexBelowThisDepth(CavityStruct, startDepth)
         Return CType(stepdepth, Short)
@@ -1377,7 +1378,7 @@ Public Class frmInsertCavity
 	''' DepthVal is first shifted by circle 0's depth because the depths of circles 1 to 11 are
 	''' stored relative to circle 0, while circles 0 and 12 are used as they stand.
 	''' </summary>
-	Public Function GetStepIndexBelowThisDepth(ByVal oCavityData As WELRITOCavityStructure980.CCavityStructure, ByVal DepthVal As Double) As Short
+	Public Function GetStepIndexBelowThisDepth(ByVal oCavityData As VESTCavityStructure980.CCavityStructure, ByVal DepthVal As Double) As Short
 		Dim StepIndex As Short = 0
 		DepthVal += MOrificePlug.evaluateCircleDia(oCavityData.GetCircleDepth(0))
 
@@ -1442,7 +1443,7 @@ Public Class frmInsertCavity
 	''' Returns the first index after `index` whose diameter evaluates to non-zero. It returns -1
 	''' when `index` is 12 or when no later circle has a diameter.
 	''' </summary>
-	Private Function NextStepIndex(ByVal oCavity As WELRITOCavityStructure980.CCavityStructure, ByVal index As Short) As Short
+	Private Function NextStepIndex(ByVal oCavity As VESTCavityStructure980.CCavityStructure, ByVal index As Short) As Short
 		If index = 12 Then
 			Return -1
 		End If

@@ -1,14 +1,14 @@
 Imports SolidWorks.Interop.swconst
 Imports SolidWorks.Interop.sldworks
-Imports WELRITOManifold980
-Imports WELRITODatabaseutility980
+Imports VESTManifold980
+Imports VESTDatabaseutility980
 Imports System.Math
 Imports System.Windows.Forms.Integration
-Imports WelritoLocalization
-Imports WELRITOCavityStructure980
-Imports WELRITOCavityGraphics980
-Imports WELRITOReadCavityData980
-Imports WELRITOReadCavityData980.Extensions.classes
+Imports VestLocalization
+Imports VESTCavityStructure980
+Imports VESTCavityGraphics980
+Imports VESTReadCavityData980
+Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
 ''' Dialog that previews and inserts two or four mounting holes from a bolt-hole library on a planar
@@ -48,9 +48,9 @@ Public Class frmInsetMHnew
         oLengthUnit = nLengthUnit
         oLVariable = New LayoutVariables(oSWApp, oPartDoc)
         swSelMgr = oPartDoc.SelectionManager
-        oUtility = New WELRITOReadCavityData980.Extensions.classes.Utility()
+        oUtility = New VESTReadCavityData980.Extensions.classes.Utility()
         swMathUtil = oSWApp.GetMathUtility()
-        oGraphics = New WELRITOCavityGraphics980.CreateGraphics(oSWApp, oPartDoc, oLengthUnit)
+        oGraphics = New VESTCavityGraphics980.CreateGraphics(oSWApp, oPartDoc, oLengthUnit)
     End Sub
 
     ''' <summary>
@@ -179,7 +179,7 @@ Public Class frmInsetMHnew
                     oMHoleCavity = oCavityLibrary.GetSelectedCavity(oMHoleCavity.LibraryName, oMHoleCavity.CavityName, Nothing)
                     oMHoleCavity.FacePreference = BlockMountingFaceIndex
                 End If
-                CopyWELRITOCavityInStructure(oMHoleCavity, oCavityStruct, False)
+                CopyVESTCavityInStructure(oMHoleCavity, oCavityStruct, False)
                 ' Reset so later cavity changes reload from the library.
                 IsCavityPopulated = False
                 cmbLibrary.Enabled = False
@@ -393,10 +393,10 @@ Public Class frmInsetMHnew
         Try
             If IsCavityPopulated = False Then
                 oMHoleCavity = Nothing
-                Dim ocavitypattern() As WELRITOManifold980.Cavity
+                Dim ocavitypattern() As VESTManifold980.Cavity
                 oMHoleCavity = oCavityLibrary.GetSelectedCavity(cmbLibrary.SelectedItem.ToString(), cmbCavity.SelectedItem.ToString(), ocavitypattern)
                 oMHoleCavity.FacePreference = BlockMountingFaceIndex
-                CopyWELRITOCavityInStructure(oMHoleCavity, oCavityStruct, False)
+                CopyVESTCavityInStructure(oMHoleCavity, oCavityStruct, False)
 
                 ' Default distance is the wall thickness plus half the hole diameter, rounded to
                 ' the document's linear precision. For example, wall 0.25 and diameter 0.5 give
@@ -683,7 +683,7 @@ Public Class frmInsetMHnew
             End If
             oGraphics = Nothing
             ' The old preview is cleaned up and a fresh graphics object is built on each refresh.
-            oGraphics = New WELRITOCavityGraphics980.CreateGraphics(oSWApp, oPartDoc, oLengthUnit)
+            oGraphics = New VESTCavityGraphics980.CreateGraphics(oSWApp, oPartDoc, oLengthUnit)
             Dim i As Integer
             For i = LBound(HolePositions) To UBound(HolePositions)
                 ' UpdateDepth writes into the shared oCavityStruct, so each hole is drawn before
@@ -981,7 +981,7 @@ Public Class frmInsetMHnew
             End If
 
 
-            WELRITOReadCavityData980.DrawingAnnotations.StoreChangeIdentifier(oSWApp, oPartDoc, WELRITOReadCavityData980.DrawingAnnotations.eChangeInPart.Cavity, False, False, False, False, False, False, False, False)
+            VESTReadCavityData980.DrawingAnnotations.StoreChangeIdentifier(oSWApp, oPartDoc, VESTReadCavityData980.DrawingAnnotations.eChangeInPart.Cavity, False, False, False, False, False, False, False, False)
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")

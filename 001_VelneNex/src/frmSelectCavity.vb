@@ -400,7 +400,7 @@ Public Class frmSelectCavity
         ' clicks to unchecked.
         chkCavity.Checked = Not CBool(chkCavity.CheckState)
     End Sub
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         ' Selections only start the pick handler while the toggle is pressed. The function returns
         ' 0.
         If chkCavity.Checked Then chkCavity_CheckStateChanged()

@@ -93,7 +93,7 @@ Friend Class frmSelectFace
     ''' <summary>
     ''' Called on every new selection, but it acts only while the face-pick button is checked.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles partDoc.NewSelectionNotify
         'If the Port Publishing is not yet checked, check it & make the loops till the form unload/hide
         If (chkCavity.CheckState = System.Windows.Forms.CheckState.Checked) Then
             chkCavity_CheckStateChanged()

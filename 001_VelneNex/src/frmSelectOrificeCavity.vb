@@ -210,7 +210,7 @@ Public Class frmSelectOrificeCavity
     ''' Selections are ignored unless chkCavity is checked; once a cavity is accepted the box is
     ''' cleared, so later picks do not replace it.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
         If chkCavity.Checked Then
             chkCavity_CheckStateChanged()
         End If

@@ -652,7 +652,7 @@ Error_Renamed:
     ''' <summary>
     ''' Runs the pick handler only while the Cavities toggle is on.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles partDoc.NewSelectionNotify
         If cmdCavity.Checked = True Then
             cmdCavity_CheckStateChanged()
 

@@ -472,7 +472,7 @@ Partial Public Class frmSpecifyLocation
         e.Cancel = Cancel
     End Sub
 
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
 
         ' Only the first checked box in this order handles a selection. Face picking is skipped
         ' while PrevFaceSelectionActive is set. The function returns 0 on every path.

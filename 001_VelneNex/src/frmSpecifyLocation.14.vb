@@ -10,8 +10,8 @@ Imports System.Math
 Imports Microsoft.VisualBasic.Compatibility
 Imports System.Convert
 Imports System.Windows.Forms.MouseEventArgs
-Imports CyvaRen
-Imports RenneRo
+Imports VESTCavityStructure980
+Imports VestLocalization
 
 Partial Public Class frmSpecifyLocation
     Inherits System.Windows.Forms.Form

@@ -695,9 +695,9 @@ Partial Public Class frmSpecifyLocation
                         ' Free6 "1" selects the X-port sizing and anything else the nominal
                         ' velocity sizing; both also return dNewCavityFlow.
                         If oCavityStruct.Free6 = "1" Then
-                            dMaxPortDiaAllowedForConnCav = GetMaxOptimumXPortDrillDia(cvdConnCav1, cvdConnCav2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, dNewCavityFlow, False)
+                            dMaxPortDiaAllowedForConnCav = Insert_Construction_Holes.GetMaxOptimumXPortDrillDia(cvdConnCav1, cvdConnCav2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, dNewCavityFlow, False)
                         Else
-                            dMaxPortDiaAllowedForConnCav = GetMaxOptimumDiaByNominalVelocity(cvdConnCav1, cvdConnCav2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, dNewCavityFlow)
+                            dMaxPortDiaAllowedForConnCav = Insert_Construction_Holes.GetMaxOptimumDiaByNominalVelocity(cvdConnCav1, cvdConnCav2, CType(IIf(ComboConnectingCavity1Port.SelectedItem Is Nothing, 1, ComboConnectingCavity1Port.SelectedItem), Integer), CType(IIf(ComboConnectingCavity2Port.SelectedItem Is Nothing, 1, ComboConnectingCavity2Port.SelectedItem), Integer), chkEEDiaOpt.Checked, LengthUnit, objEEOpt, dNewCavityFlow)
                         End If
                         ' A positive size means flow sizing succeeded. It is snapped to a
                         ' standard tool when required and read back from sOptimizedDia. Zero

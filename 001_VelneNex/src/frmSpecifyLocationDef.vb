@@ -13,6 +13,10 @@ Imports VESTReadCavityData980.ProjFaceType
 Imports VESTReadCavityData980.OLOType
 Imports VESTCavityStructure980.CCavityStructs
 Imports VESTCavityStructure980.CCavityStructure
+Imports VESTCavityStructure980
+Imports VESTReadCavityData980
+Imports VESTReadCavityData980.Extensions.classes
+Imports VESTCavityGraphics980
 Imports VESTCavityGraphics980.CreateGraphics
 Imports VESTCavityGraphics980.CoordinateSystem
 #End Region

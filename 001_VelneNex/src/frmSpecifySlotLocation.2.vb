@@ -20,8 +20,8 @@ Partial Public Class frmSpecifySlotLocation
     Private oLayoutVariables As LayoutVariables
     Private oGraphics As VESTCavityGraphics980.CreateGraphics
     Private oCoordinateSystem As VESTCavityGraphics980.CoordinateSystem
-    Private oCavityStruct As New CCavityStructure
-    Private oCavityStructColl As New CCavityStructs
+    Friend oCavityStruct As New CCavityStructure
+    Friend oCavityStructColl As New CCavityStructs
     Private oConnectingCavData As CavityData
     Private WithEvents swDragHdlr As swManipulatorHandler
     Private StopSelection As Boolean = False

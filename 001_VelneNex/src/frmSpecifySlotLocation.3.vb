@@ -110,7 +110,7 @@ Partial Public Class frmSpecifySlotLocation
     ''' Each new selection in the part is routed to the face pick when face selection is on, or else
     ''' to the connecting cavity pick.
     ''' </summary>
-    Private Function oPartDoc_NewSelectionNotify() As Integer
+    Private Function oPartDoc_NewSelectionNotify() As Integer Handles oPartDoc.NewSelectionNotify
 
         If chkSlectface.CheckState = CheckState.Checked Then
             chkSlectface_CheckStateChanged()

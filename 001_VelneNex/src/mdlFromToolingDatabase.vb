@@ -18,7 +18,7 @@ Module mdlFromToolingDatabase
     ''' <param name="lengthUnit">length unit in solidworks model</param>
     ''' <param name="strDrillDia">current drill dia string</param>
     ''' <param name="drillDepth">current depth</param>
-    Public Sub PickTool(ByVal swApp As SolidWorks.Interop.sldworks.SldWorks, ByVal lengthUnit As swconst.swLengthUnit_e, ByRef strDrillDia As String, ByVal drillDepth As Double,
+    Public Sub PickTool(ByVal swApp As SolidWorks.Interop.sldworks.SldWorks, ByVal lengthUnit As swconst.swLengthUnit_e, ByRef strDrillDia As String, Optional ByVal drillDepth As Double = 0,
                             Optional ByVal BiggerDiaAllowed As Boolean = False, Optional ByVal ChooseBiggerDiaOnly As Boolean = False)
 
         Dim toolList As String()

@@ -11,7 +11,7 @@ Imports System.Runtime.InteropServices
 ''' move dialog.
 ''' </summary>
 Public Class swTriadManipHdlrMoveCavity
-    Inherits SwManipulatorHandler
+    Implements ISwManipulatorHandler
 
     Dim swApp As SldWorks
     Dim swModel As ModelDoc2
