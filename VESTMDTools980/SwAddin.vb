@@ -69,10 +69,6 @@ Public Class SwAddin
         Return True
     End Function
 
-    ''' <summary>The cavity browser; dialogs call it when they finish. Nothing to refresh here.</summary>
-    Public Sub ActivateBrowser()
-    End Sub
-
     Private ReadOnly Property Model As ModelDoc2
         Get
             Return swApp.ActiveDoc

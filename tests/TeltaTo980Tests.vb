@@ -15,6 +15,7 @@ Public Class TeltaTo980Tests
         Dim swApp As SldWorks = NewHost(part)
         Dim pt As MathPoint = Nothing
         Dim angle As String = ""
+        swApp.SetUserPreferenceToggle(204, False)
 
         Dim picked As Collection = WhileOpen(
             Function() New TeltaTo980.Utility(swApp, part, swLengthUnit_e.swMM).SelectObject(TeltaTo980.Utility.SelectionObject.Face, pt, False, False, False, angle, 0, Nothing, Nothing),
@@ -30,6 +31,8 @@ Public Class TeltaTo980Tests
         For i As Integer = 0 To 2
             Assert.Equal((box(i) + box(i + 3)) / 2, xyz(i), 9)
         Next
+        ' Picking turned on selection through transparency (204); closing gives the user's setting back.
+        Assert.False(swApp.GetUserPreferenceToggle(204))
     End Sub
 
     ' ---- job 15 (TeltaTo980's part): the angle dialog of Rotate Footprint ----

@@ -1210,8 +1210,8 @@ ERR_CARAddAttributeFromCavityStruct:
                             oSketch = oCavityData.GetEnvelopeSketch(oCavityData.swFeature)
                             ' SketchModifyRotate takes the center in sketch coordinates, so the
                             ' model-space center is first mapped through the sketch's transform.
-                            ptCenter = ptCenter.MultiplyTransform(oSketch.ModelToSketchTransform)
                             If Not oSketch Is Nothing Then
+                                ptCenter = ptCenter.MultiplyTransform(oSketch.ModelToSketchTransform)
                                 oFeat = oSketch
                                 ' SketchModifyRotate acts on the current selection. Select2 with
                                 ' Append False makes this sketch the only selected entity.

@@ -185,9 +185,8 @@ Friend Class frmSelectFace
     Private Sub frmSelectFace_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Try
             If e.CloseReason = CloseReason.UserClosing Then
-                ' A close from the title bar is cancelled and sent through the Cancel path
-                ' instead.
-                e.Cancel = True
+                ' A close from the title bar is sent through the Cancel path; the close goes
+                ' on, so FormClosed gives the user's selection settings back.
                 cmdCancel_Click(sender, Nothing)
             End If
             MyBase.Dispose()

@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Imports System.Xml
 Imports SolidWorks.Interop.sldworks
 
@@ -43,13 +44,13 @@ Namespace VESTCavityStructure980
         Public Property PreferredFaces As Integer
         Public Property NoOfAddedOperation As Short
 
-        Public Function GetValue(ByVal Key As String) As String
+        Protected Function GetValue(ByVal Key As String) As String
             Dim v As String = Nothing
             If Values.TryGetValue(Key, v) AndAlso v IsNot Nothing Then Return v
             Return ""
         End Function
 
-        Public Sub SetValue(ByVal Key As String, ByVal Value As Object)
+        Protected Sub SetValue(ByVal Key As String, ByVal Value As Object)
             If Value Is Nothing OrElse IsDBNull(Value) Then
                 Values(Key) = ""
             Else
@@ -1926,7 +1927,7 @@ Namespace VESTCavityStructure980
         End Function
 
         ''' <summary>Copies every value of this structure into Target.</summary>
-        Public Sub CopyTo(ByVal Target As CCavityStructure)
+        Friend Sub CopyTo(ByVal Target As CCavityStructure)
             If Target Is Nothing Then Exit Sub
             For Each kv As KeyValuePair(Of String, String) In Values
                 Target.Values(kv.Key) = kv.Value
@@ -1951,7 +1952,7 @@ Namespace VESTCavityStructure980
         End Sub
 
         ''' <summary>Reads a number written as evaluateCircleDia reads it ("12.5", "3/8", "1-3/8").</summary>
-        Public Shared Function EvaluateText(ByVal Text As String) As Double
+        Friend Shared Function EvaluateText(ByVal Text As String) As Double
             Return (New VESTReadCavityData980.Extensions.classes.Utility).EvaluateCircleDia(Text)
         End Function
 

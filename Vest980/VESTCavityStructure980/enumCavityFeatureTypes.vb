@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Namespace VESTCavityStructure980
 
     ''' <summary>

@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Namespace VESTManifold980
 
     ''' <summary>
@@ -20,13 +21,13 @@ Namespace VESTManifold980
         ''' <summary>The face the cavity is preferably put on (index of the block face).</summary>
         Public Property FacePreference As Integer
 
-        Public Function GetValue(ByVal Key As String) As String
+        Private Function GetValue(ByVal Key As String) As String
             Dim v As String = Nothing
             If Values.TryGetValue(Key, v) AndAlso v IsNot Nothing Then Return v
             Return ""
         End Function
 
-        Public Sub SetValue(ByVal Key As String, ByVal Value As Object)
+        Friend Sub SetValue(ByVal Key As String, ByVal Value As Object)
             If Value Is Nothing OrElse IsDBNull(Value) Then
                 Values(Key) = ""
             Else

@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Imports System.Xml
 
 Namespace VESTManifold980

@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports VESTCavityStructure980
@@ -20,8 +21,7 @@ Namespace VESTReadCavityData980.Extensions.classes
     Public Class CavityData
         Inherits CCavityStructure
 
-        Public Const CavityAttributeName As String = "MDToolsS/WCCavityAttributes3_1"
-        Public Const RefIDParameter As String = "REFFEATUREID"
+        Friend Const RefIDParameter As String = "REFFEATUREID"
 
         ''' <summary>Whether the light edition writes CavityTypeL instead of CavityType.</summary>
         Public Shared Property IsMDToolsLite As Boolean = False
@@ -99,14 +99,19 @@ Namespace VESTReadCavityData980.Extensions.classes
             If oAttribute IsNot Nothing Then
                 ReadCavityAttribute()
                 IsVirtual = False
-                Return True
-            End If
-            If oStructureParameter IsNot Nothing Then
+            ElseIf oStructureParameter IsNot Nothing Then
                 If Not LoadFromString(oStructureParameter.GetStringValue) Then Return False
+                IsAdvanceHoleCavity = (typeName = "ADVHOLEWZD" OrElse typeName = "HOLEWZD")
                 IsVirtual = Not IsAdvanceHoleCavity
-                Return True
+            Else
+                Return False
             End If
-            Return False
+            ' The component ID is the feature's name without the "-PortApplicationName" ending.
+            Dim n As String = oFeature.Name
+            Dim suffix As String = "-" & PortApplicationName
+            If PortApplicationName <> "" AndAlso n.EndsWith(suffix, StringComparison.OrdinalIgnoreCase) Then n = n.Substring(0, n.Length - suffix.Length)
+            ComponentID = n
+            Return True
         End Function
 
         Private Shared Function Clean(ByVal s As String) As String
@@ -202,11 +207,6 @@ Namespace VESTReadCavityData980.Extensions.classes
                     SetPortRank(CShort(i + 1), ep.Ports(i).Rank)
                 Next
             End If
-            ' The component ID is the feature's name without the "-PortApplicationName" ending.
-            Dim n As String = oFeature.Name
-            Dim suffix As String = "-" & PortApplicationName
-            If PortApplicationName <> "" AndAlso n.EndsWith(suffix, StringComparison.OrdinalIgnoreCase) Then n = n.Substring(0, n.Length - suffix.Length)
-            ComponentID = n
         End Sub
 
         ''' <summary>
@@ -305,7 +305,7 @@ Namespace VESTReadCavityData980.Extensions.classes
         ''' The feature built for this cavity that carries a VestMDTools attribute whose name
         ''' starts with Prefix and whose REFFEATUREID is this cavity's CavityID.
         ''' </summary>
-        Public Function FindReferencedFeature(ByVal Prefix As String) As Feature
+        Friend Function FindReferencedFeature(ByVal Prefix As String) As Feature
             If oModel Is Nothing OrElse CavityID = "" Then Return Nothing
             Dim f As Feature = oModel.FirstFeature
             Do While f IsNot Nothing
@@ -586,16 +586,12 @@ Namespace VESTReadCavityData980.Extensions.classes
             End If
         End Sub
 
-        ''' <summary>Copies this cavity's data into a structure (to re-create or copy the cavity).</summary>
+        ''' <summary>Copies all of this cavity's data into a structure (to re-create or copy the cavity), its footprint data included.</summary>
         Public Sub CopyDataInStructure(ByRef Target As CCavityStructure, Optional ByVal CopyFootprintData As Boolean = False)
             If Target Is Nothing Then Target = New CCavityStructure
             CopyTo(Target)
             Target.AngleAlpha = AngleAlpha
             Target.AngleBeta = AngleBeta
-            If Not CopyFootprintData Then
-                Target.IsFootPrint = False
-                Target.FootPrintID = ""
-            End If
             Dim pt As MathPoint = Nothing
             If CavityCenterModelCord(pt) Then Target.SetCavityCenterModelCord(pt)
             Dim ax As MathVector = Nothing
@@ -644,6 +640,14 @@ Namespace VESTReadCavityData980.Extensions.classes
             Dim o As Sketch = Nothing
             If GetCavityOffsetSketch(o) AndAlso FirstSketchPointInModel(o, Center) Then Return True
             If GetCavitySelectionSketch(o) AndAlso FirstSketchPointInModel(o, Center) Then Return True
+            ' A Hole Wizard hole is placed by the point of its own sketch.
+            If IsAdvanceHoleCavity AndAlso oFeature IsNot Nothing Then
+                Dim f As Feature = oFeature.GetFirstSubFeature
+                Do While f IsNot Nothing
+                    If f.GetTypeName = "ProfileFeature" AndAlso FirstSketchPointInModel(TryCast(f.GetSpecificFeature2, Sketch), Center) Then Return True
+                    f = f.GetNextSubFeature
+                Loop
+            End If
             Return MyBase.CavityCenterModelCord(Center)
         End Function
 

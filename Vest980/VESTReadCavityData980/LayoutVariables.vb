@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports VESTCavityStructure980
@@ -320,9 +321,23 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return True
         End Function
 
-        ''' <summary>The name of a failed feature of the block; "" when none failed.</summary>
+        ''' <summary>
+        ''' The name of the first feature of the part that failed to rebuild (an error, not a
+        ''' warning), with whether it is suppressed; "" when none failed.
+        ''' </summary>
         Public Function GetFeatureFailedInBlock(ByVal swApp As SldWorks, ByVal Model As Object, ByRef IsSuppressed As Boolean) As String
             IsSuppressed = False
+            Dim m As ModelDoc2 = ModelOf(swApp, Model)
+            If m Is Nothing Then Return ""
+            Dim f As Feature = m.FirstFeature
+            Do While f IsNot Nothing
+                Dim isWarning As Boolean
+                If f.GetErrorCode2(isWarning) <> 0 AndAlso Not isWarning Then
+                    IsSuppressed = f.IsSuppressed
+                    Return f.Name
+                End If
+                f = f.GetNextFeature
+            Loop
             Return ""
         End Function
 
@@ -410,11 +425,12 @@ Namespace VESTReadCavityData980.Extensions.classes
         End Function
 
         ''' <summary>
-        ''' Deletes a cavity. DeleteAttached also deletes its undercuts, slots and O-ring grooves;
-        ''' DeleteReferences its sketches and planes; WholeFootprint every cavity of its footprint.
+        ''' Deletes a cavity: with WholeFootprint every cavity of its footprint, with DeleteReferences
+        ''' the sketches and planes it was built from, with DeleteAttached its undercuts, slots and
+        ''' O-ring grooves.
         ''' </summary>
-        Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, Optional ByVal DeleteAttached As Boolean = True,
-                                                Optional ByVal DeleteReferences As Boolean = True, Optional ByVal WholeFootprint As Boolean = True) As Boolean
+        Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, Optional ByVal WholeFootprint As Boolean = True,
+                                                Optional ByVal DeleteReferences As Boolean = True, Optional ByVal DeleteAttached As Boolean = True) As Boolean
             Dim m As ModelDoc2 = ModelOf(swApp, Model)
             Dim f As Feature = TryCast(Feature, Feature)
             If m Is Nothing OrElse f Is Nothing Then Return False
@@ -430,10 +446,11 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return ok
         End Function
 
-        ''' <summary>Deletes one cavity, with its attached features and construction features.</summary>
-        Public Function DeleteCavity(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, ByVal DeleteAttached As Boolean, ByVal DeleteReferences As Boolean,
-                                     Optional ByVal Cavity As CavityData = Nothing, Optional ByVal KeepFootprint As Boolean = True) As Boolean
-            Return DeleteCavityOrFootPrint(swApp, Model, Feature, DeleteAttached, DeleteReferences, Not KeepFootprint)
+        ''' <summary>Deletes one cavity (as DeleteCavityOrFootPrint), the cavity's data given or read.</summary>
+        Public Function DeleteCavity(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, ByVal WholeFootprint As Boolean, ByVal DeleteReferences As Boolean,
+                                     Optional ByVal Cavity As CavityData = Nothing, Optional ByVal DeleteAttached As Boolean = True) As Boolean
+            If Feature Is Nothing AndAlso Cavity IsNot Nothing Then Feature = Cavity.swFeature
+            Return DeleteCavityOrFootPrint(swApp, Model, Feature, WholeFootprint, DeleteReferences, DeleteAttached)
         End Function
 
         ''' <summary>Deletes every cavity of a collection (features or cavity data); False when any one fails.</summary>
@@ -449,23 +466,28 @@ Namespace VESTReadCavityData980.Extensions.classes
             For Each f As Feature In features
                 ' A footprint member may already be gone with an earlier member of the same footprint.
                 If ModelOf(swApp, Model).FeatureByName(f.Name) Is Nothing Then Continue For
-                ok = DeleteCavityOrFootPrint(swApp, Model, f, DeleteAttached, True, WholeFootprint) AndAlso ok
+                ok = DeleteCavityOrFootPrint(swApp, Model, f, WholeFootprint, True, DeleteAttached) AndAlso ok
             Next
             Return ok
         End Function
 
-        ''' <summary>Suppresses (Suppress True) or unsuppresses a cavity, or its whole footprint when it is a footprint member.</summary>
-        Public Function SuppressUnSuppressCavityOrFP(ByVal swApp As SldWorks, ByVal Feature As Object, ByVal Suppress As Boolean, Optional ByVal Model As Object = Nothing) As Boolean
+        ''' <summary>
+        ''' Suppresses the cavity when it is not suppressed and unsuppresses it when it is, with its
+        ''' undercuts, slots and O-ring grooves; with WholeFootprint every cavity of its footprint
+        ''' goes the same way.
+        ''' </summary>
+        Public Function SuppressUnSuppressCavityOrFP(ByVal swApp As SldWorks, ByVal Feature As Object, Optional ByVal WholeFootprint As Boolean = False, Optional ByVal Model As Object = Nothing) As Boolean
             Dim f As Feature = TryCast(Feature, Feature)
             Dim m As ModelDoc2 = ModelOf(swApp, Model)
             If f Is Nothing OrElse m Is Nothing Then Return False
-            Dim list As List(Of Feature) = FeaturesToChange(swApp, m, f, True, False, True)
+            Dim suppress As Boolean = Not f.IsSuppressed
+            Dim list As List(Of Feature) = FeaturesToChange(swApp, m, f, True, False, WholeFootprint)
             m.ClearSelection2(True)
             For Each x As Feature In list
                 x.Select2(True, 0)
             Next
             Dim ok As Boolean
-            If Suppress Then
+            If suppress Then
                 ok = m.EditSuppress2
             Else
                 ok = m.EditUnsuppress2
@@ -487,12 +509,23 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return ok
         End Function
 
-        ''' <summary>Shows a cavity as chosen (Highlight True) by selecting its feature, or clears that selection.</summary>
+        ''' <summary>
+        ''' Shows a cavity as chosen: every edge of its faces is drawn in the highlight colour
+        ''' (Highlight False takes the colour off again, as RemoveHighLightFromCavity does).
+        ''' </summary>
         Public Function HighLightCavity(ByVal swApp As SldWorks, ByVal Feature As Object, ByVal Highlight As Boolean) As Boolean
             Dim f As Feature = TryCast(Feature, Feature)
             If f Is Nothing Then Return False
-            If Highlight Then Return f.Select2(True, 0)
-            Return f.DeSelect
+            Dim faces As Object = f.GetFaces
+            If faces Is Nothing Then Return False
+            For Each face As Face2 In CType(faces, Object())
+                Dim edges As Object = face.GetEdges
+                If edges Is Nothing Then Continue For
+                For Each e As Edge In CType(edges, Object())
+                    e.Display(2, 1, 0.5, 0, Highlight)
+                Next
+            Next
+            Return True
         End Function
 
         ''' <summary>Highlights every cavity of a bolt-hole group (the cavities of the same footprint).</summary>

@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports VESTReadCavityData980.Extensions.classes
@@ -18,9 +19,9 @@ Namespace VESTReadCavityData980
             Return New LayoutVariables(swApp, Model).GetCavityDataWithGUID(swApp, Model, GUID)
         End Function
 
-        Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, Optional ByVal DeleteAttached As Boolean = True,
-                                                Optional ByVal DeleteReferences As Boolean = True, Optional ByVal WholeFootprint As Boolean = True) As Boolean
-            Return New LayoutVariables(swApp, Model).DeleteCavityOrFootPrint(swApp, Model, Feature, DeleteAttached, DeleteReferences, WholeFootprint)
+        Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, Optional ByVal WholeFootprint As Boolean = True,
+                                                Optional ByVal DeleteReferences As Boolean = True, Optional ByVal DeleteAttached As Boolean = True) As Boolean
+            Return New LayoutVariables(swApp, Model).DeleteCavityOrFootPrint(swApp, Model, Feature, WholeFootprint, DeleteReferences, DeleteAttached)
         End Function
 
     End Module

@@ -1,3 +1,4 @@
+' Written for this project from its callers in VelneNex and TeltaTo980 (the maker's library is missing).
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 
@@ -11,10 +12,10 @@ Namespace VESTReadCavityData980.Extensions.classes
     Public Class Utility
 
         ''' <summary>Values whose magnitude is below this are taken as zero.</summary>
-        Public Const ZeroTolerance As Double = 0.000001
+        Private Const ZeroTolerance As Double = 0.000001
 
         ''' <summary>Metres in one unit of the given length unit.</summary>
-        Public Shared Function UnitFactor(ByVal LengthUnit As swLengthUnit_e) As Double
+        Private Shared Function UnitFactor(ByVal LengthUnit As swLengthUnit_e) As Double
             Select Case LengthUnit
                 Case swLengthUnit_e.swMM
                     Return 0.001
@@ -120,7 +121,7 @@ Namespace VESTReadCavityData980.Extensions.classes
         End Function
 
         ''' <summary>Whether the add-in listens to the part's events (1) or not (0) while it changes the part itself.</summary>
-        Public Shared EventsAttached As Boolean = True
+        Private Shared EventsAttached As Boolean = True
 
         Public Sub AttachSWEvents(ByVal Model As Object, ByVal Attach As Integer)
             EventsAttached = (Attach <> 0)
