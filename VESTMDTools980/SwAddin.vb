@@ -91,6 +91,16 @@ Public Class SwAddin
         Return coll
     End Function
 
+    ''' <summary>The picked cavities: a picked face stands for the feature it belongs to.</summary>
+    Private Function SelectedCavities() As Collection
+        Dim coll As New Collection
+        For Each obj As Object In SelectedObjects()
+            If TypeOf obj Is Face2 Then obj = CType(obj, Face2).GetFeature
+            If TypeOf obj Is Feature Then coll.Add(obj)
+        Next
+        Return coll
+    End Function
+
     Private Function SelectedFeature() As Feature
         For Each obj As Object In SelectedObjects()
             If TypeOf obj Is Feature Then Return obj
@@ -157,15 +167,15 @@ Public Class SwAddin
     End Sub
 
     Public Sub DeleteCavity()
-        EC().deleteCavity(SelectedObjects(), False, True)
+        EC().deleteCavity(SelectedCavities(), False, True)
     End Sub
 
     Public Sub SuppressCavity()
-        EC().SuppressUnsuppressCavity(SelectedObjects())
+        EC().SuppressUnsuppressCavity(SelectedCavities())
     End Sub
 
     Public Sub RotateFootprint()
-        EC().RotateFootprint(SelectedObjects())
+        EC().RotateFootprint(SelectedCavities())
     End Sub
 
     Public Sub InsertMountingHoles()
@@ -219,8 +229,12 @@ Public Class SwAddin
         SelectMultipleCavities(5)
     End Sub
 
+    ''' <summary>Edits the picked cavity: a picked face stands for the feature it belongs to.</summary>
     Public Sub EditCavity()
-        Dim frm As frmAddModifyCavity = frmAddModifyCavity.GetInstance(swApp, Model, SelectedFeature(), LengthUnit)
+        Dim cavities As Collection = SelectedCavities()
+        If cavities.Count = 0 Then Exit Sub
+        Dim feature As Feature = cavities(1)
+        Dim frm As frmAddModifyCavity = frmAddModifyCavity.GetInstance(swApp, Model, feature, LengthUnit)
         If Not frm Is Nothing Then frm.ShowForm()
     End Sub
 

@@ -1,32 +1,94 @@
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
+Imports VESTCavityStructure980
+Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
-''' TeltaTo980's selection dialogs, opened through Utility.SelectObject and used as a user would:
-''' picks in the host, typing in the fields, clicking the buttons.
+''' TeltaTo980's selection dialogs, opened through Utility.SelectObject (job 31) and by Rotate
+''' Footprint (job 15), used as a user would: picks in the host, typing in the fields, clicking
+''' the buttons.
 ''' </summary>
 Public Class TeltaTo980Tests
 
-    ' ---- job 31: select a face ----
+    ' ---- job 15: rotate a footprint by the angle typed ----
+
+    <Fact>
+    Public Sub RotateFootprintTurnsThePickedFootprintByTheTypedAngle()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertFootprint(swApp, part)
+        ' The user picks the footprint; the add-in hands the picked objects over.
+        part.Pick("F1-P", False)
+        Dim picked As New Collection
+        picked.Add(CType(part.SelectionManager, SelectionMgr).GetSelectedObject6(1, -1))
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+
+        WhileOpen(Sub() ec.RotateFootprint(picked),
+                  Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "30",
+                  Sub() Find(Of Button)("frmSelectCavity", "cmdOK").PerformClick())
+
+        ' The footprint, its parent and its member, now holds the angle typed (not the 90 offered).
+        For Each cavity As String In {"F1-P", "F1-T"}
+            Assert.Equal("30", Read(swApp, part, cavity).FPEnvelopeAngle)
+        Next
+    End Sub
+
+    ' Each check of the angle stops OK with a message; 360 itself is allowed.
+    <Fact>
+    Public Sub RotationAngleMustBeANumberFromMinus360To360()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim angle As String = "90"
+        Dim refused As New List(Of String)
+        Dim steps As New List(Of Action)
+        For Each typed As String In New String() {"", "ten", "361", "-361"}
+            Dim t As String = typed
+            steps.Add(Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = t)
+            steps.Add(Sub() Find(Of Button)("frmSelectCavity", "cmdOK").PerformClick())
+            steps.Add(Sub() If AnswerMessageBox() IsNot Nothing Then refused.Add(t))
+        Next
+        steps.Add(Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "360")
+        steps.Add(Sub() Find(Of Button)("frmSelectCavity", "cmdOK").PerformClick())
+
+        WhileOpen(Sub() SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 4, Nothing, angle), steps.ToArray())
+
+        Assert.Equal(New String() {"", "ten", "361", "-361"}, refused.ToArray())
+        Assert.Equal("360", angle)
+    End Sub
+
+    <Fact>
+    Public Sub CancelledAngleDialogGivesNothingAndKeepsTheAngle()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim angle As String = "90"
+        Dim chosen As Collection = New Collection
+
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 4, Nothing, angle),
+                  Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "45",
+                  Sub() Find(Of Button)("frmSelectCavity", "cmdCancel").PerformClick())
+
+        Assert.Null(chosen)
+        Assert.Equal("90", angle)
+    End Sub
+
+    ' ---- job 31: select a face, a cavity, several cavities ----
 
     <Fact>
     Public Sub SelectFaceHandsBackThePickedFaceAndPoint()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
         Dim pt As MathPoint = Nothing
-        Dim angle As String = ""
+        Dim chosen As Collection = Nothing
         swApp.SetUserPreferenceToggle(204, False)
 
-        Dim picked As Collection = WhileOpen(
-            Function() New TeltaTo980.Utility(swApp, part, swLengthUnit_e.swMM).SelectObject(TeltaTo980.Utility.SelectionObject.Face, pt, False, False, False, angle, 0, Nothing, Nothing),
-            Sub() Find(Of CheckBox)("frmSelectFace", "chkFace").CheckState = CheckState.Checked,
-            Sub() part.Pick("Face A"),
-            Sub() Find(Of Button)("frmSelectFace", "cmdOK").PerformClick())
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Face, 0, pt),
+                  Sub() Find(Of CheckBox)("frmSelectFace", "chkFace").CheckState = CheckState.Checked,
+                  Sub() part.Pick("Face A"),
+                  Sub() Find(Of Button)("frmSelectFace", "cmdOK").PerformClick())
 
-        Assert.Equal(1, picked.Count)
-        Assert.Equal("Face A", CType(picked(1), Face2).Name)
+        Assert.Equal("Face A", CType(chosen(1), Face2).Name)
         ' The point is where the face was picked: the stand-in picks a face at its centre.
-        Dim box() As Double = CType(picked(1), Face2).GetBox
+        Dim box() As Double = CType(chosen(1), Face2).GetBox
         Dim xyz() As Double = pt.ArrayData
         For i As Integer = 0 To 2
             Assert.Equal((box(i) + box(i + 3)) / 2, xyz(i), 9)
@@ -35,120 +97,101 @@ Public Class TeltaTo980Tests
         Assert.False(swApp.GetUserPreferenceToggle(204))
     End Sub
 
-    ' ---- job 15 (TeltaTo980's part): the angle dialog of Rotate Footprint ----
-
     <Fact>
-    Public Sub RotateFootprintDialogHandsBackTheTypedAngle()
+    Public Sub SelectCavityEndsWithTheFirstCavityPicked()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        Dim pt As MathPoint = Nothing
-        Dim angle As String = "90"
+        InsertInclinedDrill(swApp, part, "B1")
+        Dim chosen As Collection = Nothing
 
-        WhileOpen(
-            Function() New TeltaTo980.Utility(swApp, part, swLengthUnit_e.swMM).SelectObject(TeltaTo980.Utility.SelectionObject.Cavities, pt, False, False, False, angle, 4, Nothing, Nothing),
-            Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "45",
-            Sub() Find(Of Button)("frmSelectCavity", "cmdOK").PerformClick())
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavity, 0, Nothing),
+                  Sub() part.Pick("Face B"),
+                  Sub() part.Pick("B1-DH"))
 
-        Assert.Equal("45", angle)
+        Assert.Equal(New String() {"B1-DH"}, Names(chosen))
         Assert.Null(Application.OpenForms("frmSelectCavity"))
     End Sub
 
-    ' Each check of the angle stops OK with a message; 360 itself is allowed.
     <Fact>
-    Public Sub RotationAngleMustBeANumberFromMinus360To360()
+    Public Sub SelectCavitiesHandsBackTheListedCavities()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        Dim pt As MathPoint = Nothing
-        Dim angle As String = "90"
-        Dim refused As New List(Of String)
-        Dim steps As New List(Of Action)
-        For Each typed As String In New String() {"", "ten", "361", "-361"}
-            Dim t As String = typed
-            steps.Add(Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = t)
-            steps.Add(Sub() Find(Of Button)("frmSelectCavity", "cmdOK").PerformClick())
-            steps.Add(Sub()
-                          Dim box As Form = OpenMessageBox()
-                          If box IsNot Nothing Then
-                              refused.Add(t)
-                              box.Close()
-                          End If
-                      End Sub)
-        Next
-        steps.Add(Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "360")
-        steps.Add(Sub() Find(Of Button)("frmSelectCavity", "cmdOK").PerformClick())
+        InsertInclinedDrill(swApp, part, "B1")
+        InsertInclinedDrill(swApp, part, "B2")
+        Dim chosen As Collection = Nothing
 
-        WhileOpen(Function() New TeltaTo980.Utility(swApp, part, swLengthUnit_e.swMM).SelectObject(TeltaTo980.Utility.SelectionObject.Cavities, pt, False, False, False, angle, 4, Nothing, Nothing), steps.ToArray())
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 3, Nothing),
+                  Sub() part.Pick("B1-DH"),
+                  Sub() part.Pick("B2-DH"),
+                  Sub() Find(Of Button)("frmSelectMultipleCavities", "cmdOK").PerformClick())
 
-        Assert.Equal(New String() {"", "ten", "361", "-361"}, refused.ToArray())
-        Assert.Equal("360", angle)
+        Assert.Equal(New String() {"B1-DH", "B2-DH"}, Names(chosen))
     End Sub
 
+    ' A feature that is no cavity is not listed; picking a listed cavity again takes it off.
     <Fact>
-    Public Sub CancelledRotateFootprintDialogGivesNothingAndKeepsTheAngle()
+    Public Sub SelectCavitiesSkipsOtherFeaturesAndDropsARepick()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        Dim pt As MathPoint = Nothing
-        Dim angle As String = "90"
+        InsertInclinedDrill(swApp, part, "B1")
+        InsertInclinedDrill(swApp, part, "B2")
+        Dim chosen As Collection = Nothing
 
-        Dim picked As Collection = WhileOpen(
-            Function() New TeltaTo980.Utility(swApp, part, swLengthUnit_e.swMM).SelectObject(TeltaTo980.Utility.SelectionObject.Cavities, pt, False, False, False, angle, 4, Nothing, Nothing),
-            Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "45",
-            Sub() Find(Of Button)("frmSelectCavity", "cmdCancel").PerformClick())
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 3, Nothing),
+                  Sub() part.Pick("B1-DH"),
+                  Sub() part.Pick("Boss-Extrude1"),
+                  Sub() part.Pick("B2-DH"),
+                  Sub() part.Pick("B1-DH"),
+                  Sub() Find(Of Button)("frmSelectMultipleCavities", "cmdOK").PerformClick())
 
-        Assert.Null(picked)
-        Assert.Equal("90", angle)
+        Assert.Equal(New String() {"B2-DH"}, Names(chosen))
     End Sub
 
     ' ---- helpers ----
 
-    ' The host with its main window created (its handle is the frame's), as the user has it.
-    Private Shared Function NewHost(ByRef part As PartDoc) As SldWorks
-        Dim swApp As New SldWorks
-        part = swApp.NewPart()
-        Dim hostWindow As New SolidWorks.Host.MainForm(swApp, part)
-        hostWindow.CreateControl()
-        Dim h As IntPtr = hostWindow.Handle
-        Return swApp
+    Private Shared Function SelectObject(ByVal swApp As SldWorks, ByVal part As PartDoc, ByVal what As TeltaTo980.Utility.SelectionObject, ByVal command As Short, ByRef pt As MathPoint, Optional ByRef angle As String = "90") As Collection
+        Return New TeltaTo980.Utility(swApp, part, swLengthUnit_e.swMM).SelectObject(what, pt, False, False, False, angle, command, Nothing, Nothing)
     End Function
 
-    ' Calls selectObject, which opens a dialog and waits for the user, and meanwhile does the
-    ' steps one after another, each from its own timer so that a step that waits (a pick loop, a
-    ' message box) does not hold up the next. A dialog still open at the end is closed.
-    Private Shared Function WhileOpen(Of T)(ByVal selectObject As Func(Of T), ByVal ParamArray steps() As Action) As T
-        Dim all As New List(Of Action)(steps)
-        all.Add(Sub()
-                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                        If f.Name.StartsWith("frmSelect") Then f.Close()
-                    Next
-                End Sub)
-        Dim timers As New List(Of Timer)
-        Dim schedule As Action(Of Integer) = Nothing
-        schedule = Sub(i As Integer)
-                       If i >= all.Count Then Return
-                       Dim tmr As New Timer With {.Interval = If(i = all.Count - 1, 3000, 50)}
-                       timers.Add(tmr)
-                       AddHandler tmr.Tick, Sub()
-                                                tmr.Stop()
-                                                schedule(i + 1)
-                                                all(i)()
-                                            End Sub
-                       tmr.Start()
-                   End Sub
-        schedule(0)
-        Try
-            Return selectObject()
-        Finally
-            For Each tmr As Timer In timers.ToList()
-                tmr.Dispose()
-            Next
-        End Try
+    Private Shared Function Names(ByVal features As Collection) As String()
+        Return features.Cast(Of Feature).Select(Function(f) f.Name).ToArray()
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal formName As String, ByVal controlName As String) As T
-        Return CType(Application.OpenForms(formName).Controls.Find(controlName, True)(0), T)
-    End Function
+    ''' <summary>A drill inclined by 10 degrees (a revolved cut) with the given ID on face A.</summary>
+    Private Shared Sub InsertInclinedDrill(ByVal app As SldWorks, ByVal part As PartDoc, ByVal id As String)
+        Dim s As New CCavityStructure
+        s.CavityID = "GUID-" & id : s.CavityType = "DH" : s.PortApplicationName = "DH" : s.CavityName = "Drill10"
+        s.SetCircleDia(0, "10") : s.SetCircleDepth(0, "30") : s.SetCircleAngle(0, "118")
+        s.NumberofPorts = 1 : s.SetPortNetName(1, "P") : s.SetMachineOperation(1, "DRILL")
+        s.AngleBeta = 10
+        Insert(app, part, s, id, New CCavityStructs)
+    End Sub
 
-    Private Shared Function OpenMessageBox() As Form
-        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm")
+    ''' <summary>A footprint F1 on face A: its parent drill P and a drill T 20 mm off.</summary>
+    Private Shared Sub InsertFootprint(ByVal app As SldWorks, ByVal part As PartDoc)
+        Dim coll As New CCavityStructs
+        For Each m As String() In {New String() {"FP-1", "P", "0"}, New String() {"FP-2", "T", "20"}}
+            Dim s As New CCavityStructure
+            s.CavityID = m(0) : s.PortApplicationName = m(1) : s.CavityXDim = m(2) : s.CavityYDim = "0"
+            s.CavityType = "DH" : s.IsFootPrint = True : s.FootPrintID = "FP-1"
+            s.SetCircleDia(0, "8") : s.SetCircleDepth(0, "20") : s.SetCircleAngle(0, "118")
+            coll.Add(s)
+        Next
+        Insert(app, part, coll.Item(1), "F1", coll)
+    End Sub
+
+    Private Shared Sub Insert(ByVal app As SldWorks, ByVal part As PartDoc, ByVal s As CCavityStructure, ByVal id As String, ByVal coll As CCavityStructs)
+        part.Pick("Face A", False)
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
+        Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(sm.GetSelectionPoint2(1, -1)), MathPoint)
+        Assert.True(New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM).ReCreateCavity(face, point, s, id, coll))
+        part.ClearSelection2(True)
+    End Sub
+
+    Private Shared Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As String) As CavityData
+        Dim cd As New CavityData(app, part.FeatureByName(feature), part, swLengthUnit_e.swMM)
+        Assert.True(cd.PrepareCavityForRead)
+        Return cd
     End Function
 End Class

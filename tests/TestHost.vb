@@ -78,7 +78,8 @@ Friend Module TestHost
     Public Function AnswerMessageBox(Optional ByVal answer As DialogResult = DialogResult.OK) As String
         Dim box As Form = OpenMessageBox()
         If box Is Nothing Then Return Nothing
-        Dim text As String = String.Join(" ", box.Controls.Cast(Of Control).Select(Function(c) c.Text))
+        ' Mono's message box draws its text itself and keeps it in msgbox_text.
+        Dim text As String = CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
         box.DialogResult = answer
         box.Close()
         Return text

@@ -222,6 +222,7 @@ Partial Public Class CavityByRevolution
         tmpCavityData.PortApplicationName = "DH"
         tmpCavityData.IsDimensionedFromThisCav = True
         Me.CreatePlaneAngularConnection(tmpCavityData, FaceObj, oPoint, BetaAngle, AlphaAngle)
+        AngleHoleFeature = parentFeature
 
         Return True
 Err_Handler:

@@ -12,8 +12,8 @@ Partial Public Module EnumAndConst
     ' Old-style host constants used bare (CavityByRevolution).
     Public Const SwThisConfiguration As Integer = swInConfigurationOpts_e.swThisConfiguration
     Public Const swIsClearSketchOrRefsVisible As Integer = 2
-    Public Const swSketchModifyFlipX As Integer = 0
-    Public Const swSketchModifyFlipY As Integer = 1
+    Public Const swSketchModifyFlipX As Integer = 1
+    Public Const swSketchModifyFlipY As Integer = 2
     Public Const swSketchFeatMaterialSheet As Integer = 1
     ' getBlockFaceByName compares the face normals' components with +-1 within this.
     Public Const swActFix As Integer = 1

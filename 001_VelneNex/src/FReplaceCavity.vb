@@ -124,6 +124,7 @@ Public Class FReplaceCavity
         End Try
     End Sub
     Public Sub ShowForm(Optional ByVal forAllCavities_ As Boolean = False)
+        chkReplaceAll.Checked = forAllCavities_
         Show(New SolidWorksWindow(swApp.Frame.GetHWnd()))
     End Sub
     Public Property IsCommandForAllCavities() As Boolean

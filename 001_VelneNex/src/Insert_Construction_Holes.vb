@@ -1411,17 +1411,17 @@ Public Class Insert_Construction_Holes
                         ' the port is rated 2500, so the user is asked whether to go on.
                         If Connector_1_NetPressure = 0 Then
                             If Connector_2_NetPressure > RatedPressure Then
-                                If System.Windows.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
+                                If System.Windows.Forms.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
                                                                " " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & Connector_2_NetPressure & " " & PartPressUnit & ")." & vbNewLine _
-                                                               & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Exclamation) = Windows.MessageBoxResult.No Then
+                                                               & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.No Then
                                     Exit Sub
                                 End If
                             End If
                         Else
                             If Connector_1_NetPressure > RatedPressure Then
-                                If System.Windows.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
+                                If System.Windows.Forms.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
                                                                " " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & Connector_1_NetPressure & " " & PartPressUnit & ")." & vbNewLine _
-                                                               & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Exclamation) = Windows.MessageBoxResult.No Then
+                                                               & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.No Then
                                     Exit Sub
                                 End If
                             End If
@@ -1433,9 +1433,9 @@ Public Class Insert_Construction_Holes
                         Connector_1_NetPressure = EvaluateToDouble(Connector_1_NetPressureString)
                         If Connector_1_NetPressure <> 0 Then
                             If Connector_1_NetPressure > RatedPressure Then
-                                If System.Windows.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
+                                If System.Windows.Forms.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
                                                                   " " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & Connector_1_NetPressure & " " & PartPressUnit & ")." & vbNewLine _
-                                                                  & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Exclamation) = Windows.MessageBoxResult.No Then
+                                                                  & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.No Then
                                     Exit Sub
                                 End If
                             End If
@@ -1447,9 +1447,9 @@ Public Class Insert_Construction_Holes
                         Connector_2_NetPressure = EvaluateToDouble(Connector_2_NetPressureString)
                         If Connector_2_NetPressure <> 0 Then
                             If Connector_2_NetPressure > RatedPressure Then
-                                If System.Windows.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
+                                If System.Windows.Forms.MessageBox.Show(resManager.GetString("ConstructionPortRatedPressure") & " (" & RatedPressure & " " & PartPressUnit & ")" & _
                                                                     " " & resManager.GetString("IsLessThanTheNetOperatingPressure") & " (" & Connector_2_NetPressure & " " & PartPressUnit & ")." & vbNewLine _
-                                                                    & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Exclamation) = Windows.MessageBoxResult.No Then
+                                                                    & resManager.GetString("DoYouWantToContinue"), "MDTools", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.No Then
                                     Exit Sub
                                 End If
                             End If

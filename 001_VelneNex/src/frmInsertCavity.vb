@@ -338,6 +338,9 @@ Public Class frmInsertCavity
                 oCavityStruct = New VESTCavityStructure980.CCavityStructure
                 CopyDataFromWELRITOCavity(oCavityArray(i), oCavityStruct)
                 oCavityStruct.LibraryName = LibName
+                ' Each sub-cavity is tied to its footprint, as the schematic, copy and convert
+                ' paths tie theirs.
+                oCavityStruct.FootPrintID = cavityStruct.CavityID
                 cavityStructures.Add(oCavityStruct)
                 oCavityStruct = Nothing
             Next i

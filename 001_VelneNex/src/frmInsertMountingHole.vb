@@ -320,6 +320,7 @@ Public Class frmInsertMountingHole
             ' The active library name is stored before face selection starts.
             Me.layoutVariable.SetActiveLibraryName(Trim(Me.lstLibraryName.Text), Me.swApp, Nothing)
         End If
+        frmSelectFace.SetResourceManager(resManager)
         fSelectFace = New frmSelectFace(swApp, partDoc, Me)
         fSelectFace.ShowForm()
         fSelectFace.SelectFace("Insert Mounting Hole")

@@ -83,6 +83,9 @@ Friend Class frmSelectFace
         SetFaceSelectionFilters(swApp, False)
         'Active selection of face
         swApp.ActiveDoc.SetPickMode()
+        ' The shared cancel flag is left True by the last dialog that closed; as those dialogs do
+        ' when they start, it is cleared so that the face pick is taken.
+        isCancel = False
     End Sub
 
     Public Sub ShowForm()

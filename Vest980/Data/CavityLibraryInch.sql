@@ -15,4 +15,4 @@ INSERT INTO CavityPorts VALUES (2, 1, '0.3125', '0.79', NULL, 0, 'Pressure', NUL
 
 INSERT INTO Cavities (CavityIndex, LibraryCode, CavityName, CavityType, PortApplicationName, NumberOfSteps, ThreadCircle1, ThreadSize1, FacePreference)
 VALUES (3, 4, '5/16-18', 'BH', 'BH', 1, '1', '5/16-18 UNC', 0);
-INSERT INTO CavitySteps VALUES (3, 1, '0.257', '0', '0'), (3, 12, '0.257', '1', '118');
+INSERT INTO CavitySteps VALUES (3, 1, '0.3125', '0', '0'), (3, 12, '0.257', '1', '118');

@@ -29,27 +29,27 @@ INSERT INTO CavitySteps VALUES (3, 0, '9', '0.5', '0'), (3, 1, '6', '0', '0'), (
 INSERT INTO CavityPorts VALUES (3, 1, '4', '10', NULL, 0, 'Pressure', NULL);
 INSERT INTO CavityMachining VALUES (3, 1, 'Drill', 'Drill 4', '4', '10');
 
--- A cross-drill (construction port) plug.
-INSERT INTO Cavities (CavityIndex, LibraryCode, CavityName, CavityType, PortApplicationName, NumberOfSteps, ThreadCircle1, ThreadSize1, IsConstructionPort, MaxPressure, FacePreference)
-VALUES (4, 2, 'PLUG-M10x1', 'PORT', 'PORT', 2, '1', 'M10x1', 1, '420', 0);
+-- A cross-drill (construction port) plug: its plug closes drills up to 8.5 (MaxCircle12Dia).
+INSERT INTO Cavities (CavityIndex, LibraryCode, CavityName, CavityType, PortApplicationName, NumberOfSteps, ThreadCircle1, ThreadSize1, IsConstructionPort, MaxPressure, MaxCircle12Dia, FacePreference)
+VALUES (4, 2, 'PLUG-M10x1', 'PORT', 'PORT', 2, '1', 'M10x1', 1, '420', '8.5', 0);
 INSERT INTO CavitySteps VALUES (4, 0, '16', '0.5', '0'), (4, 1, '10', '0', '0'), (4, 12, '8.5', '14', '118');
 INSERT INTO CavityPorts VALUES (4, 1, '8.5', '14', NULL, 0, 'Pressure', NULL);
 
 -- A size 6 (D03) valve footprint: four drill holes and four bolt holes.
 INSERT INTO Cavities (CavityIndex, LibraryCode, CavityName, CavityType, PortApplicationName, IsFootPrint, FootPrintOEMName, NumberOfSteps, EnvelopDimensions, FacePreference, Comments)
 VALUES (5, 3, 'D03', 'CV', 'FP', 1, 'ISO 4401-03', 0, '46;46;60', 0, 'Size 6 valve interface');
-INSERT INTO Cavities (CavityIndex, LibraryCode, ParentCavityIndex, CavityName, CavityType, PortApplicationName, CavityXDim, CavityYDim, NumberOfSteps) VALUES
-  (6, 3, 5, 'DH 7.5', 'DH', 'P', '21.5', '25.9', 1),
-  (7, 3, 5, 'DH 7.5', 'DH', 'T', '12.7', '15.5', 1),
-  (8, 3, 5, 'DH 7.5', 'DH', 'A', '21.5', '5.1', 1),
-  (9, 3, 5, 'DH 7.5', 'DH', 'B', '30.2', '15.5', 1),
-  (10, 3, 5, 'BH M5', 'BH', 'BH1', '0', '0', 1),
-  (11, 3, 5, 'BH M5', 'BH', 'BH2', '40.5', '-0.75', 1),
-  (12, 3, 5, 'BH M5', 'BH', 'BH3', '40.5', '31.75', 1),
-  (13, 3, 5, 'BH M5', 'BH', 'BH4', '0', '31', 1);
+INSERT INTO Cavities (CavityIndex, LibraryCode, ParentCavityIndex, CavityName, CavityType, PortApplicationName, IsFootPrint, CavityXDim, CavityYDim, NumberOfSteps) VALUES
+  (6, 3, 5, 'DH 7.5', 'DH', 'P', 1, '21.5', '25.9', 1),
+  (7, 3, 5, 'DH 7.5', 'DH', 'T', 1, '12.7', '15.5', 1),
+  (8, 3, 5, 'DH 7.5', 'DH', 'A', 1, '21.5', '5.1', 1),
+  (9, 3, 5, 'DH 7.5', 'DH', 'B', 1, '30.2', '15.5', 1),
+  (10, 3, 5, 'BH M5', 'BH', 'BH1', 1, '0', '0', 1),
+  (11, 3, 5, 'BH M5', 'BH', 'BH2', 1, '40.5', '-0.75', 1),
+  (12, 3, 5, 'BH M5', 'BH', 'BH3', 1, '40.5', '31.75', 1),
+  (13, 3, 5, 'BH M5', 'BH', 'BH4', 1, '0', '31', 1);
 INSERT INTO CavitySteps VALUES (6, 12, '7.5', '20', '118'), (7, 12, '7.5', '20', '118'), (8, 12, '7.5', '20', '118'), (9, 12, '7.5', '20', '118'),
-  (10, 1, '4.2', '0', '0'), (10, 12, '4.2', '15', '118'), (11, 1, '4.2', '0', '0'), (11, 12, '4.2', '15', '118'),
-  (12, 1, '4.2', '0', '0'), (12, 12, '4.2', '15', '118'), (13, 1, '4.2', '0', '0'), (13, 12, '4.2', '15', '118');
+  (10, 1, '5', '0', '0'), (10, 12, '4.2', '15', '118'), (11, 1, '5', '0', '0'), (11, 12, '4.2', '15', '118'),
+  (12, 1, '5', '0', '0'), (12, 12, '4.2', '15', '118'), (13, 1, '5', '0', '0'), (13, 12, '4.2', '15', '118');
 INSERT INTO CavityPorts VALUES (6, 1, '7.5', '20', 'P', 0, 'Pressure', NULL), (7, 1, '7.5', '20', 'T', 0, 'Tank', NULL),
   (8, 1, '7.5', '20', 'A', 0, 'Pressure', NULL), (9, 1, '7.5', '20', 'B', 0, 'Pressure', NULL);
 
@@ -57,6 +57,6 @@ INSERT INTO CavityPorts VALUES (6, 1, '7.5', '20', 'P', 0, 'Pressure', NULL), (7
 INSERT INTO Cavities (CavityIndex, LibraryCode, CavityName, CavityType, PortApplicationName, NumberOfSteps, ThreadCircle1, ThreadSize1, FacePreference) VALUES
   (14, 4, 'M8x20', 'BH', 'BH', 1, '1', 'M8x1.25', 0),
   (15, 4, 'M10x25', 'BH', 'BH', 1, '1', 'M10x1.5', 0);
-INSERT INTO CavitySteps VALUES (14, 1, '6.8', '0', '0'), (14, 12, '6.8', '24', '118'), (15, 1, '8.5', '0', '0'), (15, 12, '8.5', '30', '118');
+INSERT INTO CavitySteps VALUES (14, 1, '8', '0', '0'), (14, 12, '6.8', '24', '118'), (15, 1, '10', '0', '0'), (15, 12, '8.5', '30', '118');
 INSERT INTO CavityMachining VALUES (14, 1, 'Drill', 'Drill 6.8', '6.8', '24'), (14, 2, 'Tap', 'Tap M8', '8', '20'),
   (15, 1, 'Drill', 'Drill 8.5', '8.5', '30'), (15, 2, 'Tap', 'Tap M10', '10', '25');

@@ -19,11 +19,12 @@ Namespace VESTCavityStructure980
         End Enum
 
         ''' <summary>An operation added to one step of the cavity (a counterbore on step 0 ...).</summary>
-        Public Class AddedOperation
-            ''' <summary>The step the operation belongs to; -1 while none is set.</summary>
-            Public StepIndex As Integer = -1
-            Public OperationType As OpType = OpType.Drill
-        End Class
+        Public Structure AddedOperation
+            ''' <summary>The step the operation belongs to; -1 for an empty slot (GetAddedOperation). A
+            ''' value type: the callers declare one and set its fields without New.</summary>
+            Public StepIndex As Integer
+            Public OperationType As OpType
+        End Structure
 
         Protected ReadOnly Values As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Private ReadOnly AddedOperations As New Dictionary(Of Integer, AddedOperation)
@@ -1785,9 +1786,10 @@ Namespace VESTCavityStructure980
             If i < 0 Then Return ""
             Return CStr(GetCircleDia(i))
         End Function
+        ''' <summary>The drill step's depth; "0" for a structure with no step (a footprint's parent): the callers read it with CDbl.</summary>
         Public Function GetDrillDepth() As String
             Dim i As Short = GetDrillIndex()
-            If i < 0 Then Return ""
+            If i < 0 Then Return "0"
             Return CStr(GetCircleDepth(i))
         End Function
         Public Sub SetDrillDia(ByVal Value As Object)
@@ -1819,7 +1821,7 @@ Namespace VESTCavityStructure980
         Public Function GetAddedOperation(ByVal Index As Integer) As AddedOperation
             Dim op As AddedOperation = Nothing
             If AddedOperations.TryGetValue(Index, op) Then Return op
-            Return New AddedOperation
+            Return New AddedOperation With {.StepIndex = -1}
         End Function
         Public Sub SetAddedOperation(ByVal Index As Integer, ByVal Operation As AddedOperation)
             AddedOperations(Index) = Operation

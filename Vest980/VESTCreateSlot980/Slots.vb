@@ -1,27 +1,52 @@
-' Stand-in, written for this project from its callers in VelneNex (the maker's library is missing).
-' Slots: cuts a slot or an undercut into a cavity of the part. The maker's feature-building code is
-' not here: no feature is cut, and the feature handed back is Nothing (the callers then write no
-' data for it). SlotData and UnderCutdata read and write a slot's or undercut's data through
-' VESTReadCavityData980's CavityData, as the other cavity features are read.
+' Written for this project from its callers in VelneNex (the maker's library is missing).
+' Slots: cuts an undercut (a groove in the cavity wall) or a slot into a cavity of the part and hands
+' the feature back. Each carries the cavity attribute (MDToolsS/WCCavityAttributes3_1) that
+' VESTReadCavityData980's CavityData reads: CavityType UNDERCUT or SLOT, Free1 the parent's CavityID,
+' Free2 whether it is built in, circle 0 its diameter, depth and height (undercut) or width (slot).
+' Its sketch on the block face (Cavity-ID-...) holds its centre, as a cavity's does.
+' SlotData and UnderCutdata read and write a slot's or undercut's data through CavityData.
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
+Imports VESTReadCavityData980.Extensions.classes
 
 Namespace VESTCreateSlot980
     Public Class Slots
+        Private ReadOnly oCutter As FeatureCutter
+
         Public Sub New(ByVal oApp As SldWorks, ByVal oModel As ModelDoc2, ByVal sAccessCode As String)
+            oCutter = New FeatureCutter(oApp, oModel)
         End Sub
 
+        ''' <summary>
+        ''' Cuts an undercut into the parent cavity: a ring of radius dRadius and height dHeight whose
+        ''' middle lies dDepth below the face, its axis dCenterOffset off the cavity's, turned by
+        ''' oRotation degrees (lengths in metres). Hands back Nothing when it misses the part.
+        ''' </summary>
         Public Sub DrawUndercutFeature(ByVal oParentCavity As Object, ByVal sComponentID As String, ByVal dCenterOffset As Double, ByVal dHeight As Double,
                                        ByVal dDepth As Double, ByVal dRadius As Double, ByVal oRotation As Object, ByVal sNetName As String, ByVal sCavityID As String,
                                        ByVal sMachiningID As String, ByVal bOption As Boolean, ByRef oUnderCutFeature As Feature, ByVal bIsBuiltIn As Boolean,
                                        ByVal bMandatory As Boolean)
-            oUnderCutFeature = Nothing
+            Dim oParent As CavityData = oCutter.ParentOf(oParentCavity)
+            Dim dRotation As Double = oCutter.Number(oRotation)
+            oUnderCutFeature = oCutter.RevolveRing(oParent, sComponentID, sCavityID, dCenterOffset, dRotation, dDepth - dHeight / 2, dDepth + dHeight / 2, 0, dRadius)
+            If oUnderCutFeature Is Nothing Then Exit Sub
+            oCutter.AddCavityAttribute(oUnderCutFeature, "UNDERCUT", oParent, sCavityID, sMachiningID, sNetName, bIsBuiltIn, 2 * dRadius, dDepth, dHeight, dRotation,
+                                       New String() {"Centeroffset", oCutter.ToUnit(dCenterOffset), "Free5", oCutter.ToUnit(dCenterOffset)})
         End Sub
 
+        ''' <summary>
+        ''' Cuts a slot beside the parent cavity: a slot dWidth long (centre to centre) and
+        ''' dDiameter wide, turned by oRotation degrees, dDepth deep into the face, centred on
+        ''' oCenterPoint (model coordinates; the cavity's centre when Nothing).
+        ''' </summary>
         Public Sub DrawSlotFeature(ByVal oParentFeature As Feature, ByVal sComponentID As String, ByVal dWidth As Double, ByVal dDepth As Double,
                                    ByVal dDiameter As Double, ByVal oRotation As Object, ByVal sNetName As String, ByVal sCavityID As String,
                                    ByVal sMachiningID As String, ByRef oSlotFeature As Feature, ByVal oOption As Object, ByVal oCenterPoint As MathPoint)
-            oSlotFeature = Nothing
+            Dim oParent As CavityData = oCutter.ParentOf(oParentFeature)
+            Dim dRotation As Double = oCutter.Number(oRotation)
+            oSlotFeature = oCutter.CutSlot(oParent, sComponentID, sCavityID, oCenterPoint, dRotation, dWidth, dDiameter, dDepth)
+            If oSlotFeature Is Nothing Then Exit Sub
+            oCutter.AddCavityAttribute(oSlotFeature, "SLOT", oParent, sCavityID, sMachiningID, sNetName, False, dDiameter, dDepth, dWidth, dRotation, Nothing)
         End Sub
     End Class
 

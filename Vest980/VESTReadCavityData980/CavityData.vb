@@ -77,6 +77,7 @@ Namespace VESTReadCavityData980.Extensions.classes
         Public Function PrepareCavityForRead() As Boolean
             oAttribute = Nothing
             oStructureParameter = Nothing
+            Dim structureVersion As Parameter = Nothing
             If oFeature Is Nothing Then Return False
             Dim sub1 As Feature = oFeature.GetFirstSubFeature
             Do While sub1 IsNot Nothing
@@ -88,6 +89,7 @@ Namespace VESTReadCavityData980.Extensions.classes
                             Exit Do
                         ElseIf oStructureParameter Is Nothing AndAlso att.GetParameter("FeatureCavityStructure") IsNot Nothing Then
                             oStructureParameter = att.GetParameter("FeatureCavityStructure")
+                            structureVersion = att.GetParameter("CavityVersion")
                         End If
                     End If
                 End If
@@ -101,6 +103,8 @@ Namespace VESTReadCavityData980.Extensions.classes
                 IsVirtual = False
             ElseIf oStructureParameter IsNot Nothing Then
                 If Not LoadFromString(oStructureParameter.GetStringValue) Then Return False
+                ' The Hole Wizard attribute keeps the version beside the structure text.
+                If structureVersion IsNot Nothing AndAlso Clean(structureVersion.GetStringValue) <> "" Then CavityVersion = Clean(structureVersion.GetStringValue)
                 IsAdvanceHoleCavity = (typeName = "ADVHOLEWZD" OrElse typeName = "HOLEWZD")
                 IsVirtual = Not IsAdvanceHoleCavity
             Else
@@ -187,6 +191,8 @@ Namespace VESTReadCavityData980.Extensions.classes
             ' Undercuts keep their centre offset as "dimensionName;value".
             SetValue("Centeroffset", ReadNamedValue("Centeroffset"))
             strAlphaParamName = ReadParam("AngleAlpha")
+            ' Undercuts and slots (VESTCreateSlot980) keep their rotation itself here, in degrees.
+            If IsNumeric(strAlphaParamName) Then MyBase.AngleAlpha = CDbl(strAlphaParamName)
             strBetaParamName = ReadParam("AngleBeta")
             NumberofPorts = CInt(Val(ReadParam("NumberofPorts")))
             IsSunCavity = ReadFlag("IsSunCavity")
@@ -550,6 +556,15 @@ Namespace VESTReadCavityData980.Extensions.classes
                 c.AngleAlpha = AngleAlpha : c.AngleBeta = AngleBeta
                 c.IsFootPrint = IsFootPrint : c.IsSunCavity = IsSunCavity : c.IsDimensionedFromThisCav = IsDimensionedFromThisCav
                 c.NumberOfPorts = NumberofPorts : c.NumberOfSteps = NumberOfSteps
+            ElseIf TypeOf Target Is VESTManifold980.CORing Then
+                ' An O-ring groove (VESTORingGroove980): circle 0 holds its outer diameter, depth and
+                ' width, Free3 its radius, Free6 its dash number, Free7 "1" for a counterbore.
+                Dim o As VESTManifold980.CORing = CType(Target, VESTManifold980.CORing)
+                o.ParentCavityID = Free1 : o.ComponentID = ComponentID : o.MachiningID = CavityIDMachining
+                o.Diameter = Circle0Dia : o.GrooveDepth = Circle0Depth : o.GrooveWidth = Circle0Angle : o.GrooveRadius = Free3
+                o.OringDashNumber = Free6 : o.IsCounterbore = Trim(Free7) = "1"
+                o.MachineOperation1 = GetMachineOperation(1) : o.MachineTool1 = GetMachineTool(1) : o.MachineDia1 = GetMachineDia(1) : o.MachineDepth1 = GetMachineDepth(1)
+                o.MachineOperation2 = GetMachineOperation(2) : o.MachineTool2 = GetMachineTool(2) : o.MachineDia2 = GetMachineDia(2) : o.MachineDepth2 = GetMachineDepth(2)
             ElseIf TypeOf Target Is VESTManifold980.CMachinedFeature Then
                 Dim m As VESTManifold980.CMachinedFeature = CType(Target, VESTManifold980.CMachinedFeature)
                 m.ParentCavityID = Free1
@@ -600,7 +615,6 @@ Namespace VESTReadCavityData980.Extensions.classes
 
         ''' <summary>Adds an operation (a counterbore ...) to the cavity, and writes it when asked.</summary>
         Public Sub AddOperation(ByVal Operation As AddedOperation, Optional ByVal WriteToPart As Boolean = False)
-            If Operation Is Nothing Then Exit Sub
             SetAddedOperation(NoOfAddedOperation, Operation)
             If WriteToPart Then Update(False)
         End Sub
@@ -695,6 +709,11 @@ Namespace VESTReadCavityData980.Extensions.classes
                     If sk IsNot Nothing Then oCavityFace = TryCast(sk.GetReferenceEntity(refType), Face2)
                 End If
             End If
+            ' A footprint member without a selection sketch of its own sits on its footprint's face.
+            Dim parent As Feature = Nothing
+            If oCavityFace Is Nothing AndAlso IsFootPrint AndAlso FootPrintID <> CavityID AndAlso GetFootPrintParentCavity(parent) Then
+                Call New CavityData(swApp, parent, oModel, oLengthUnit).GetCavityFace(oCavityFace)
+            End If
             oFace = oCavityFace
             Return oFace IsNot Nothing
         End Function
@@ -736,14 +755,14 @@ Namespace VESTReadCavityData980.Extensions.classes
 
         ''' <summary>
         ''' The block face ("A" to "F") the cavity is on, from the face's outward normal:
-        ''' +Y A, +Z B, +X E, -X D, -Z F, -Y C (the same test as DecideFaceSide).
+        ''' +Y A, +Z B, +X E, -X D, -Z F, -Y C (the same test as DecideFaceSide). A copied or
+        ''' moved cavity keeps its old face in its structure text, so the stored value serves only
+        ''' where the feature gives no face.
         ''' </summary>
         Public Overrides Property FaceLocation As String
             Get
-                Dim v As String = GetValue("FaceLocation")
-                If v <> "" Then Return v
                 Dim n() As Double = FaceNormal()
-                If n Is Nothing Then Return ""
+                If n Is Nothing Then Return GetValue("FaceLocation")
                 If n(1) > 0.707 Then Return "A"
                 If n(2) > 0.707 Then Return "B"
                 If n(0) > 0.707 Then Return "E"

@@ -166,18 +166,25 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return t = "UNDERCUT" OrElse t = "SLOT" OrElse t = "ORING"
         End Function
 
-        ''' <summary>The cavities alone: no undercuts, slots or O-ring grooves.</summary>
-        Public Function GetCavitiesOnlyCollection(ByVal swApp As SldWorks, ByVal Model As Object, Optional ByVal LengthUnit As swLengthUnit_e = swLengthUnit_e.swMM, Optional ByVal ActiveOnly As Boolean = False) As Collection
+        ''' <summary>
+        ''' The cavities alone: no undercuts, slots or O-ring grooves; as cavity data, or with AsFeatures
+        ''' their features (frmDisplayFPEnvelope reads the items as Feature when it passes True).
+        ''' </summary>
+        Public Function GetCavitiesOnlyCollection(ByVal swApp As SldWorks, ByVal Model As Object, Optional ByVal LengthUnit As swLengthUnit_e = swLengthUnit_e.swMM, Optional ByVal AsFeatures As Boolean = False) As Collection
             Dim c As New Collection
             For Each cd As CavityData In GetAllCavityDataCollection(swApp, Model, LengthUnit)
-                If Not IsAddOn(cd) AndAlso (Not ActiveOnly OrElse cd.IsActiveCavity) Then c.Add(cd)
+                If Not IsAddOn(cd) Then c.Add(If(AsFeatures, CObj(cd.swFeature), cd))
             Next
             Return c
         End Function
 
-        ''' <summary>The cavities alone (as GetCavitiesOnlyCollection), for listing them by face.</summary>
+        ''' <summary>The features of the cavities alone (as GetCavitiesOnlyCollection), for listing them by face.</summary>
         Public Function GetAllCavityCollection(ByVal swApp As SldWorks, ByVal Model As Object, Optional ByVal ActiveOnly As Boolean = False, Optional ByVal LengthUnit As swLengthUnit_e = swLengthUnit_e.swMM) As Collection
-            Return GetCavitiesOnlyCollection(swApp, Model, LengthUnit, ActiveOnly)
+            Dim c As New Collection
+            For Each cd As CavityData In GetCavitiesOnlyCollection(swApp, Model, LengthUnit)
+                If Not ActiveOnly OrElse cd.IsActiveCavity Then c.Add(cd.swFeature)
+            Next
+            Return c
         End Function
 
         ''' <summary>The orifice plugs of the part (cavities whose type is OP or ORIFICE).</summary>

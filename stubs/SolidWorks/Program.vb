@@ -30,6 +30,11 @@ Namespace SolidWorks.Host
                 End Select
                 i += 1
             End While
+            ' The main window (its handle is the frame's, which the add-in's dialogs take as owner) is there before any command runs.
+            Application.EnableVisualStyles()
+            Dim mainWindow As New MainForm(swApp, part)
+            mainWindow.CreateControl()
+            Dim frameHandle As IntPtr = mainWindow.Handle
             For Each s As KeyValuePair(Of String, String) In steps
                 If s.Key = "--select" Then
                     If Not part.Pick(s.Value) Then Console.WriteLine("not selected: " & s.Value)
@@ -38,8 +43,7 @@ Namespace SolidWorks.Host
                 End If
             Next
             If Not quit Then
-                Application.EnableVisualStyles()
-                Application.Run(New MainForm(swApp, part))
+                Application.Run(mainWindow)
             End If
             Console.Write(TreePrinter.Print(part))
             If addIn IsNot Nothing Then addIn.DisconnectFromSW()

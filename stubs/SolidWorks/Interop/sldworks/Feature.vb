@@ -111,6 +111,10 @@ Namespace SolidWorks.Interop.sldworks
                 Return featName
             End Get
             Set(ByVal value As String)
+                ' The faces a cut made are named after it, and keep following its name.
+                For Each fc As Face2 In Faces
+                    If fc.Name = featName & " face" Then fc.Name = value & " face"
+                Next
                 featName = value
             End Set
         End Property
@@ -580,6 +584,11 @@ Namespace SolidWorks.Interop.sldworks
     End Class
 
     ''' <summary>The definition of a reference plane feature (its references and offset).</summary>
+    ''' <summary>The definition of an extruded cut: its depth.</summary>
+    Public Class ExtrudeFeatureData2
+        Public Property Thickness As Double
+    End Class
+
     Public Class RefPlaneFeatureData
         Friend Selections As Object
         Public Property Thickness As Double

@@ -206,6 +206,45 @@ Namespace SolidWorks.Interop.sldworks
             Return MakeCut(sk, "Cut-Revolve", "RevCut", mn, mx, dir, a0)
         End Function
 
+        ''' <summary>An extruded cut from the selected (or open) sketch, D1 deep against the sketch's normal (Flip turns it); Nothing when it misses the block.</summary>
+        Public Function FeatureCut4(ByVal Sd As Boolean, ByVal Flip As Boolean, ByVal Dir As Boolean, ByVal T1 As Integer, ByVal T2 As Integer, ByVal D1 As Double, ByVal D2 As Double,
+                                    ByVal Dchk1 As Boolean, ByVal Dchk2 As Boolean, ByVal Ddir1 As Boolean, ByVal Ddir2 As Boolean, ByVal Dang1 As Double, ByVal Dang2 As Double,
+                                    ByVal OffsetReverse1 As Boolean, ByVal OffsetReverse2 As Boolean, ByVal TranslateSurface1 As Boolean, ByVal TranslateSurface2 As Boolean,
+                                    ByVal NormalCut As Boolean, ByVal UseFeatScope As Boolean, ByVal UseAutoSelect As Boolean, ByVal AssemblyFeatureScope As Boolean,
+                                    ByVal AutoSelectComponents As Boolean, ByVal PropagateFeatureToParts As Boolean, ByVal T0 As Integer, ByVal StartOffset As Double,
+                                    ByVal FlipStartOffset As Boolean, ByVal OptimizeGeometry As Boolean) As Object
+            Dim sk As Sketch = Nothing
+            For Each s As SelectedItem In doc.Selection
+                If sk Is Nothing AndAlso TypeOf s.Obj Is Feature AndAlso TypeOf CType(s.Obj, Feature).Specific Is Sketch Then sk = CType(CType(s.Obj, Feature).Specific, Sketch)
+            Next
+            If sk Is Nothing Then sk = doc.ActiveSketch
+            If sk Is Nothing OrElse sk.Segments.Count = 0 Then Return Nothing
+            If doc.ActiveSketch Is sk Then doc.ActiveSketch = Nothing
+            Dim toModel As MathTransform = CType(sk.ModelToSketch.Inverse(), MathTransform)
+            Dim n() As Double = MathVector.Norm(toModel.ApplyVector(New Double() {0, 0, If(Flip, 1, -1)}))
+            ' the swept points: every sketch point (an arc's reach its radius) and its copy D1 along n
+            Dim pts As New List(Of Double())
+            For Each p As SketchPoint In sk.Points
+                pts.Add(New Double() {p.X, p.Y, p.Z})
+            Next
+            For Each a As SketchArc In sk.Segments.OfType(Of SketchArc)()
+                Dim r As Double = a.GetRadius()
+                pts.AddRange({New Double() {a.CenterPoint.X - r, a.CenterPoint.Y - r, 0}, New Double() {a.CenterPoint.X + r, a.CenterPoint.Y + r, 0}})
+            Next
+            Dim mn() As Double = {Double.MaxValue, Double.MaxValue, Double.MaxValue}
+            Dim mx() As Double = {Double.MinValue, Double.MinValue, Double.MinValue}
+            For Each p() As Double In pts
+                Dim m() As Double = toModel.ApplyPoint(p)
+                For k As Integer = 0 To 2
+                    mn(k) = Math.Min(mn(k), Math.Min(m(k), m(k) + n(k) * D1))
+                    mx(k) = Math.Max(mx(k), Math.Max(m(k), m(k) + n(k) * D1))
+                Next
+            Next
+            Dim f As Feature = MakeCut(sk, "Cut-Extrude", "Cut", mn, mx, n, toModel.ApplyPoint(pts(0)))
+            If f IsNot Nothing Then f.Definition = New ExtrudeFeatureData2 With {.Thickness = D1}
+            Return f
+        End Function
+
         ''' <summary>A cut feature made from a sketch: the sketch goes under it, and it gets one (curved) face over the box it removes.</summary>
         Friend Function MakeCut(ByVal sk As Sketch, ByVal prefix As String, ByVal typeName As String, ByVal mn() As Double, ByVal mx() As Double, ByVal dir() As Double, ByVal pointOn() As Double) As Feature
             If Not Touches(mn, mx) Then Return Nothing
@@ -502,12 +541,15 @@ Namespace SolidWorks.Interop.sldworks
         End Function
     End Class
 
-    ''' <summary>A manipulator: shown or not, with its specific triad; a drag calls the handler back.</summary>
+    ''' <summary>
+    ''' A manipulator: shown or not; a drag calls the handler back. It is its own specific triad
+    ''' (the handler is handed the manipulator and takes it as its triad).
+    ''' </summary>
     Public Class Manipulator
+        Inherits TriadManipulator
         Private ReadOnly manager As ModelViewManager
         Friend ReadOnly ManipulatorType As Integer
         Friend ReadOnly Handler As Object
-        Private ReadOnly triad As New TriadManipulator
         Friend Shown As Boolean
         Public Property Visible As Boolean = True
 
@@ -518,7 +560,7 @@ Namespace SolidWorks.Interop.sldworks
         End Sub
 
         Public Function GetSpecificManipulator() As Object
-            Return triad
+            Return Me
         End Function
 
         Public Function Show(ByVal ModelDoc As Object) As Boolean
@@ -526,7 +568,7 @@ Namespace SolidWorks.Interop.sldworks
             Return True
         End Function
 
-        Public Sub DoNotShow(ByVal Value As Boolean)
+        Public Shadows Sub DoNotShow(ByVal Value As Boolean)
             Shown = Not Value
         End Sub
 
@@ -538,15 +580,6 @@ Namespace SolidWorks.Interop.sldworks
         Public Function UpdatePosition() As Boolean
             Return True
         End Function
-
-        Public Property Origin As Object
-            Get
-                Return triad.Origin
-            End Get
-            Set(ByVal value As Object)
-                triad.Origin = value
-            End Set
-        End Property
 
         ''' <summary>What the host does when the user drags a handle to NewPosition and lets go: OnUpdateDrag, then OnEndDrag.</summary>
         Public Sub Drag(ByVal HandleIndex As Integer, ByVal NewPosition As MathPoint)

@@ -450,6 +450,7 @@ Namespace SolidWorks.Interop.sldworks
             End If
             Dim sk As New Sketch(Me, NextName("Sketch"), SketchTransformOn(reference), reference)
             If TypeOf reference Is RefPlane Then sk.Parents.Add(CType(reference, RefPlane))
+            If TypeOf reference Is Face2 AndAlso CType(reference, Face2).Owner IsNot Nothing Then sk.Parents.Add(CType(reference, Face2).Owner)
             AddFeature(sk)
             ActiveSketch = sk
             Selection.Clear()
@@ -522,6 +523,17 @@ Namespace SolidWorks.Interop.sldworks
             Return ActiveSketch.AddSegment(a)
         End Function
 
+        ''' <summary>A text in the open sketch at (Ptx, Pty) in sketch coordinates.</summary>
+        Public Function InsertSketchText(ByVal Ptx As Double, ByVal Pty As Double, ByVal Ptz As Double, ByVal Text As String, ByVal Alignment As Integer, ByVal FlipDirection As Integer,
+                                         ByVal HorizontalMirror As Integer, ByVal WidthFactor As Integer, ByVal SpaceBetweenChars As Integer) As Object
+            If ActiveSketch Is Nothing Then Return Nothing
+            Dim t As New SketchText(ActiveSketch)
+            t.StartPoint = ActiveSketch.NewPoint(Ptx, Pty, Ptz, False)
+            t.EndPoint = t.StartPoint
+            t.Text = Text
+            Return ActiveSketch.AddSegment(t)
+        End Function
+
         ''' <summary>The sketch the selection or the open sketch belongs to.</summary>
         Private Function SketchInWork() As Sketch
             If ActiveSketch IsNot Nothing Then Return ActiveSketch
@@ -542,6 +554,12 @@ Namespace SolidWorks.Interop.sldworks
             Next
             If ents.Count = 0 Then Return
             sk.Relations.Add(New SketchRelation(RelationTypeOf(IdStr), ents))
+            ' a point tied to the point of another sketch that stands alone in the tree makes that sketch a parent of this one
+            If ents.Count = 2 AndAlso ents.All(Function(e) TypeOf e Is SketchPoint AndAlso CType(e, SketchPoint).Standalone) Then
+                For Each e As SketchPoint In ents
+                    If e.Sketch IsNot sk AndAlso e.Sketch.ParentFeature Is Nothing AndAlso Not sk.Parents.Contains(e.Sketch) Then sk.Parents.Add(e.Sketch)
+                Next
+            End If
         End Sub
 
         Friend Shared Function RelationTypeOf(ByVal idStr As String) As Integer
@@ -775,7 +793,11 @@ Namespace SolidWorks.Interop.sldworks
         End Function
     End Class
 
-    ''' <summary>A part: a rectangular block 0.2 x 0.15 x 0.1 m from the origin, made by "Boss-Extrude1".</summary>
+    ''' <summary>
+    ''' A part: a rectangular block 0.2 x 0.15 x 0.1 m made by "Boss-Extrude1", laid as the code
+    ''' takes a manifold block to lie: X 0 to length, Y 0 to -height, Z 0 to -width (face A, the
+    ''' top, at Y 0; face B, the front, at Z 0; see frmInsetMHnew.CalculateHolePositions).
+    ''' </summary>
     Public Class PartDoc
         Inherits ModelDoc2
 
@@ -809,7 +831,7 @@ Namespace SolidWorks.Interop.sldworks
             Dim front As Feature = FindFeature("Front Plane")
             Dim sk As New Sketch(Me, NextName("Sketch"), SketchTransformOn(front), front)
             Dim skf As Feature = sk
-            Dim corners(,) As Double = {{0, 0}, {BlockX, 0}, {BlockX, BlockY}, {0, BlockY}}
+            Dim corners(,) As Double = {{0, 0}, {BlockX, 0}, {BlockX, -BlockY}, {0, -BlockY}}
             For i As Integer = 0 To 3
                 Dim l As New SketchLine(sk)
                 l.StartPoint = sk.NewPoint(corners(i, 0), corners(i, 1), 0, False)
@@ -827,7 +849,8 @@ Namespace SolidWorks.Interop.sldworks
             Dim body As New Body2(Me, False)
             body.Name = "Boss-Extrude1"
             Bodies.Add(body)
-            Dim mx() As Double = {BlockX, BlockY, BlockZ}
+            Dim mn() As Double = {0, -BlockY, -BlockZ}
+            Dim mx() As Double = {BlockX, 0, 0}
             Dim spec(,) As Object = {{"A", 1, 1}, {"B", 2, 1}, {"C", 1, -1}, {"D", 0, -1}, {"E", 0, 1}, {"F", 2, -1}}
             For i As Integer = 0 To 5
                 Dim axis As Integer = CInt(spec(i, 1)), sign As Integer = CInt(spec(i, 2))
@@ -838,10 +861,10 @@ Namespace SolidWorks.Interop.sldworks
                 f.OwnerBody = body
                 f.NormalVec(axis) = sign
                 For k As Integer = 0 To 2
-                    f.BoxMin(k) = 0
+                    f.BoxMin(k) = mn(k)
                     f.BoxMax(k) = mx(k)
                 Next
-                Dim at As Double = If(sign > 0, mx(axis), 0)
+                Dim at As Double = If(sign > 0, mx(axis), mn(axis))
                 f.BoxMin(axis) = at
                 f.BoxMax(axis) = at
                 f.PointOn(axis) = at
@@ -861,7 +884,7 @@ Namespace SolidWorks.Interop.sldworks
                         e.StartPt(k) = a.BoxMin(k) : e.EndPt(k) = a.BoxMax(k)
                     Next
                     e.StartPt(bi) = b.PointOn(bi) : e.EndPt(bi) = b.PointOn(bi)
-                    e.StartPt(free) = 0 : e.EndPt(free) = mx(free)
+                    e.StartPt(free) = mn(free) : e.EndPt(free) = mx(free)
                     e.AdjacentFaces.Add(a)
                     e.AdjacentFaces.Add(b)
                     a.Edges.Add(e)

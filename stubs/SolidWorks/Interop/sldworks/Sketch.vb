@@ -193,7 +193,7 @@ Namespace SolidWorks.Interop.sldworks
         Public Property ConstructionGeometry As Boolean
         Public Property Color As Integer
         Public Property Text As String = ""
-        Private ReadOnly textFormat As New TextFormat
+        Friend textFormat As New TextFormat
 
         Friend Sub New(ByVal sketch As Sketch, ByVal segType As Integer)
             Me.Sketch = sketch
@@ -283,6 +283,12 @@ Namespace SolidWorks.Interop.sldworks
         Friend Sub New(ByVal sketch As Sketch)
             MyBase.New(sketch, swSketchSegments_e.swSketchTEXT)
         End Sub
+
+        Public Function SetTextFormat(ByVal UseDoc As Boolean, ByVal TextFormat As Object) As Boolean
+            If TextFormat Is Nothing Then Return False
+            textFormat = CType(TextFormat, TextFormat)
+            Return True
+        End Function
 
         ''' <summary>Where the text sits, in sketch coordinates.</summary>
         Public Function GetCoordinates() As Object

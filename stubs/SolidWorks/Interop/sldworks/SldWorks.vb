@@ -197,7 +197,12 @@ Namespace SolidWorks.Interop.sldworks
         Public Function RunAddInCommand(ByVal name As String) As Boolean
             For Each c As CommandItem In GetCommands()
                 If String.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase) Then
-                    CallByName(CallbackObject, c.CallbackFunction, CallType.Method)
+                    ' An error in the add-in's command does not end the host: it is reported.
+                    Try
+                        CallByName(CallbackObject, c.CallbackFunction, CallType.Method)
+                    Catch ex As Exception
+                        Console.Error.WriteLine(name & ": " & ex.GetBaseException().Message)
+                    End Try
                     Return True
                 End If
             Next

@@ -1,0 +1,393 @@
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+Imports VESTCavityStructure980
+Imports VESTReadCavityData980.Extensions.classes
+
+''' <summary>
+''' The jobs that place a cavity again: copy (2), cut and paste (5), swap (6), align (9) and move
+''' (17), started through EditCavity behind the licence check as the add-in joins them.
+''' </summary>
+Public Class PlacementJobsTests
+
+    ''' <summary>Puts a 10 x 30 drill with the given ID on a face, at the face's pick point (or the given point).</summary>
+    Private Shared Function InsertDrill(ByVal app As SldWorks, ByVal part As PartDoc, ByVal id As String, ByVal faceName As String, Optional ByVal at() As Double = Nothing) As Feature
+        part.Pick(faceName, False)
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
+        Dim pick() As Double = If(at, CType(sm.GetSelectionPoint2(1, -1), Double()))
+        Dim s As New CCavityStructure
+        s.CavityID = "GUID-" & id : s.CavityType = "DH" : s.PortApplicationName = "DH" : s.CavityName = "Drill10"
+        s.SetCircleDia(0, "10") : s.SetCircleDepth(0, "30") : s.SetCircleAngle(0, "118")
+        s.NumberofPorts = 1 : s.SetPortNetName(1, "P")
+        s.SetMachineOperation(1, "DRILL")
+        Dim cbr As New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM)
+        Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(pick), MathPoint)
+        Assert.True(cbr.ReCreateCavity(face, point, s, id, New CCavityStructs))
+        part.ClearSelection2(True)
+        Return CType(part.FeatureByName(id & "-DH"), Feature)
+    End Function
+
+    Private Shared Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As String) As CavityData
+        Dim cd As New CavityData(app, part.FeatureByName(feature), part, swLengthUnit_e.swMM)
+        Assert.True(cd.PrepareCavityForRead)
+        Return cd
+    End Function
+
+    ''' <summary>Where the last pick in the host was made.</summary>
+    Private Shared Function PickPoint(ByVal part As PartDoc) As Double()
+        Dim sm As SelectionMgr = part.SelectionManager
+        Return CType(sm.GetSelectionPoint2(sm.GetSelectedObjectCount2(-1), -1), Double())
+    End Function
+
+    ''' <summary>Answers the open message box and returns its message (Mono draws it; the box keeps it in msgbox_text).</summary>
+    Private Shared Function BoxText() As String
+        Dim box As Form = OpenMessageBox()
+        If box Is Nothing Then Return Nothing
+        Dim text As Object = box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
+        AnswerMessageBox()
+        Return CStr(text)
+    End Function
+
+    Private Shared Function Centre(ByVal cd As CavityData) As Double()
+        Dim c As MathPoint = Nothing
+        Assert.True(cd.CavityCenterModelCord(c))
+        Return CType(c.ArrayData, Double())
+    End Function
+
+    ' ---- job 2: copy a cavity ----
+
+    <Fact>
+    Public Sub CopyPutsANewCavityWithTheNewIDOnThePickedFace()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A")
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        ' Where a click on face B lands (the stand-in picks a face at its centre).
+        part.Pick("Face B", False)
+        Dim at() As Double = PickPoint(part)
+        part.ClearSelection2(True)
+
+        ' The cavity is picked (a face of it) in the host while the dialog waits for it.
+        WhileOpen(Sub() ec.Copy(),
+                  Sub() part.Pick(cavity.Name & " face", False),
+                  Sub() Find(Of TextBox)("frmCopyCavity", "txtComponentID").Text = "C2",
+                  Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
+                  Sub() part.Pick("Face B", False),
+                  Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
+
+        Dim copy As CavityData = Read(swApp, part, "C2-DH")
+        Assert.Equal("B", copy.FaceLocation)
+        Assert.Equal("10", copy.GetCircleDia(0))
+        ' Placed where face B was picked, the original left where it was.
+        Assert.Equal(at, Centre(copy))
+        Assert.Equal("A", Read(swApp, part, "C1-DH").FaceLocation)
+    End Sub
+
+    ''' <summary>Copying a member of a footprint copies the whole footprint, its members keeping their offsets.</summary>
+    <Fact>
+    Public Sub CopyOfAFootprintMemberCopiesTheFootprint()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        part.Pick("Face A", False)
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
+        Dim point As MathPoint = CType(CType(swApp.GetMathUtility, MathUtility).CreatePoint(sm.GetSelectionPoint2(1, -1)), MathPoint)
+        Dim coll As New CCavityStructs
+        For Each m As String() In {New String() {"FP-1", "P1", "0"}, New String() {"FP-2", "P2", "20"}}
+            Dim s As New CCavityStructure
+            s.CavityID = m(0) : s.PortApplicationName = m(1) : s.CavityXDim = m(2) : s.CavityYDim = "0"
+            s.CavityType = "DH" : s.IsFootPrint = True : s.FootPrintID = "FP-1"
+            s.SetCircleDia(0, "8") : s.SetCircleDepth(0, "20") : s.SetCircleAngle(0, "118")
+            coll.Add(s)
+        Next
+        Assert.True(New VelneNex.CavityByRevolution(swApp, part, swLengthUnit_e.swMM).ReCreateCavity(face, point, coll.Item(1), "F1", coll))
+        part.ClearSelection2(True)
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+
+        WhileOpen(Sub() ec.Copy(),
+                  Sub() part.Pick("F1-P2 face", False),
+                  Sub() Find(Of TextBox)("frmCopyCavity", "txtComponentID").Text = "F2",
+                  Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
+                  Sub() part.Pick("Face B", False),
+                  Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
+
+        Dim p1 As CavityData = Read(swApp, part, "F2-P1")
+        Dim p2 As CavityData = Read(swApp, part, "F2-P2")
+        Assert.Equal("B", p1.FaceLocation)
+        Assert.Equal("B", p2.FaceLocation)
+        Assert.NotEqual("FP-1", p1.FootPrintID)
+        Assert.Equal(p1.FootPrintID, p2.FootPrintID)
+        Assert.Equal(Centre(p1)(0) + 0.02, Centre(p2)(0), 9)
+        Assert.Equal("FP-1", Read(swApp, part, "F1-P1").FootPrintID)
+    End Sub
+
+    ' ---- job 5: cut and paste a cavity to another face ----
+
+    <Fact>
+    Public Sub CutAndPasteMovesTheCavityToThePickedFace()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A")
+        part.Pick("Face E", False)
+        Dim at() As Double = PickPoint(part)
+        part.ClearSelection2(True)
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+
+        WhileOpen(Sub() ec.CutAndPaste(cavity),
+                  Sub() part.Pick("Face E", False),
+                  Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
+
+        Dim moved As CavityData = Read(swApp, part, "C1-DH")
+        Assert.Equal("E", moved.FaceLocation)
+        Assert.Equal("GUID-C1", moved.CavityID)
+        Assert.Equal(at, Centre(moved))
+        Assert.Equal(1, New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part).Count)
+    End Sub
+
+    ' ---- job 6: swap two cavities ----
+
+    ''' <summary>
+    ''' Picked as the add-in's Swap command takes them: cavity 1, the face (and point) it goes to,
+    ''' cavity 2, the face it goes to. Each keeps its ID and comes back at the other's place.
+    ''' </summary>
+    <Fact>
+    Public Sub SwapPutsEachCavityAtTheOthersPlace()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertDrill(swApp, part, "C1", "Face A")
+        InsertDrill(swApp, part, "C2", "Face B")
+        For Each name As String In {"C1-DH", "Face B", "C2-DH", "Face A"}
+            part.Pick(name)
+        Next
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim mu As MathUtility = CType(swApp.GetMathUtility, MathUtility)
+        Dim pointB As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(2, -1)), MathPoint)
+        Dim pointA As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(4, -1)), MathPoint)
+
+        Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).CutAndPasteForSwapCavities(
+            CType(sm.GetSelectedObject6(1, -1), Feature), pointB, CType(sm.GetSelectedObject6(2, -1), Face2),
+            CType(sm.GetSelectedObject6(3, -1), Feature), pointA, CType(sm.GetSelectedObject6(4, -1), Face2))
+
+        Dim c1 As CavityData = Read(swApp, part, "C1-DH")
+        Dim c2 As CavityData = Read(swApp, part, "C2-DH")
+        Assert.Equal("GUID-C1", c1.CavityID)
+        Assert.Equal("B", c1.FaceLocation)
+        Assert.Equal(CType(pointB.ArrayData, Double()), Centre(c1))
+        Assert.Equal("GUID-C2", c2.CavityID)
+        Assert.Equal("A", c2.FaceLocation)
+        Assert.Equal(CType(pointA.ArrayData, Double()), Centre(c2))
+    End Sub
+
+    ' ---- job 9: align cavities ----
+
+    ''' <summary>
+    ''' C1 is nearly in line with C2 along X: aligning C1 with C2 takes the shorter shift, so C1
+    ''' keeps its X and takes C2's Z; C2 stays.
+    ''' </summary>
+    <Fact>
+    Public Sub AlignMovesTheCavityInLineWithTheOtherByTheShorterShift()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim c1 As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.05, 0, -0.045})
+        InsertDrill(swApp, part, "C2", "Face A", {0.15, 0, -0.05})
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+
+        WhileOpen(Sub() ec.AlignCavities(c1),
+                  Sub() part.Pick("C2-DH face", False),
+                  Sub() Find(Of Button)("frmAllignCavity", "cmdOK").PerformClick())
+
+        Dim moved() As Double = Centre(Read(swApp, part, "C1-DH"))
+        Assert.Equal(0.05, moved(0), 9)
+        Assert.Equal(0.0, moved(1), 9)
+        Assert.Equal(-0.05, moved(2), 9)
+        Assert.Equal(New Double() {0.15, 0, -0.05}, Centre(Read(swApp, part, "C2-DH")))
+    End Sub
+
+    ' ---- job 17: move a cavity ----
+
+    ''' <summary>On face A the move's X is the model's +X and its Y the model's -Z.</summary>
+    <Fact>
+    Public Sub MoveShiftsTheCavityByTheTypedIncrements()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        Dim picked As New Collection
+        picked.Add(cavity)
+
+        WhileOpen(Sub() ec.MoveCavity(picked),
+                  Sub()
+                      Find(Of TextBox)("frmMove", "txtIncDistX").Text = "10"
+                      Find(Of TextBox)("frmMove", "txtIncDistY").Text = "5"
+                  End Sub,
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+
+        Dim moved() As Double = Centre(Read(swApp, part, "C1-DH"))
+        Assert.Equal(0.11, moved(0), 9)
+        Assert.Equal(0.0, moved(1), 9)
+        Assert.Equal(-0.055, moved(2), 9)
+    End Sub
+
+    ''' <summary>Dragging the move's triad (its centre handle) over the face puts the cavity where it was let go.</summary>
+    <Fact>
+    Public Sub MoveByDraggingTheTriad()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        Dim picked As New Collection
+        picked.Add(cavity)
+        Dim target As MathPoint = CType(CType(swApp.GetMathUtility, MathUtility).CreatePoint(New Double() {0.08, 0, -0.03}), MathPoint)
+
+        WhileOpen(Sub() ec.MoveCavity(picked),
+                  Sub() part.ModelViewManager.Manipulators(0).Drag(0, target),
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+
+        Dim moved() As Double = Centre(Read(swApp, part, "C1-DH"))
+        Assert.Equal(0.08, moved(0), 9)
+        Assert.Equal(0.0, moved(1), 9)
+        Assert.Equal(-0.03, moved(2), 9)
+    End Sub
+
+    ''' <summary>
+    ''' Change Origin: with the origin taken at another cavity (C2), the move shows C1's place from
+    ''' C2, and the typed distance is measured from C2.
+    ''' </summary>
+    <Fact>
+    Public Sub MoveMeasuresFromTheOriginPickedInChangeOrigin()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        InsertDrill(swApp, part, "C2", "Face A", {0.05, 0, -0.03})
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        Dim picked As New Collection
+        picked.Add(cavity)
+        Dim shown As String = Nothing
+
+        WhileOpen(Sub() ec.MoveCavity(picked),
+                  Sub()
+                      ' (Mono is still showing the dialog)
+                  End Sub,
+                  Sub() Find(Of Button)("frmMove", "cmdChangeOrigin").PerformClick(),
+                  Sub() Find(Of RadioButton)("frmChangeOrigin", "OptOrigin").Checked = True,
+                  Sub() part.Pick("C2-DH face", False),
+                  Sub() Find(Of Button)("frmChangeOrigin", "cmdOK").PerformClick(),
+                  Sub()
+                      shown = Find(Of TextBox)("frmMove", "txtDistX").Text & ";" & Find(Of TextBox)("frmMove", "txtDistY").Text
+                      Find(Of TextBox)("frmMove", "txtDistX").Text = "30"
+                  End Sub,
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+
+        ' On face A the move's X is +X and its Y is -Z.
+        Assert.Equal("50;20", shown)
+        Dim moved() As Double = Centre(Read(swApp, part, "C1-DH"))
+        Assert.Equal(0.08, moved(0), 9)
+        Assert.Equal(-0.05, moved(2), 9)
+    End Sub
+
+    ' ---- the checks the jobs make ----
+
+    ''' <summary>Copy's OK wants a component ID, and one not used yet: each is refused with a message and nothing is copied.</summary>
+    <Fact>
+    Public Sub CopyRefusesAnEmptyOrUsedComponentID()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertDrill(swApp, part, "C1", "Face A")
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        Dim said As New List(Of String)
+
+        WhileOpen(Sub() ec.Copy(),
+                  Sub() part.Pick("C1-DH face", False),
+                  Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
+                  Sub() said.Add(BoxText()),
+                  Sub() Find(Of TextBox)("frmCopyCavity", "txtComponentID").Text = "C1",
+                  Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
+                  Sub() said.Add(BoxText()),
+                  Sub() said.Add(If(Application.OpenForms("frmSpecifyLocation") Is Nothing, "no location", "location")))
+
+        Assert.Equal({"Enter a valid component ID.", "The component ID has already been used.", "no location"}, said)
+        Assert.Equal(1, New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part).Count)
+    End Sub
+
+    ''' <summary>A non-numeric increment, and a move past the block face, are refused; the cavity stays.</summary>
+    <Fact>
+    Public Sub MoveRefusesNonNumericValuesAndPlacesOffTheBlock()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        Dim picked As New Collection
+        picked.Add(cavity)
+        Dim said As New List(Of String)
+
+        WhileOpen(Sub() ec.MoveCavity(picked),
+                  Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "ten",
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
+                  Sub() said.Add(BoxText()),
+                  Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "500",
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
+                  Sub() said.Add(BoxText()))
+
+        Assert.Equal({"Please enter a numeric value.", "The cavity could not be moved beyond the block face."}, said)
+        Assert.Equal(New Double() {0.1, 0, -0.05}, Centre(Read(swApp, part, "C1-DH")))
+    End Sub
+
+    <Fact>
+    Public Sub MoveRefusesASuppressedCavity()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A")
+        Assert.True(New LayoutVariables(swApp, part).SuppressUnSuppressCavityOrFP(swApp, cavity, False))
+        Dim picked As New Collection
+        picked.Add(cavity)
+        Dim said As String = Nothing
+        Dim opened As Boolean = True
+
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).MoveCavity(picked),
+                  Sub() said = BoxText(),
+                  Sub() opened = Application.OpenForms("frmMove") IsNot Nothing)
+
+        Assert.Contains("Cannot move a suppressed cavity", said)
+        Assert.False(opened)
+    End Sub
+
+    <Fact>
+    Public Sub AlignRefusesToAlignACavityWithItself()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim c1 As Feature = InsertDrill(swApp, part, "C1", "Face A")
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        Dim said As String = Nothing
+        Dim okEnabled As Boolean = True
+
+        WhileOpen(Sub() ec.AlignCavities(c1),
+                  Sub() part.Pick("C1-DH face", False),
+                  Sub() said = BoxText(),
+                  Sub() okEnabled = Find(Of Button)("frmAllignCavity", "cmdOK").Enabled)
+
+        Assert.Contains("Cannot align a cavity to itself.", said)
+        Assert.False(okEnabled)
+    End Sub
+
+    ''' <summary>Swapping with a feature that is no cavity is refused before the part changes.</summary>
+    <Fact>
+    Public Sub SwapRefusesAFeatureThatIsNoCavity()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim c1 As Feature = InsertDrill(swApp, part, "C1", "Face A")
+        Dim before As String = SolidWorks.Host.TreePrinter.Print(part)
+        part.Pick("Face B", False)
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
+        Dim pt As MathPoint = CType(CType(swApp.GetMathUtility, MathUtility).CreatePoint(sm.GetSelectionPoint2(1, -1)), MathPoint)
+        Dim block As Feature = CType(part.FeatureByName("Boss-Extrude1"), Feature)
+        Dim said As String = Nothing
+
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).CutAndPasteForSwapCavities(c1, pt, face, block, pt, face),
+                  Sub() said = BoxText())
+
+        Assert.Contains("The selected cavity is not a valid cavity", said)
+        Assert.Equal(before, SolidWorks.Host.TreePrinter.Print(part))
+    End Sub
+
+End Class
