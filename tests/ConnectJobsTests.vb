@@ -140,6 +140,7 @@ Public Class ConnectJobsTests
         Assert.Null(Application.OpenForms("frmConnectCavities"))
         Dim after As CavityData = Read(app, part, cav2)
         Assert.Equal(51.0, Val(after.GetDrillDepth), 4)
+        Assert.Equal(0.051, CType(CType(CType(cav2.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).Last, AdvancedHoleElementData).BlindDepth, 6)
         Assert.Equal("T", after.GetPortNetName(1))
         Assert.Equal(100.0, Val(Read(app, part, cav1).GetDrillDepth), 4)
     End Sub

@@ -228,13 +228,15 @@ Public Class DisplayJobsTests
     Public Sub DeleteAskedAndAnsweredYesTakesTheCavityAndItsSketches()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        Dim c1 As Feature = InsertDrill(swApp, part, "C1", 0)
+        Dim c1 As Feature = InsertDrill(swApp, part, "C1", 0, "20;20;40")
         InsertDrill(swApp, part, "C2", 30)
         Dim sketch As String = CentreSketch(swApp, part, c1)
+        Dim envelope As String = CType(part.FeatureByName("ENVELOPESKETCHID-C1"), Feature).GetOwnerFeature.Name
         WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).deleteCavity(Coll(c1), False, True),
                   Sub() AnswerMessageBox(DialogResult.Yes))
         Assert.Null(part.FeatureByName("C1-DH"))
         Assert.Null(part.FeatureByName(sketch))
+        Assert.Null(part.FeatureByName(envelope))
         Assert.NotNull(part.FeatureByName("C2-DH"))
     End Sub
 

@@ -67,6 +67,8 @@ Public Class InsertJobsTests
         Dim made As List(Of String) = New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part).Cast(Of CavityData) _
             .Select(Function(cd) cd.swFeature.Name & " " & cd.CavityXDim & " " & cd.CavityYDim).ToList()
         Assert.Equal({"F1-FP  ", "F1-P 21.5 25.9", "F1-T 12.7 15.5", "F1-A 21.5 5.1", "F1-B 30.2 15.5", "F1-BHGroup1 0 0"}, made)
+        ' The group sits at its first bolt hole, BH1, on the footprint's own point (X 100, Y 60 on face B).
+        Assert.Equal(New Double() {0.1, -0.09, 0}, Centres(swApp, part)("F1-BHGroup1"))
         ' Each member is tied to the footprint.
         Dim parent As Feature = Nothing
         Assert.True(New CavityData(swApp, part.FeatureByName("F1-T"), part, swLengthUnit_e.swMM).GetFootPrintParentCavity(parent))
@@ -469,11 +471,11 @@ Public Class InsertJobsTests
         Dim fp As New CavityData(swApp, part.FeatureByName("F1-FP"), part, swLengthUnit_e.swMM)
         Dim coll As New CCavityStructs
         cbr.PopulateFPDataNewForInclination(swApp, part, fp, coll, swLengthUnit_e.swMM)
-        ' The drill holes, each with its place in the footprint, the parent left out.
-        Assert.Equal({"P", "T", "A", "B"}, Enumerable.Range(1, coll.Count).Select(Function(i) coll.Item(i).PortApplicationName).ToArray())
+        ' The drill holes and the bolt holes of the group, each with its place in the footprint, the parent left out.
+        Assert.Equal({"P", "T", "A", "B", "BH1", "BH2", "BH3", "BH4"}, Enumerable.Range(1, coll.Count).Select(Function(i) coll.Item(i).PortApplicationName).ToArray())
         Assert.All(Enumerable.Range(1, coll.Count), Sub(i) Assert.Equal(fp.CavityID, coll.Item(i).FootPrintID))
-        Assert.Equal("21.5", coll.Item(1).CavityXDim)
-        Assert.Equal("25.9", coll.Item(1).CavityYDim)
+        Assert.Equal({"21.5", "25.9"}, {coll.Item(1).CavityXDim, coll.Item(1).CavityYDim})
+        Assert.Equal({"40.5", "-0.75"}, {coll.Item(6).CavityXDim, coll.Item(6).CavityYDim})
     End Sub
 
 End Class

@@ -102,6 +102,7 @@ Public Class PickCavityJobsTests
 
         Dim cd As CavityData = Read(app, part, cav)
         Assert.Equal("6", cd.GetCircleDia(12))
+        Assert.Equal(0.006, CType(CType(CType(cd.swFeature.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).Last, AdvancedHoleElementData).Diameter, 6)
         ' The new drill's machining row comes first; the cavity's own drill moves down.
         Assert.Equal("$STEP12", cd.GetMachineDia(1))
         Assert.Equal("DRILL", cd.GetMachineOperation(2))
@@ -179,6 +180,7 @@ Public Class PickCavityJobsTests
 
         Dim cd As CavityData = Read(app, part, part.FeatureByName("C1-CV"))
         Assert.Equal("30", cd.GetCircleDia(0))
+        Assert.Equal(0.03, CType(CType(CType(cd.swFeature.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).First, AdvancedHoleElementData).Diameter, 6)
         Assert.Equal("5", cd.GetCircleDepth(0))
         ' The old steps move down one; the counterbore's machining row follows the drill's.
         Assert.Equal("20", cd.GetCircleDia(1))
@@ -273,6 +275,7 @@ Public Class PickCavityJobsTests
         Assert.Equal("10", cd.GetCircleDia(1))
         Assert.Equal("9", cd.GetCircleDia(2))
         Assert.Equal("4", cd.GetCircleDia(12))
+        Assert.Equal(0.004, CType(CType(CType(cd.swFeature.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).Last, AdvancedHoleElementData).Diameter, 6)
         Assert.Contains("ORIFICE-M6", cd.AddedOrificeData)
     End Sub
 
@@ -314,6 +317,7 @@ Public Class PickCavityJobsTests
         Assert.True(cd.PrepareCavityForRead)
         Assert.Equal("CV08-2", cd.CavityName)
         Assert.Equal("28", cd.GetCircleDia(0))
+        Assert.Equal(0.028, CType(CType(CType(cd.swFeature.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).First, AdvancedHoleElementData).Diameter, 6)
         ' Same ID, place and net as the cavity it replaced.
         Assert.Equal("C1", cd.ComponentID)
         Assert.Equal("P", cd.GetPortNetName(1))

@@ -154,13 +154,17 @@ Public Class PlacementJobsTests
     Public Sub SwapPutsEachCavityAtTheOthersPlace()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        InsertDrill(swApp, part, "C1", "Face A")
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim mu As MathUtility = CType(swApp.GetMathUtility, MathUtility)
+        Dim drill1 As Feature = InsertDrill(swApp, part, "C1", "Face A")
         InsertDrill(swApp, part, "C2", "Face B")
+        part.Pick("Face A", False)
+        Call New VESTEmbossText980.Stamping(swApp, part, part, swLengthUnit_e.swMM).CreateStampingText(CType(mu.CreatePoint(New Double() {0.12, 0, -0.05}), MathPoint),
+            CType(sm.GetSelectedObject6(1, -1), Face2), "T1", drill1, 0, False, Nothing, True, Nothing, 0.00001)
+        part.ClearSelection2(True)
         For Each name As String In {"C1-DH", "Face B", "C2-DH", "Face A"}
             part.Pick(name)
         Next
-        Dim sm As SelectionMgr = part.SelectionManager
-        Dim mu As MathUtility = CType(swApp.GetMathUtility, MathUtility)
         Dim pointB As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(2, -1)), MathPoint)
         Dim pointA As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(4, -1)), MathPoint)
 
@@ -176,6 +180,10 @@ Public Class PlacementJobsTests
         Assert.Equal("GUID-C2", c2.CavityID)
         Assert.Equal("A", c2.FaceLocation)
         Assert.Equal(CType(pointA.ArrayData, Double()), Centre(c2))
+        ' C1's text is stamped again beside it on face B, as far from its centre as before (20 mm along X).
+        Dim texts As New Collection
+        Call New VelneNex.CavityByRevolution(swApp, part, swLengthUnit_e.swMM).ReadEmbossText(swApp, texts, c1, part)
+        Assert.Contains(texts.Cast(Of Object), Function(t) t.StampName = "T1" AndAlso Math.Abs(t.DiffInXCor - 0.02) < 0.000001 AndAlso Math.Abs(t.DiffInYcor) < 0.000001)
     End Sub
 
     ' ---- job 9: align cavities ----

@@ -964,6 +964,9 @@ Namespace VESTCavityStructure980
                         w.WriteEndElement()
                     End If
                 Next
+                ' The footprint's ID also as an element of its own: GetUniqueCavitiesFaceFromGroupBHFeature
+                ' and the footprint readers of CommonFunctions look it up by the tag FootPrintID.
+                If FootPrintID <> "" Then w.WriteElementString("FootPrintID", FootPrintID)
                 For Each kv As KeyValuePair(Of Integer, AddedOperation) In AddedOperations
                     w.WriteStartElement("Op")
                     w.WriteAttributeString("i", CStr(kv.Key))

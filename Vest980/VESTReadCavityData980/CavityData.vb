@@ -12,8 +12,8 @@ Namespace VESTReadCavityData980.Extensions.classes
     '''   circles as "dimensionName;value", ports, machining, FOOTPRINTID, Free1-10 ...);
     ''' - the sketches and planes it was built from, each carrying a VestMDTools attribute whose
     '''   name starts with Cavity-ID- (face sketch), OFFSETPLANEID-, PLANEPLACEMENTSKETCH-,
-    '''   WORKPLANEID-, FOOTPRINTREFFEATUREID- or EID- (envelope) and whose REFFEATUREID is the
-    '''   cavity's CavityID.
+    '''   WORKPLANEID-, FOOTPRINTREFFEATUREID-, EID- (footprint envelope) or ENVELOPESKETCHID-
+    '''   (assembly envelope) and whose REFFEATUREID is the cavity's CavityID.
     ''' Hole Wizard and virtual cavities carry the whole structure as text in the parameter
     ''' FeatureCavityStructure instead. This class reads all of it back; setters change the values
     ''' held here and Update writes them to the attribute again.
@@ -31,6 +31,7 @@ Namespace VESTReadCavityData980.Extensions.classes
         Private ReadOnly oLengthUnit As swLengthUnit_e
         Private oFeature As Feature
         Private oCavityFace As Face2
+        Private oMemberFace As Face2
         Private oAttribute As SolidWorks.Interop.sldworks.Attribute
         Private oStructureParameter As Parameter
         Private ReadOnly ParamNames As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
@@ -51,10 +52,30 @@ Namespace VESTReadCavityData980.Extensions.classes
             PrepareCavityForRead()
         End Sub
 
-        ''' <summary>The cavity whose face (a port or step face of the cut) is given.</summary>
+        ''' <summary>
+        ''' The cavity whose face (a port or step face of the cut) is given; a face of a bolt-hole
+        ''' group (a Hole Wizard hole with one hole a bolt hole) reads as the bolt hole it belongs to.
+        ''' </summary>
         Public Sub New(ByVal CavityFace As Face2, ByVal swApp As SldWorks, ByVal LengthUnit As swLengthUnit_e, Optional ByVal Model As Object = Nothing)
             Me.New(swApp, If(CavityFace Is Nothing, Nothing, CavityFace.GetFeature), Model, LengthUnit)
+            If CavityFace IsNot Nothing AndAlso GroupMemberAttribute(CavityFace) IsNot Nothing Then
+                oMemberFace = CavityFace
+                PrepareCavityForRead()
+            End If
         End Sub
+
+        ''' <summary>
+        ''' The attribute (MDToolsGroupBH or MDToolsGroupBH1) that CavityByRevolution.AddAttributesForFPBHs
+        ''' puts on each hole face of a bolt-hole group: the bolt hole's ID, application, place and machining ID.
+        ''' </summary>
+        Private Function GroupMemberAttribute(ByVal Face As Face2) As SolidWorks.Interop.sldworks.Attribute
+            If swApp Is Nothing Then Return Nothing
+            For Each setName As String In {"MDToolsGroupBH", "MDToolsGroupBH1"}
+                Dim att As SolidWorks.Interop.sldworks.Attribute = TryCast(CType(Face, Entity).FindAttribute(swApp.DefineAttribute(setName), 0), SolidWorks.Interop.sldworks.Attribute)
+                If att IsNot Nothing AndAlso att.GetParameter("HoleCavityID") IsNot Nothing Then Return att
+            Next
+            Return Nothing
+        End Function
 
         Public ReadOnly Property swFeature As Feature
             Get
@@ -115,6 +136,17 @@ Namespace VESTReadCavityData980.Extensions.classes
             Dim suffix As String = "-" & PortApplicationName
             If PortApplicationName <> "" AndAlso n.EndsWith(suffix, StringComparison.OrdinalIgnoreCase) Then n = n.Substring(0, n.Length - suffix.Length)
             ComponentID = n
+            ' A bolt hole of a group: the group's data with the bolt hole's own ID, application and place.
+            Dim member As SolidWorks.Interop.sldworks.Attribute = If(oMemberFace Is Nothing, Nothing, GroupMemberAttribute(oMemberFace))
+            If member IsNot Nothing Then
+                Dim v As Func(Of String, String) = Function(name) If(member.GetParameter(name) Is Nothing, "", Clean(CType(member.GetParameter(name), Parameter).GetStringValue))
+                CavityID = v("HoleCavityID")
+                PortApplicationName = v("PortApplicationName")
+                CavityIDMachining = v("HoleMachiningID")
+                CavityXDim = v("CavityXDim")
+                CavityYDim = v("CavityYDim")
+                IsDimensionedFromThisCav = (UCase(v("IsDimensionFromThisCavity")) = "TRUE")
+            End If
             Return True
         End Function
 
@@ -228,7 +260,10 @@ Namespace VESTReadCavityData980.Extensions.classes
                     Dim p As Parameter = oAttribute.GetParameter(key)
                     If p Is Nothing Then Continue For
                     Dim v As String = kv.Value
-                    If ParamNames.ContainsKey(kv.Key) Then v = ParamNames(kv.Key) & ";" & v
+                    If ParamNames.ContainsKey(kv.Key) Then
+                        MoveCircleDimension(kv.Key, p.GetStringValue, kv.Value)
+                        v = ParamNames(kv.Key) & ";" & v
+                    End If
                     p.SetStringValue2(If(v = "", " ", v), swInConfigurationOpts_e.swAllConfiguration, "")
                 Next
                 WriteParam("NumberofPorts", CStr(NumberofPorts))
@@ -244,9 +279,55 @@ Namespace VESTReadCavityData980.Extensions.classes
                 ep.Ports = eps
                 WriteParam("Free4", ep.GetXMLString)
             ElseIf oStructureParameter IsNot Nothing Then
+                If IsAdvanceHoleCavity Then MoveHoleDrill(oStructureParameter.GetStringValue)
                 oStructureParameter.SetStringValue2(GetString, swInConfigurationOpts_e.swAllConfiguration, "")
             End If
             If Rebuild AndAlso oModel IsNot Nothing Then oModel.EditRebuild3()
+        End Sub
+
+        ''' <summary>
+        ''' A circle's depth or diameter changed from what the attribute holds (Old, "name;value"):
+        ''' the dimension it names in the cut's profile sketch moves by as much (a diameter's
+        ''' dimension is its radius, so by half).
+        ''' </summary>
+        Private Sub MoveCircleDimension(ByVal Key As String, ByVal Old As String, ByVal NewValue As String)
+            Dim isDia As Boolean = Key.StartsWith("CircleDia", StringComparison.OrdinalIgnoreCase)
+            If oFeature Is Nothing OrElse Not (isDia OrElse Key.StartsWith("CircleDepth", StringComparison.OrdinalIgnoreCase)) Then Exit Sub
+            Dim oldValue As String = Clean(Old)
+            If oldValue.Contains(";") Then oldValue = oldValue.Substring(oldValue.IndexOf(";"c) + 1)
+            If oldValue.Trim = "" OrElse Clean(NewValue).Trim = "" OrElse oldValue.Trim = NewValue.Trim Then Exit Sub
+            Dim d As Dimension = TryCast(oFeature.Parameter(ParamNames(Key)), Dimension)
+            If d Is Nothing Then Exit Sub
+            Dim delta As Double = (New Utility).ChangeValueInInternalUnit(EvaluateText(NewValue) - EvaluateText(oldValue), oLengthUnit)
+            d.SystemValue = d.SystemValue + If(isDia, delta / 2, delta)
+        End Sub
+
+        ''' <summary>
+        ''' A Hole Wizard cavity whose drill changed depth or diameter from the structure it holds
+        ''' (OldStructure): the hole's last element (the drill) goes deeper by as much, and the
+        ''' drill's elements from the bottom up take the new diameter.
+        ''' </summary>
+        Private Sub MoveHoleDrill(ByVal OldStructure As String)
+            Dim old As New CCavityStructure
+            If oFeature Is Nothing OrElse Not old.LoadFromString(OldStructure) OrElse old.GetDrillIndex <> GetDrillIndex Then Exit Sub
+            Dim u As New Utility
+            Dim deeper As Double = u.ChangeValueInInternalUnit(EvaluateText(GetDrillDepth) - EvaluateText(old.GetDrillDepth), oLengthUnit)
+            Dim oldDia As Double = u.ChangeValueInInternalUnit(EvaluateText(old.GetDrillDia), oLengthUnit)
+            Dim newDia As Double = u.ChangeValueInInternalUnit(EvaluateText(GetDrillDia), oLengthUnit)
+            If u.IsTendsToZero(deeper) AndAlso u.IsTendsToZero(newDia - oldDia) Then Exit Sub
+            Dim data As AdvancedHoleFeatureData = TryCast(oFeature.GetDefinition, AdvancedHoleFeatureData)
+            If data Is Nothing Then Exit Sub
+            data.AccessSelections(oModel, Nothing)
+            Dim elements() As Object = TryCast(data.GetNearSideElements, Object())
+            If elements Is Nothing OrElse elements.Length = 0 Then Exit Sub
+            CType(elements(elements.Length - 1), AdvancedHoleElementData).BlindDepth += deeper
+            For i As Integer = elements.Length - 1 To 0 Step -1
+                Dim el As AdvancedHoleElementData = CType(elements(i), AdvancedHoleElementData)
+                If Not u.IsTendsToZero(el.Diameter - oldDia) Then Exit For
+                el.Diameter = newDia
+            Next
+            data.SetNearSideElements(elements)
+            oFeature.ModifyDefinition(data, oModel, Nothing)
         End Sub
 
         Private Sub WriteParam(ByVal Name As String, ByVal Value As String)
@@ -386,20 +467,23 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return False
         End Function
 
-        ''' <summary>The assembly envelope sketch of the cavity (EID-...).</summary>
+        ''' <summary>
+        ''' The assembly envelope sketch of the cavity (ENVELOPESKETCHID..., made by
+        ''' VESTAssyEnvelope980.CreateEnvelope; frmDisplayFPEnvelope finds it the same way).
+        ''' </summary>
         Public Function GetAssyEnvelopeSketch(ByRef oSketch As Sketch) As Boolean
-            Return GetReferencedSketch("EID-", oSketch)
+            Return GetReferencedSketch("ENVELOPESKETCHID", oSketch)
         End Function
 
-        ''' <summary>The envelope sketch of a cavity feature, or Nothing.</summary>
+        ''' <summary>The assembly envelope sketch of a cavity feature, or Nothing.</summary>
         Public Function GetEnvelopeSketch(ByVal Feature As Feature) As Sketch
             Dim o As Sketch = Nothing
             If Feature Is oFeature OrElse Feature Is Nothing Then
-                If GetReferencedSketch("EID-", o) Then Return o
+                If GetAssyEnvelopeSketch(o) Then Return o
                 Return Nothing
             End If
             Dim other As New CavityData(swApp, Feature, oModel, oLengthUnit)
-            If other.GetReferencedSketch("EID-", o) Then Return o
+            If other.GetAssyEnvelopeSketch(o) Then Return o
             Return Nothing
         End Function
 
@@ -652,6 +736,15 @@ Namespace VESTReadCavityData980.Extensions.classes
         ''' </summary>
         Public Overrides Function CavityCenterModelCord(ByRef Center As MathPoint) As Boolean
             Dim o As Sketch = Nothing
+            ' A bolt hole of a group: the centre of its hole's rim.
+            If oMemberFace IsNot Nothing AndAlso oMemberFace.GetEdges IsNot Nothing AndAlso MathUtil() IsNot Nothing Then
+                For Each e As Edge In CType(oMemberFace.GetEdges, Object())
+                    Dim c As Object = CType(e.GetCurve, Curve).CircleParams
+                    If c Is Nothing Then Continue For
+                    Center = CType(MathUtil.CreatePoint(New Double() {c(0), c(1), c(2)}), MathPoint)
+                    Return True
+                Next
+            End If
             If GetCavityOffsetSketch(o) AndAlso FirstSketchPointInModel(o, Center) Then Return True
             If GetCavitySelectionSketch(o) AndAlso FirstSketchPointInModel(o, Center) Then Return True
             ' A Hole Wizard hole is placed by the point of its own sketch.

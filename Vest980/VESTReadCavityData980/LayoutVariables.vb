@@ -353,22 +353,30 @@ Namespace VESTReadCavityData980.Extensions.classes
         ''' <summary>
         ''' The stampings (embossed texts) that belong to the cavity or its footprint: features that
         ''' carry a VestMDTools attribute named STAMPINGID-... whose REFFEATUREID is the cavity's
-        ''' CavityID or FootPrintID.
+        ''' CavityID, its FootPrintID or the CavityID of a member of its footprint. Stampings gets the
+        ''' names of their text attributes (VESTATTRIBUTEEMBOSSn on the text's sketch), which the
+        ''' callers hand to ReadEmbossTextAttachedToCavity.
         ''' </summary>
         Public Function IsStampingAttachedToCavityOrFP(ByVal Cavity As CavityData, ByRef Stampings As Collection) As Boolean
             If Stampings Is Nothing Then Stampings = New Collection
             If Cavity Is Nothing Then Return False
-            For Each id As String In {Cavity.CavityID, Cavity.FootPrintID}
-                If id = "" Then Continue For
-                Dim f As Feature = FindStamping(id)
-                If f IsNot Nothing Then Stampings.Add(f)
+            Dim ids As New List(Of String) From {Cavity.CavityID, Cavity.FootPrintID}
+            If Cavity.IsFootPrint Then
+                For Each member As CavityData In GetFPDataCollWithGUID(swApp, Nothing, Cavity.FootPrintID)
+                    ids.Add(member.CavityID)
+                Next
+            End If
+            For Each name As String In FindStampings(ids)
+                If Not Stampings.Contains(name) Then Stampings.Add(name, name)
             Next
             Return Stampings.Count > 0
         End Function
 
-        Private Function FindStamping(ByVal ID As String) As Feature
+        ''' <summary>The names of the text attributes of the stampings whose REFFEATUREID is one of IDs.</summary>
+        Private Function FindStampings(ByVal IDs As List(Of String)) As List(Of String)
+            Dim names As New List(Of String)
             Dim m As ModelDoc2 = ModelOf(swApp, Nothing)
-            If m Is Nothing Then Return Nothing
+            If m Is Nothing Then Return names
             Dim f As Feature = m.FirstFeature
             Do While f IsNot Nothing
                 Dim s As Feature = f.GetFirstSubFeature
@@ -376,13 +384,24 @@ Namespace VESTReadCavityData980.Extensions.classes
                     If s.GetTypeName = "Attribute" AndAlso s.Name.StartsWith("STAMPINGID-", StringComparison.OrdinalIgnoreCase) Then
                         Dim att As SolidWorks.Interop.sldworks.Attribute = TryCast(s.GetSpecificFeature2, SolidWorks.Interop.sldworks.Attribute)
                         Dim p As Parameter = If(att Is Nothing, Nothing, att.GetParameter(CavityData.RefIDParameter))
-                        If p IsNot Nothing AndAlso String.Equals(p.GetStringValue, ID, StringComparison.OrdinalIgnoreCase) Then Return f
+                        If p IsNot Nothing AndAlso IDs.Exists(Function(id) id <> "" AndAlso String.Equals(p.GetStringValue, id, StringComparison.OrdinalIgnoreCase)) Then
+                            ' The stamp is the text's sketch, or the cut that absorbed it.
+                            Dim sketches As IEnumerable(Of Feature) = If(TryCast(f.GetParents, Object()), {}).OfType(Of Feature)()
+                            If f.GetTypeName = "ProfileFeature" Then sketches = {f}
+                            For Each sketch As Feature In sketches
+                                Dim a As Feature = sketch.GetFirstSubFeature
+                                Do While a IsNot Nothing
+                                    If a.GetTypeName = "Attribute" AndAlso a.Name.StartsWith("VESTATTRIBUTEEMBOSS", StringComparison.OrdinalIgnoreCase) AndAlso Not names.Contains(a.Name) Then names.Add(a.Name)
+                                    a = a.GetNextSubFeature
+                                Loop
+                            Next
+                        End If
                     End If
                     s = s.GetNextSubFeature
                 Loop
                 f = f.GetNextFeature
             Loop
-            Return Nothing
+            Return names
         End Function
 
         ''' <summary>As IsStampingAttachedToCavityOrFP, for a virtual cavity; Cavities gets the cavity's feature when one is found.</summary>
@@ -422,7 +441,7 @@ Namespace VESTReadCavityData980.Extensions.classes
                     Next
                 End If
                 If WithReferences Then
-                    For Each prefix As String In {"WORKPLANEID-", "PLANEPLACEMENTSKETCH-", "OFFSETPLANEID-", "Cavity-ID-", "FOOTPRINTREFFEATUREID-", "EID-"}
+                    For Each prefix As String In {"WORKPLANEID-", "PLANEPLACEMENTSKETCH-", "OFFSETPLANEID-", "Cavity-ID-", "FOOTPRINTREFFEATUREID-", "EID-", "ENVELOPESKETCHID"}
                         Dim f As Feature = c.FindReferencedFeature(prefix)
                         If f IsNot Nothing AndAlso Not list.Contains(f) Then list.Add(f)
                     Next
@@ -433,8 +452,8 @@ Namespace VESTReadCavityData980.Extensions.classes
 
         ''' <summary>
         ''' Deletes a cavity: with WholeFootprint every cavity of its footprint, with DeleteReferences
-        ''' the sketches and planes it was built from, with DeleteAttached its undercuts, slots and
-        ''' O-ring grooves.
+        ''' the sketches and planes it was built from and its envelope sketches (footprint and
+        ''' assembly envelope), with DeleteAttached its undercuts, slots and O-ring grooves.
         ''' </summary>
         Public Function DeleteCavityOrFootPrint(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, Optional ByVal WholeFootprint As Boolean = True,
                                                 Optional ByVal DeleteReferences As Boolean = True, Optional ByVal DeleteAttached As Boolean = True) As Boolean

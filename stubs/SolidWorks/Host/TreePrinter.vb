@@ -1,4 +1,4 @@
-' Stand-in for the CAD host: prints a part's feature tree (names, type names, suppression, dimensions, attributes).
+' Stand-in for the CAD host: prints a part's feature tree (names, type names, suppression, dimensions, hole elements, attributes).
 Imports System.Globalization
 Imports System.Text
 Imports SolidWorks.Interop.sldworks
@@ -27,6 +27,19 @@ Namespace SolidWorks.Host
             For Each d As Dimension In f.Dimensions
                 sb.Append(pad).Append("  ").Append(d.Name).Append(" = ").AppendLine(d.SystemValue.ToString("0.######", CultureInfo.InvariantCulture))
             Next
+            ' A hole keeps its steps in its definition: one line an element (metres).
+            Dim hole As AdvancedHoleFeatureData = TryCast(f.Definition, AdvancedHoleFeatureData)
+            If hole IsNot Nothing AndAlso hole.GetNearSideElements() IsNot Nothing Then
+                Dim i As Integer = 0
+                For Each e As Object In CType(hole.GetNearSideElements(), Object())
+                    Dim el As AdvancedHoleElementData = TryCast(e, AdvancedHoleElementData)
+                    i += 1
+                    If el Is Nothing Then Continue For
+                    sb.Append(pad).Append("  Element").Append(i).Append(If(TypeOf el Is CountersinkElementData, " countersink", " straight"))
+                    sb.Append(": diameter = ").Append(el.Diameter.ToString("0.######", CultureInfo.InvariantCulture))
+                    sb.Append(", depth = ").AppendLine(Math.Max(el.BlindDepth, el.Length).ToString("0.######", CultureInfo.InvariantCulture))
+                Next
+            End If
             Dim a As Attribute = TryCast(f.Specific, Attribute)
             If a IsNot Nothing Then
                 For Each p As Parameter In a.Params

@@ -173,6 +173,8 @@ Namespace SolidWorks.Interop.sldworks
 
         Public Function ModifyDefinition(ByVal Definition As Object, ByVal TopDoc As Object, ByVal Component As Object) As Boolean
             Me.Definition = Definition
+            ' A hole's face follows its new elements.
+            If TypeOf Definition Is AdvancedHoleFeatureData AndAlso Faces.Count > 0 Then Faces(0).FitHole(CType(Definition, AdvancedHoleFeatureData).GetNearSideElements())
             Return True
         End Function
 
@@ -290,6 +292,28 @@ Namespace SolidWorks.Interop.sldworks
             Return Owner
         End Function
 
+        ''' <summary>A hole's face: from its point on the start face down as deep as its elements go, as wide as the widest, within the body.</summary>
+        Friend Sub FitHole(ByVal Elements As Object)
+            If Not TypeOf Elements Is Array Then Exit Sub
+            Dim depth As Double = 0, dia As Double = 0
+            For Each e As Object In CType(Elements, Array)
+                Dim el As AdvancedHoleElementData = TryCast(e, AdvancedHoleElementData)
+                If el Is Nothing Then Continue For
+                depth += Math.Max(el.BlindDepth, el.Length)
+                dia = Math.Max(dia, el.Diameter)
+            Next
+            Dim box() As Double = If(OwnerBody Is Nothing, Nothing, CType(OwnerBody.GetBodyBox(), Double()))
+            For k As Integer = 0 To 2
+                Dim reach As Double = dia / 2 * Math.Sqrt(Math.Max(0, 1 - NormalVec(k) * NormalVec(k)))
+                BoxMin(k) = Math.Min(PointOn(k), PointOn(k) - NormalVec(k) * depth) - reach
+                BoxMax(k) = Math.Max(PointOn(k), PointOn(k) - NormalVec(k) * depth) + reach
+                If box IsNot Nothing Then
+                    BoxMin(k) = Math.Max(BoxMin(k), box(k))
+                    BoxMax(k) = Math.Min(BoxMax(k), box(k + 3))
+                End If
+            Next
+        End Sub
+
         Public Function GetBox() As Object
             Return New Double() {BoxMin(0), BoxMin(1), BoxMin(2), BoxMax(0), BoxMax(1), BoxMax(2)}
         End Function
@@ -371,6 +395,8 @@ Namespace SolidWorks.Interop.sldworks
 
         Friend StartPt(2) As Double
         Friend EndPt(2) As Double
+        ''' <summary>For a circle (a hole's rim): centre, axis and radius; Nothing for a line.</summary>
+        Friend Circle() As Double
         Friend ReadOnly AdjacentFaces As New List(Of Face2)
 
         Friend Overrides ReadOnly Property SelType As Integer
@@ -384,7 +410,7 @@ Namespace SolidWorks.Interop.sldworks
         End Function
 
         Public Function GetCurve() As Object
-            Return New Curve(StartPt, EndPt)
+            Return New Curve(StartPt, EndPt, Circle)
         End Function
 
         ''' <summary>Start point (0-2), end point (3-5), start and end parameters (6, 7).</summary>
@@ -410,22 +436,25 @@ Namespace SolidWorks.Interop.sldworks
         Inherits Entity
     End Class
 
-    ''' <summary>The curve of an edge (straight lines only in the stand-in).</summary>
+    ''' <summary>The curve of an edge: a straight line, or a circle (a hole's rim).</summary>
     Public Class Curve
-        Private ReadOnly p0() As Double, p1() As Double
+        Private ReadOnly p0() As Double, p1() As Double, circle() As Double
 
-        Friend Sub New(ByVal p0() As Double, ByVal p1() As Double)
+        Friend Sub New(ByVal p0() As Double, ByVal p1() As Double, Optional ByVal circle() As Double = Nothing)
             Me.p0 = p0
             Me.p1 = p1
+            Me.circle = circle
         End Sub
 
         Public Function IsLine() As Boolean
-            Return True
+            Return circle Is Nothing
         End Function
 
+        ''' <summary>A circle's centre (0-2), axis (3-5) and radius (6); Nothing for a line.</summary>
         Public ReadOnly Property CircleParams As Object
             Get
-                Return Nothing
+                If circle Is Nothing Then Return Nothing
+                Return circle.Clone()
             End Get
         End Property
     End Class
@@ -818,6 +847,17 @@ Namespace SolidWorks.Interop.sldworks
         Public Function SetNearSideElements(ByVal Elements As Object) As Boolean
             NearSide = Elements
             Return True
+        End Function
+
+        ''' <summary>The elements (steps) of the hole, from its start face down.</summary>
+        Public Function GetNearSideElements() As Object
+            If Not TypeOf NearSide Is Array Then Return Nothing
+            Dim l As New List(Of Object)
+            For Each e As Object In CType(NearSide, Array)
+                If TypeOf e Is Runtime.InteropServices.DispatchWrapper Then e = CType(e, Runtime.InteropServices.DispatchWrapper).WrappedObject
+                l.Add(e)
+            Next
+            Return l.ToArray()
         End Function
 
     End Class

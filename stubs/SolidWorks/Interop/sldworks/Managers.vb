@@ -125,18 +125,19 @@ Namespace SolidWorks.Interop.sldworks
             Return New StraightElementData
         End Function
 
-        ''' <summary>A reference that finds the same object again (kept with the document).</summary>
+        ''' <summary>A reference that finds the same object again (kept with the document): an array of bytes, which the callers store as its values joined.</summary>
         Public Function GetPersistReference3(ByVal Dispatch As Object) As Object
             For Each kv As KeyValuePair(Of String, Object) In persist
-                If kv.Value Is Dispatch Then Return kv.Key
+                If kv.Value Is Dispatch Then Return Text.Encoding.ASCII.GetBytes(kv.Key)
             Next
             Dim key As String = "PID" & (persist.Count + 1)
             persist(key) = Dispatch
-            Return key
+            Return Text.Encoding.ASCII.GetBytes(key)
         End Function
 
         Public Function GetObjectByPersistReference3(ByVal PersistId As Object, ByRef ErrorCode As Integer) As Object
             Dim o As Object = Nothing
+            If TypeOf PersistId Is Byte() Then PersistId = Text.Encoding.ASCII.GetString(CType(PersistId, Byte()))
             If PersistId IsNot Nothing AndAlso persist.TryGetValue(CStr(PersistId), o) Then
                 ErrorCode = 0
                 Return o
@@ -343,6 +344,7 @@ Namespace SolidWorks.Interop.sldworks
             data.SetNearSideElements(elements.ToArray())
             f.Definition = data
             If owner IsNot Nothing Then f.Parents.Add(owner)
+            doc.FitHoleFaces(f, sk, dia / 2)
             Return f
         End Function
 

@@ -431,6 +431,8 @@ Namespace SolidWorks.Interop.sldworks
         Public Sub InsertSketch2(ByVal UpdateEditRebuild As Boolean)
             If ActiveSketch IsNot Nothing Then
                 LastFeature = ActiveSketch.Feature
+                ' a hole's position sketch closed: the hole is rebuilt at its points
+                If ActiveSketch.ParentFeature IsNot Nothing AndAlso ActiveSketch.ParentFeature.TypeName = "AdvHoleWzd" Then FitHoleFaces(ActiveSketch.ParentFeature, ActiveSketch, 0)
                 ActiveSketch = Nothing
                 Return
             End If
@@ -454,6 +456,42 @@ Namespace SolidWorks.Interop.sldworks
             AddFeature(sk)
             ActiveSketch = sk
             Selection.Clear()
+        End Sub
+
+        ''' <summary>
+        ''' A hole's faces follow the points of its position sketch: one face like the first at each
+        ''' point, each with its rim (a circle of the radius given, or of the first face's rim).
+        ''' </summary>
+        Friend Sub FitHoleFaces(ByVal hole As Feature, ByVal sk As Sketch, ByVal radius As Double)
+            If hole.Faces.Count = 0 Then Return
+            Dim first As Face2 = hole.Faces(0)
+            If radius <= 0 AndAlso first.Edges.Count > 0 AndAlso first.Edges(0).Circle IsNot Nothing Then radius = first.Edges(0).Circle(6)
+            Dim i As Integer = 0
+            For Each pt As SketchPoint In sk.Points.Where(Function(x) x.Standalone).ToList()
+                Dim at() As Double = pt.PickPoint()
+                Dim fc As Face2
+                If i < hole.Faces.Count Then
+                    fc = hole.Faces(i)
+                Else
+                    fc = New Face2 With {.Doc = Me, .Owner = hole, .IsPlanar = False, .NormalVec = first.NormalVec.Clone(), .PointOn = first.PointOn.Clone(),
+                                         .BoxMin = first.BoxMin.Clone(), .BoxMax = first.BoxMax.Clone(), .Name = first.Name, .OwnerBody = first.OwnerBody}
+                    If fc.OwnerBody IsNot Nothing Then fc.OwnerBody.Faces.Add(fc)
+                    hole.Faces.Add(fc)
+                End If
+                For k As Integer = 0 To 2
+                    Dim d As Double = at(k) - fc.PointOn(k)
+                    fc.BoxMin(k) += d : fc.BoxMax(k) += d
+                Next
+                fc.PointOn = at.Clone()
+                fc.Edges.Clear()
+                If radius > 0 Then
+                    Dim rim As New Edge With {.Doc = Me, .Circle = New Double() {at(0), at(1), at(2), fc.NormalVec(0), fc.NormalVec(1), fc.NormalVec(2), radius}}
+                    rim.StartPt = at.Clone() : rim.EndPt = at.Clone()
+                    rim.AdjacentFaces.Add(fc)
+                    fc.Edges.Add(rim)
+                End If
+                i += 1
+            Next
         End Sub
 
         ''' <summary>The model-to-sketch transform of a sketch on this plane or face: its origin is the model origin projected on it.</summary>

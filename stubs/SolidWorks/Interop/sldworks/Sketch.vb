@@ -337,6 +337,14 @@ Namespace SolidWorks.Interop.sldworks
             If l.Count = 0 Then Return Nothing
             Dim r As New SketchRelation(RelationType, l)
             sketch.Relations.Add(r)
+            ' A point of this sketch made coincident with a point of another sketch (held there) moves onto it.
+            If RelationType = swConstraintType_e.swConstraintType_COINCIDENT AndAlso l.Count = 2 AndAlso TypeOf l(0) Is SketchPoint AndAlso TypeOf l(1) Is SketchPoint Then
+                Dim p As SketchPoint = CType(l(0), SketchPoint), q As SketchPoint = CType(l(1), SketchPoint)
+                If p.Sketch Is sketch AndAlso q.Sketch IsNot sketch Then
+                    Dim at() As Double = sketch.ModelToSketch.ApplyPoint(q.PickPoint())
+                    p.SetCoords(at(0), at(1), at(2))
+                End If
+            End If
             Return r
         End Function
 
