@@ -927,5 +927,317 @@ Namespace VESTManifold980
                 SetValue("ORing10Depth", value)
             End Set
         End Property
+        Public Property Circle0Dia As String
+            Get
+                Return GetValue("CircleDia0")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia0", value)
+            End Set
+        End Property
+        Public Property Circle0Depth As String
+            Get
+                Return GetValue("CircleDepth0")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth0", value)
+            End Set
+        End Property
+        Public Property Circle0Angle As String
+            Get
+                Return GetValue("CircleAngle0")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle0", value)
+            End Set
+        End Property
+        Public Property Circle1Dia As String
+            Get
+                Return GetValue("CircleDia1")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia1", value)
+            End Set
+        End Property
+        Public Property Circle1Depth As String
+            Get
+                Return GetValue("CircleDepth1")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth1", value)
+            End Set
+        End Property
+        Public Property Circle1Angle As String
+            Get
+                Return GetValue("CircleAngle1")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle1", value)
+            End Set
+        End Property
+        Public Property Circle2Dia As String
+            Get
+                Return GetValue("CircleDia2")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia2", value)
+            End Set
+        End Property
+        Public Property Circle2Depth As String
+            Get
+                Return GetValue("CircleDepth2")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth2", value)
+            End Set
+        End Property
+        Public Property Circle2Angle As String
+            Get
+                Return GetValue("CircleAngle2")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle2", value)
+            End Set
+        End Property
+        Public Property Circle3Dia As String
+            Get
+                Return GetValue("CircleDia3")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia3", value)
+            End Set
+        End Property
+        Public Property Circle3Depth As String
+            Get
+                Return GetValue("CircleDepth3")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth3", value)
+            End Set
+        End Property
+        Public Property Circle3Angle As String
+            Get
+                Return GetValue("CircleAngle3")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle3", value)
+            End Set
+        End Property
+        Public Property Circle4Dia As String
+            Get
+                Return GetValue("CircleDia4")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia4", value)
+            End Set
+        End Property
+        Public Property Circle4Depth As String
+            Get
+                Return GetValue("CircleDepth4")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth4", value)
+            End Set
+        End Property
+        Public Property Circle4Angle As String
+            Get
+                Return GetValue("CircleAngle4")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle4", value)
+            End Set
+        End Property
+        Public Property Circle5Dia As String
+            Get
+                Return GetValue("CircleDia5")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia5", value)
+            End Set
+        End Property
+        Public Property Circle5Depth As String
+            Get
+                Return GetValue("CircleDepth5")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth5", value)
+            End Set
+        End Property
+        Public Property Circle5Angle As String
+            Get
+                Return GetValue("CircleAngle5")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle5", value)
+            End Set
+        End Property
+        Public Property Circle6Dia As String
+            Get
+                Return GetValue("CircleDia6")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia6", value)
+            End Set
+        End Property
+        Public Property Circle6Depth As String
+            Get
+                Return GetValue("CircleDepth6")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth6", value)
+            End Set
+        End Property
+        Public Property Circle6Angle As String
+            Get
+                Return GetValue("CircleAngle6")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle6", value)
+            End Set
+        End Property
+        Public Property Circle7Dia As String
+            Get
+                Return GetValue("CircleDia7")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia7", value)
+            End Set
+        End Property
+        Public Property Circle7Depth As String
+            Get
+                Return GetValue("CircleDepth7")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth7", value)
+            End Set
+        End Property
+        Public Property Circle7Angle As String
+            Get
+                Return GetValue("CircleAngle7")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle7", value)
+            End Set
+        End Property
+        Public Property Circle8Dia As String
+            Get
+                Return GetValue("CircleDia8")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia8", value)
+            End Set
+        End Property
+        Public Property Circle8Depth As String
+            Get
+                Return GetValue("CircleDepth8")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth8", value)
+            End Set
+        End Property
+        Public Property Circle8Angle As String
+            Get
+                Return GetValue("CircleAngle8")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle8", value)
+            End Set
+        End Property
+        Public Property Circle9Dia As String
+            Get
+                Return GetValue("CircleDia9")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia9", value)
+            End Set
+        End Property
+        Public Property Circle9Depth As String
+            Get
+                Return GetValue("CircleDepth9")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth9", value)
+            End Set
+        End Property
+        Public Property Circle9Angle As String
+            Get
+                Return GetValue("CircleAngle9")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle9", value)
+            End Set
+        End Property
+        Public Property Circle10Dia As String
+            Get
+                Return GetValue("CircleDia10")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia10", value)
+            End Set
+        End Property
+        Public Property Circle10Depth As String
+            Get
+                Return GetValue("CircleDepth10")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth10", value)
+            End Set
+        End Property
+        Public Property Circle10Angle As String
+            Get
+                Return GetValue("CircleAngle10")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle10", value)
+            End Set
+        End Property
+        Public Property Circle11Dia As String
+            Get
+                Return GetValue("CircleDia11")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia11", value)
+            End Set
+        End Property
+        Public Property Circle11Depth As String
+            Get
+                Return GetValue("CircleDepth11")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth11", value)
+            End Set
+        End Property
+        Public Property Circle11Angle As String
+            Get
+                Return GetValue("CircleAngle11")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle11", value)
+            End Set
+        End Property
+        Public Property Circle12Dia As String
+            Get
+                Return GetValue("CircleDia12")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDia12", value)
+            End Set
+        End Property
+        Public Property Circle12Depth As String
+            Get
+                Return GetValue("CircleDepth12")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleDepth12", value)
+            End Set
+        End Property
+        Public Property Circle12Angle As String
+            Get
+                Return GetValue("CircleAngle12")
+            End Get
+            Set(ByVal value As String)
+                SetValue("CircleAngle12", value)
+            End Set
+        End Property
     End Class
 End Namespace
