@@ -440,55 +440,20 @@ Namespace VESTCavityStructure980
         Public Function GetCircleDia(ByVal Index As Short) As Object
             Return GetValue("CircleDia" & Index)
         End Function
-        Public Sub SetCircleDia(ByVal Index As Short, ByVal Value As Object)
-            SetValue("CircleDia" & Index, Value)
-        End Sub
         Public Function GetCircleDepth(ByVal Index As Short) As Object
             Return GetValue("CircleDepth" & Index)
         End Function
-        Public Sub SetCircleDepth(ByVal Index As Short, ByVal Value As Object)
-            SetValue("CircleDepth" & Index, Value)
-        End Sub
         Public Function GetCircleAngle(ByVal Index As Short) As Object
             Return GetValue("CircleAngle" & Index)
         End Function
-        Public Sub SetCircleAngle(ByVal Index As Short, ByVal Value As Object)
-            SetValue("CircleAngle" & Index, Value)
-        End Sub
 
-        Public Function GetPortNetName(ByVal Index As Short) As String
-            Return GetValue("Port" & Index & "NetName")
-        End Function
-        Public Sub SetPortNetName(ByVal Index As Short, ByVal Value As Object)
-            SetValue("Port" & Index & "NetName", Value)
-        End Sub
         Public Function GetPortDiameter(ByVal Index As Short) As String
             Return GetValue("Port" & Index & "Diameter")
         End Function
         Public Sub SetPortDiameter(ByVal Index As Short, ByVal Value As Object)
             SetValue("Port" & Index & "Diameter", Value)
         End Sub
-        Public Function GetPortDepth(ByVal Index As Short) As String
-            Return GetValue("Port" & Index & "Depth")
-        End Function
-        Public Sub SetPortDepth(ByVal Index As Short, ByVal Value As Object)
-            SetValue("Port" & Index & "Depth", Value)
-        End Sub
-        Public Function GetPortConnectingCavity(ByVal Index As Short) As String
-            Return GetValue("Port" & Index & "ConnectingCavity")
-        End Function
-        Public Sub SetPortConnectingCavity(ByVal Index As Short, ByVal Value As Object)
-            SetValue("Port" & Index & "ConnectingCavity", Value)
-        End Sub
         ''' <summary>The flow through the port; 0 when none is set.</summary>
-        Public Function GetPortFlow(ByVal Index As Short) As Double
-            Dim s As String = GetValue("Port" & Index & "Flow")
-            If IsNumeric(s) Then Return CDbl(s)
-            Return 0
-        End Function
-        Public Sub SetPortFlow(ByVal Index As Short, ByVal Value As Object)
-            SetValue("Port" & Index & "Flow", Value)
-        End Sub
         Public Function GetPortType(ByVal Index As Short) As String
             Return GetValue("Port" & Index & "Type")
         End Function
@@ -505,30 +470,6 @@ Namespace VESTCavityStructure980
             SetValue("Port" & Index & "Rank", Value)
         End Sub
 
-        Public Function GetMachineOperation(ByVal Index As Short) As String
-            Return GetValue("MachineOperation" & Index)
-        End Function
-        Public Sub SetMachineOperation(ByVal Index As Short, ByVal Value As Object)
-            SetValue("MachineOperation" & Index, Value)
-        End Sub
-        Public Function GetMachineTool(ByVal Index As Short) As String
-            Return GetValue("MachineTool" & Index)
-        End Function
-        Public Sub SetMachineTool(ByVal Index As Short, ByVal Value As Object)
-            SetValue("MachineTool" & Index, Value)
-        End Sub
-        Public Function GetMachineDia(ByVal Index As Short) As String
-            Return GetValue("MachineDia" & Index)
-        End Function
-        Public Sub SetMachineDia(ByVal Index As Short, ByVal Value As Object)
-            SetValue("MachineDia" & Index, Value)
-        End Sub
-        Public Function GetMachineDepth(ByVal Index As Short) As String
-            Return GetValue("MachineDepth" & Index)
-        End Function
-        Public Sub SetMachineDepth(ByVal Index As Short, ByVal Value As Object)
-            SetValue("MachineDepth" & Index, Value)
-        End Sub
 
         Public Function GetORingCavityDia(ByVal Index As Short) As String
             Return GetValue("ORing" & Index & "CavityDia")

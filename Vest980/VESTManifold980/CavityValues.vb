@@ -1239,5 +1239,64 @@ Namespace VESTManifold980
                 SetValue("CircleAngle12", value)
             End Set
         End Property
+        Public Sub SetCircleDia(ByVal Index As Short, ByVal Value As Object)
+            SetValue("CircleDia" & Index, Value)
+        End Sub
+        Public Sub SetCircleDepth(ByVal Index As Short, ByVal Value As Object)
+            SetValue("CircleDepth" & Index, Value)
+        End Sub
+        Public Sub SetCircleAngle(ByVal Index As Short, ByVal Value As Object)
+            SetValue("CircleAngle" & Index, Value)
+        End Sub
+        Public Function GetMachineOperation(ByVal Index As Short) As String
+            Return GetValue("MachineOperation" & Index)
+        End Function
+        Public Sub SetMachineOperation(ByVal Index As Short, ByVal Value As Object)
+            SetValue("MachineOperation" & Index, Value)
+        End Sub
+        Public Function GetMachineTool(ByVal Index As Short) As String
+            Return GetValue("MachineTool" & Index)
+        End Function
+        Public Sub SetMachineTool(ByVal Index As Short, ByVal Value As Object)
+            SetValue("MachineTool" & Index, Value)
+        End Sub
+        Public Function GetMachineDia(ByVal Index As Short) As String
+            Return GetValue("MachineDia" & Index)
+        End Function
+        Public Sub SetMachineDia(ByVal Index As Short, ByVal Value As Object)
+            SetValue("MachineDia" & Index, Value)
+        End Sub
+        Public Function GetMachineDepth(ByVal Index As Short) As String
+            Return GetValue("MachineDepth" & Index)
+        End Function
+        Public Sub SetMachineDepth(ByVal Index As Short, ByVal Value As Object)
+            SetValue("MachineDepth" & Index, Value)
+        End Sub
+        Public Function GetPortNetName(ByVal Index As Short) As String
+            Return GetValue("Port" & Index & "NetName")
+        End Function
+        Public Sub SetPortNetName(ByVal Index As Short, ByVal Value As Object)
+            SetValue("Port" & Index & "NetName", Value)
+        End Sub
+        Public Function GetPortDepth(ByVal Index As Short) As String
+            Return GetValue("Port" & Index & "Depth")
+        End Function
+        Public Sub SetPortDepth(ByVal Index As Short, ByVal Value As Object)
+            SetValue("Port" & Index & "Depth", Value)
+        End Sub
+        Public Function GetPortConnectingCavity(ByVal Index As Short) As String
+            Return GetValue("Port" & Index & "ConnectingCavity")
+        End Function
+        Public Sub SetPortConnectingCavity(ByVal Index As Short, ByVal Value As Object)
+            SetValue("Port" & Index & "ConnectingCavity", Value)
+        End Sub
+        Public Function GetPortFlow(ByVal Index As Short) As Double
+            Dim s As String = GetValue("Port" & Index & "Flow")
+            If IsNumeric(s) Then Return CDbl(s)
+            Return 0
+        End Function
+        Public Sub SetPortFlow(ByVal Index As Short, ByVal Value As Object)
+            SetValue("Port" & Index & "Flow", Value)
+        End Sub
     End Class
 End Namespace
