@@ -35,12 +35,6 @@ Public Class PickCavityJobsTests
         Return CType(part.FeatureByName(id & "-" & type), Feature)
     End Function
 
-    Private Shared Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feat As Feature) As CavityData
-        Dim cd As New CavityData(app, feat, part, swLengthUnit_e.swMM)
-        Assert.True(cd.PrepareCavityForRead)
-        Return cd
-    End Function
-
     Private Shared Function Cavities(ByVal app As SldWorks, ByVal part As PartDoc) As Collection
         Return New LayoutVariables(app, part).GetAllCavityDataCollection(app, part)
     End Function
@@ -55,12 +49,8 @@ Public Class PickCavityJobsTests
     ''' <summary>Reads the open message box's text into the list and answers it (a step that expects a refusal).</summary>
     Private Shared Function Answer(ByVal messages As List(Of String)) As Action
         Return Sub()
-                   Dim box As Form = OpenMessageBox()
-                   If box Is Nothing Then Return
-                   ' Mono's message box draws its text itself rather than in a control.
-                   Dim f As Reflection.FieldInfo = box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                   messages.Add(CStr(f.GetValue(box)))
-                   AnswerMessageBox()
+                   Dim text As String = AnswerMessageBox()
+                   If text IsNot Nothing Then messages.Add(text)
                End Sub
     End Function
 

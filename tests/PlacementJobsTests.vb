@@ -27,25 +27,10 @@ Public Class PlacementJobsTests
         Return CType(part.FeatureByName(id & "-DH"), Feature)
     End Function
 
-    Private Shared Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As String) As CavityData
-        Dim cd As New CavityData(app, part.FeatureByName(feature), part, swLengthUnit_e.swMM)
-        Assert.True(cd.PrepareCavityForRead)
-        Return cd
-    End Function
-
     ''' <summary>Where the last pick in the host was made.</summary>
     Private Shared Function PickPoint(ByVal part As PartDoc) As Double()
         Dim sm As SelectionMgr = part.SelectionManager
         Return CType(sm.GetSelectionPoint2(sm.GetSelectedObjectCount2(-1), -1), Double())
-    End Function
-
-    ''' <summary>Answers the open message box and returns its message (Mono draws it; the box keeps it in msgbox_text).</summary>
-    Private Shared Function BoxText() As String
-        Dim box As Form = OpenMessageBox()
-        If box Is Nothing Then Return Nothing
-        Dim text As Object = box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
-        AnswerMessageBox()
-        Return CStr(text)
     End Function
 
     Private Shared Function Centre(ByVal cd As CavityData) As Double()
@@ -307,10 +292,10 @@ Public Class PlacementJobsTests
         WhileOpen(Sub() ec.Copy(),
                   Sub() part.Pick("C1-DH face", False),
                   Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
-                  Sub() said.Add(BoxText()),
+                  Sub() said.Add(AnswerMessageBox()),
                   Sub() Find(Of TextBox)("frmCopyCavity", "txtComponentID").Text = "C1",
                   Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
-                  Sub() said.Add(BoxText()),
+                  Sub() said.Add(AnswerMessageBox()),
                   Sub() said.Add(If(Application.OpenForms("frmSpecifyLocation") Is Nothing, "no location", "location")))
 
         Assert.Equal({"Enter a valid component ID.", "The component ID has already been used.", "no location"}, said)
@@ -331,10 +316,10 @@ Public Class PlacementJobsTests
         WhileOpen(Sub() ec.MoveCavity(picked),
                   Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "ten",
                   Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
-                  Sub() said.Add(BoxText()),
+                  Sub() said.Add(AnswerMessageBox()),
                   Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "500",
                   Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
-                  Sub() said.Add(BoxText()))
+                  Sub() said.Add(AnswerMessageBox()))
 
         Assert.Equal({"Please enter a numeric value.", "The cavity could not be moved beyond the block face."}, said)
         Assert.Equal(New Double() {0.1, 0, -0.05}, Centre(Read(swApp, part, "C1-DH")))
@@ -352,7 +337,7 @@ Public Class PlacementJobsTests
         Dim opened As Boolean = True
 
         WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).MoveCavity(picked),
-                  Sub() said = BoxText(),
+                  Sub() said = AnswerMessageBox(),
                   Sub() opened = Application.OpenForms("frmMove") IsNot Nothing)
 
         Assert.Contains("Cannot move a suppressed cavity", said)
@@ -370,7 +355,7 @@ Public Class PlacementJobsTests
 
         WhileOpen(Sub() ec.AlignCavities(c1),
                   Sub() part.Pick("C1-DH face", False),
-                  Sub() said = BoxText(),
+                  Sub() said = AnswerMessageBox(),
                   Sub() okEnabled = Find(Of Button)("frmAllignCavity", "cmdOK").Enabled)
 
         Assert.Contains("Cannot align a cavity to itself.", said)
@@ -392,7 +377,7 @@ Public Class PlacementJobsTests
         Dim said As String = Nothing
 
         WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).CutAndPasteForSwapCavities(c1, pt, face, block, pt, face),
-                  Sub() said = BoxText())
+                  Sub() said = AnswerMessageBox())
 
         Assert.Contains("The selected cavity is not a valid cavity", said)
         Assert.Equal(before, SolidWorks.Host.TreePrinter.Print(part))

@@ -189,9 +189,4 @@ Public Class TeltaTo980Tests
         part.ClearSelection2(True)
     End Sub
 
-    Private Shared Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As String) As CavityData
-        Dim cd As New CavityData(app, part.FeatureByName(feature), part, swLengthUnit_e.swMM)
-        Assert.True(cd.PrepareCavityForRead)
-        Return cd
-    End Function
 End Class

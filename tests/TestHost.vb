@@ -64,6 +64,17 @@ Friend Module TestHost
         End Try
     End Sub
 
+    ''' <summary>The cavity a feature holds, read back through the project's reader.</summary>
+    Public Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As Feature) As VESTReadCavityData980.Extensions.classes.CavityData
+        Dim cd As New VESTReadCavityData980.Extensions.classes.CavityData(app, feature, part, SolidWorks.Interop.swconst.swLengthUnit_e.swMM)
+        Assert.True(cd.PrepareCavityForRead)
+        Return cd
+    End Function
+
+    Public Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As String) As VESTReadCavityData980.Extensions.classes.CavityData
+        Return Read(app, part, CType(part.FeatureByName(feature), Feature))
+    End Function
+
     ''' <summary>A control of an open form, by the form's and the control's names.</summary>
     Public Function Find(Of T As Control)(ByVal formName As String, ByVal controlName As String) As T
         Return CType(Application.OpenForms(formName).Controls.Find(controlName, True)(0), T)
