@@ -24,21 +24,6 @@ Module MGeneralFunctions
     ' Follows ChkSelectFP in frmSelectMultipleCavities: act on the whole footprint.
     Public CheckBoxChecked As Boolean
 
-    ' The CAD host runs on Windows. Where user32 is missing (Mono on Linux) the window functions
-    ' below work on the forms of this process instead.
-    Private ReadOnly IsWindows As Boolean = (Environment.OSVersion.Platform = PlatformID.Win32NT)
-
-    Private Structure RECT
-        Public Left As Integer
-        Public Top As Integer
-        Public Right As Integer
-        Public Bottom As Integer
-    End Structure
-
-    Private Declare Function User32SetParent Lib "user32" Alias "SetParent" (ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
-    Private Declare Function User32SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hWnd As Integer) As Integer
-    Private Declare Function GetWindowRect Lib "user32" (ByVal hWnd As Integer, ByRef lpRect As RECT) As Integer
-
     ''' <summary>
     ''' Nothing or whitespace-only input gives "".
     ''' </summary>
@@ -52,13 +37,11 @@ Module MGeneralFunctions
     End Function
 
     ''' <summary>
-    ''' Makes the CAD frame window the dialog's parent window. Without user32 the dialog gets the
-    ''' frame's form as its owner. Returns the new parent, or 0 when there is none.
+    ''' Makes the CAD frame window the dialog's parent: the host's windows are this program's own
+    ''' forms (Mono has no user32), so the dialog gets the frame's form as its owner. Returns the new
+    ''' parent, or 0 when there is none.
     ''' </summary>
     Public Function SetParent(ByVal hWndChild As Integer, ByVal hWndNewParent As Integer) As Integer
-        If IsWindows Then
-            Return User32SetParent(hWndChild, hWndNewParent)
-        End If
         Dim oChild As Form = TryCast(Control.FromHandle(New IntPtr(hWndChild)), Form)
         Dim oParent As Form = TryCast(Control.FromHandle(New IntPtr(hWndNewParent)), Form)
         If oChild Is Nothing Or oParent Is Nothing Then
@@ -69,9 +52,6 @@ Module MGeneralFunctions
     End Function
 
     Public Function SetForegroundWindow(ByVal hWnd As Integer) As Integer
-        If IsWindows Then
-            Return User32SetForegroundWindow(hWnd)
-        End If
         Dim oForm As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
         If oForm Is Nothing Then
             Return 0
@@ -86,31 +66,27 @@ Module MGeneralFunctions
     ''' </summary>
     Public Sub SetDialogPosition(ByRef FormObj As Form, ByVal SWAppObj As SldWorks, Optional ByVal positionTopOnly As Boolean = False, Optional ByVal positionFromTop As Boolean = False)
         Dim vVisibileBox As Object
-        Dim myRect As New RECT
+        Dim frameLeft, frameTop As Integer
 
         If Not FormObj Is Nothing And Not SWAppObj Is Nothing Then
             vVisibileBox = SWAppObj.ActiveDoc.ActiveView.GetVisibleBox
-            If IsWindows Then
-                GetWindowRect(SWAppObj.Frame.GetHWnd, myRect)
-            Else
-                Dim oFrame As Control = Control.FromHandle(New IntPtr(SWAppObj.Frame.GetHWnd))
-                If Not oFrame Is Nothing Then
-                    myRect.Left = oFrame.Left
-                    myRect.Top = oFrame.Top
-                End If
+            Dim oFrame As Control = Control.FromHandle(New IntPtr(SWAppObj.Frame.GetHWnd))
+            If Not oFrame Is Nothing Then
+                frameLeft = oFrame.Left
+                frameTop = oFrame.Top
             End If
             If positionTopOnly Then
-                FormObj.Left = myRect.Left
+                FormObj.Left = frameLeft
                 FormObj.Top = vVisibileBox(1)
             ElseIf positionFromTop Then
-                FormObj.Top = myRect.Top + 30
-                FormObj.Left = myRect.Left
+                FormObj.Top = frameTop + 30
+                FormObj.Left = frameLeft
             Else
                 ' 10 left of the visible area when there is room, else at the frame's left edge.
                 If vVisibileBox(0) > 9 Then
                     FormObj.Left = vVisibileBox(0) - 10
                 Else
-                    FormObj.Left = myRect.Left
+                    FormObj.Left = frameLeft
                 End If
                 FormObj.Top = vVisibileBox(1)
             End If
