@@ -62,7 +62,8 @@ Public Class CavityDataTests
         Assert.Equal(pick, CType(c.ArrayData, Double()))
         Dim ax As MathVector = Nothing
         Assert.True(cd.CavityAxis(ax))
-        Assert.Equal(New Double() {0, -1, 0}, CType(ax.ArrayData, Double()))
+        ' The axis leans by beta off face A's inward normal.
+        Assert.Equal(-Math.Cos(Math.PI / 6), CType(ax.ArrayData, Double())(1), 9)
     End Sub
 
     <Fact>

@@ -11,13 +11,15 @@ Public Class ConnectJobsTests
 
     ''' <summary>
     ''' Puts a drill (one bottom port on net P) with CavityByRevolution.ReCreateCavity at the centre
-    ''' of a face of the block; named "ID-DH". Face A is +Y, B +Z, C -Y (block 200 x 150 x 100 mm).
+    ''' of a face of the block, or shifted from it; named "ID-DH". Face A is +Y, B +Z, C -Y (block
+    ''' 200 x 150 x 100 mm).
     ''' </summary>
-    Private Shared Function Drill(ByVal app As SldWorks, ByVal part As PartDoc, ByVal faceName As String, ByVal id As String, ByVal dia As String, ByVal depth As String) As Feature
+    Private Shared Function Drill(ByVal app As SldWorks, ByVal part As PartDoc, ByVal faceName As String, ByVal id As String, ByVal dia As String, ByVal depth As String, Optional ByVal shift() As Double = Nothing) As Feature
         part.Pick(faceName, False)
         Dim sm As SelectionMgr = part.SelectionManager
         Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
         Dim pick() As Double = CType(sm.GetSelectionPoint2(1, -1), Double())
+        If shift IsNot Nothing Then pick = {pick(0) + shift(0), pick(1) + shift(1), pick(2) + shift(2)}
         Dim s As New CCavityStructure
         s.CavityID = "GUID-" & id : s.CavityType = "DH" : s.PortApplicationName = "DH" : s.CavityName = "Drill"
         s.SetCircleDia(0, dia) : s.SetCircleDepth(0, depth) : s.SetCircleAngle(0, "118")
@@ -93,7 +95,7 @@ Public Class ConnectJobsTests
         Assert.Equal("PNET", cd.GetPortNetName(1))
     End Sub
 
-    ''' <summary>A second angular hole with an ID already used is refused: no second hole is made.</summary>
+    ''' <summary>A second angular hole with an ID already used is refused: no second hole is made, none read back.</summary>
     <Fact>
     Public Sub AngularConnectionHoleRefusesAnIDInUse()
         Dim part As PartDoc = Nothing
@@ -110,6 +112,10 @@ Public Class ConnectJobsTests
         Assert.NotNull(refused)
         Assert.Equal(1, New LayoutVariables(app, part).GetAllCavityDataCollection(app, part).Count)
         Assert.Equal(6.0, Val(Read(app, part, part.FeatureByName("AH1-DH")).GetCircleDia(0)))
+        ' Its read-back is of no hole, not of the one made before.
+        Dim cd As CavityData = Nothing
+        ec.GetCavityAngularHoleCavityData(cd)
+        Assert.False(cd.PrepareCavityForRead)
     End Sub
 
     ' ---- job 1: connect cavities ----
@@ -282,6 +288,104 @@ Public Class ConnectJobsTests
         Assert.Equal(1, offered)
         Assert.NotNull(refused)
         Assert.Null(part.FeatureByName("XP1-PORT"))
+    End Sub
+
+    ''' <summary>
+    ''' With a wall thickness of 3 to a drill from face E whose axis crosses the drill's, the drill
+    ''' moves 3 mm and both radii off that axis, square to both axes, and still connects.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectKeepsTheWallThicknessToACrossingCavity()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Drill(app, part, "Face A", "C1", "10", "100")
+        Dim cav2 As Feature = Drill(app, part, "Face B", "C2", "10", "30")
+        Drill(app, part, "Face E", "C3", "10", "120")
+        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).ConnectToCavity(),
+                  Sub() part.Pick("C2-DH face"),
+                  Sub() part.Pick("C1-DH face"),
+                  Sub() Find(Of TextBox)("frmConnectCavities", "txtWallThickness").Text = "3",
+                  Sub() Find(Of CheckBox)("frmConnectCavities", "chkWallThciknessCavity1").Checked = True,
+                  Sub() part.Pick("C3-DH face"),
+                  Sub() Find(Of RadioButton)("frmConnectCavities", "optWithSide").Checked = True,
+                  Sub() Find(Of Button)("frmConnectCavities", "cmdOK").PerformClick())
+        Dim c As MathPoint = Nothing
+        Assert.True(Read(app, part, cav2).CavityCenterModelCord(c))
+        Dim xyz() As Double = CType(c.ArrayData, Double())
+        Assert.Equal(0.1, xyz(0), 9)
+        Assert.Equal(-0.088, xyz(1), 9)
+        Assert.Equal(51.0, Val(Read(app, part, cav2).GetDrillDepth), 4)
+    End Sub
+
+    ''' <summary>
+    ''' The drills' axes cross 20 mm off the middle of face B in X and in Y, and face B is clicked in
+    ''' its middle: the plug goes above the crossing, drilled down to the axes as when clicked there.
+    ''' </summary>
+    <Fact>
+    Public Sub XDrillPlugDepthDoesNotDependOnWhereTheFaceIsClicked()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Drill(app, part, "Face A", "C1", "8", "100", {0.02, 0, 0})
+        Drill(app, part, "Face E", "C2", "8", "120", {0, -0.02, 0})
+        ChoosePlugInOptions()
+        Try
+            WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).InsertXDrillPlug(),
+                      Sub() part.Pick("C1-DH face"),
+                      Sub() part.Pick("C2-DH face"),
+                      Sub() Find(Of Button)("Insert_Construction_Holes", "btnContinue").PerformClick(),
+                      Sub() part.Pick("Face B"),
+                      Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
+        Finally
+            VESTReadCavityData980.EEOptions.ApplicationOptions = Nothing
+        End Try
+        Dim plug As CavityData = Read(app, part, part.FeatureByName("XP1-PORT"))
+        Dim c As MathPoint = Nothing
+        Assert.True(plug.CavityCenterModelCord(c))
+        Assert.Equal(New Double() {0.12, -0.095, 0}, CType(c.ArrayData, Double()).Select(Function(v) Math.Round(v, 9)))
+        Assert.Equal(50.0, Val(plug.GetDrillDepth), 4)
+    End Sub
+
+    ''' <summary>A drill as Drill puts it (30 deep), but dx mm along X from the face's centre and tilted by beta (alpha 0).</summary>
+    Private Shared Function DrillAt(ByVal app As SldWorks, ByVal part As PartDoc, ByVal faceName As String, ByVal id As String, ByVal dia As String, ByVal dx As Double, ByVal beta As Double) As Feature
+        part.Pick(faceName, False)
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim pick() As Double = CType(sm.GetSelectionPoint2(1, -1), Double())
+        pick(0) += dx / 1000
+        Dim s As New CCavityStructure
+        s.CavityID = "GUID-" & id : s.CavityType = "DH" : s.PortApplicationName = "DH" : s.CavityName = "Drill"
+        s.SetCircleDia(0, dia) : s.SetCircleDepth(0, "30") : s.SetCircleAngle(0, "118") : s.AngleBeta = beta : s.NumberofPorts = 1
+        Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(pick), MathPoint)
+        Assert.True(New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM).ReCreateCavity(CType(sm.GetSelectedObject6(1, -1), Face2), point, s, id, New CCavityStructs))
+        Return CType(part.FeatureByName(id & "-DH"), Feature)
+    End Function
+
+    ''' <summary>
+    ''' A 6 mm drill on face C, parallel to a 10 mm drill from face A 3 mm off its axis: 150 across
+    ''' less the other's 30, and the overlap allowance 1.1 * sqrt(6² - 5²).
+    ''' </summary>
+    <Fact>
+    Public Sub RecommendedDepthOfParallelDrillsFromOppositeFaces()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Dim cav1 As Feature = DrillAt(app, part, "Face A", "C1", "10", 3, 0)
+        Dim cav2 As Feature = DrillAt(app, part, "Face C", "C2", "6", 0, 0)
+        Dim cur, offset As Double
+        Dim depth As Double = VelneNex.EEFunctions.GetRecommendedDepth(app, swLengthUnit_e.swMM, Read(app, part, cav2), Read(app, part, cav1), 1, cur, offset)
+        Assert.Equal(120 + 1.1 * Math.Sqrt(11), depth, 4)
+        Assert.Equal(3.0, offset, 4)
+    End Sub
+
+    ''' <summary>A drill on face B tilted by 30 meets the axis of a drill from face E 50 mm deep: 50 / cos 30 along its own axis.</summary>
+    <Fact>
+    Public Sub RecommendedDepthOfAnInclinedDrillIsAlongItsAxis()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Dim cav1 As Feature = Drill(app, part, "Face E", "C1", "10", "150")
+        Dim cav2 As Feature = DrillAt(app, part, "Face B", "C2", "10", 0, 30)
+        Dim cur, offset, c2c As Double
+        Dim depth As Double = VelneNex.EEFunctions.GetRecommendedDepth(app, swLengthUnit_e.swMM, Read(app, part, cav2), Read(app, part, cav1), 1, cur, offset, c2c, Nothing, True)
+        Assert.Equal(50 / Math.Cos(Math.PI / 6), c2c, 3)
+        Assert.Equal(c2c, depth, 3)
     End Sub
 
 End Class

@@ -203,6 +203,24 @@ Public Class DisplayJobsTests
         Assert.EndsWith("hidden", TreeLine(part, names(1)))
     End Sub
 
+    ' The assembly envelope of a library cavity inserted as a hole (its centre sketch absorbed in the hole).
+    <Fact>
+    Public Sub AssemblyEnvelopeOfAnInsertedLibraryCavityHidesAndShows()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Assert.NotNull(InsertJobsTests.InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "40", "30"))
+        Dim envelope As String = CType(part.FeatureByName("ENVELOPESKETCHID-C1"), Feature).GetOwnerFeature.Name
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        WhileOpen(Sub() ec.ShowHideFPEnvelope(),
+                  Sub() Find(Of RadioButton)("frmDisplayFPEnvelope", "Option2").Checked = True,
+                  Sub() Find(Of Button)("frmDisplayFPEnvelope", "cmdOK").PerformClick())
+        Assert.EndsWith("hidden", TreeLine(part, envelope))
+        ec.ManageAssyEnvelopeVisibility(part, True)
+        Assert.DoesNotContain("hidden", TreeLine(part, envelope))
+        ec.ManageAssyEnvelopeVisibility(part, False)
+        Assert.EndsWith("hidden", TreeLine(part, envelope))
+    End Sub
+
     ' ---- job 12: show and hide cavity centres ----
 
     <Fact>
@@ -357,5 +375,33 @@ Public Class DisplayJobsTests
         Dim c As MathPoint = Nothing
         Assert.True(after.CavityCenterModelCord(c))
         Assert.Equal(CType(centre.ArrayData, Double()), CType(c.ArrayData, Double()))
+    End Sub
+
+    ''' <summary>Deleted, CV08-2 takes its undercut's sketch and plane along, and a footprint its bolt-hole group's face attributes.</summary>
+    <Fact>
+    Public Sub DeleteLeavesNothingOfWhatTheCavityWasBuiltFrom()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "V1", "Face A", "40", "30")
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).deleteCavity(Coll(part.FeatureByName("V1-CV")), False, True),
+                  Sub() AnswerMessageBox(DialogResult.Yes))
+        Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).deleteCavity(Coll(part.FeatureByName("F1-T")), True, False)
+        Dim tree As String = SolidWorks.Host.TreePrinter.Print(part)
+        Assert.DoesNotContain("V1_UC_1", tree)
+        Assert.DoesNotContain("MDToolsGroupBH", tree)
+    End Sub
+
+    ''' <summary>The footprint's parent made again inclined: its members and the footprint's sketch stay.</summary>
+    <Fact>
+    Public Sub FootprintParentIsReCreatedInclinedKeepingItsMembers()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertFootprint(swApp, part)
+        Dim parent As CavityData = Read(swApp, part, "F1-FP")
+        parent.AngleBeta = 30
+        Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).ReCreateChildFpCavityToRev(swApp, part, parent, swLengthUnit_e.swMM)
+        Assert.Equal(30.0, Read(swApp, part, "F1-FP").AngleBeta, 9)
+        Assert.True(Read(swApp, part, "F1-T").GetFootPrintSelectionSketch(Nothing))
     End Sub
 End Class

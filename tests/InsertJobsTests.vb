@@ -105,6 +105,39 @@ Public Class InsertJobsTests
         Assert.Null(OkWithId(swApp, part, "P2"))
     End Sub
 
+    ''' <summary>The depths of a hole's elements added up (mm), or of those of one diameter (mm).</summary>
+    Private Shared Function HoleDepth(ByVal part As PartDoc, ByVal feature As String, Optional ByVal diameter As Double = 0) As Double
+        Dim hole As AdvancedHoleFeatureData = CType(CType(part.FeatureByName(feature), Feature).GetDefinition, AdvancedHoleFeatureData)
+        Return Math.Round(CType(hole.GetNearSideElements, Object()).Cast(Of AdvancedHoleElementData) _
+            .Where(Function(e) diameter = 0 OrElse Math.Abs(e.Diameter * 1000 - diameter) < 0.001).Sum(Function(e) e.BlindDepth) * 1000, 6)
+    End Function
+
+    ''' <summary>
+    ''' The sample library read as the code reads it: each cavity's hole elements add up to its library
+    ''' depth (a port, a cartridge cavity, a footprint's lone drill hole and bolt holes) and threads have
+    ''' their length; the cartridge's net rows show, the net typed goes to its bottom port, and its
+    ''' valve's envelope is drawn.
+    ''' </summary>
+    <Fact>
+    Public Sub LibraryCavitiesAreAsDeepAsTheLibraryAndTakeTheTypedNet()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim rows As Boolean() = Nothing
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).InsertNewCavity(),
+                  Sub() Find(Of ListBox)("frmInsertCavity", "lstLibraryName").SelectedItem = "Cartridge Valves",
+                  Sub()
+                      Find(Of ListBox)("frmInsertCavity", "lstCavityName").SelectedItem = "CV08-2"
+                      rows = {Find(Of TextBox)("frmInsertCavity", "_txtNetName_0").Visible, Find(Of TextBox)("frmInsertCavity", "_txtNetName_1").Visible}
+                  End Sub)
+        Assert.Equal({True, True}, rows)
+        Assert.NotNull(InsertLibraryCavity(swApp, part, "Ports and Plugs", "SAE-6", "P1", "Face A", "40", "30"))
+        Assert.Equal("T", InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face B", "60", "60", "T").GetPortNetName(1))
+        Assert.NotNull(InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face C", "100", "60"))
+        Assert.Equal({20.0, 41.3, 20.0, 15.0}, {"P1-PORT", "C1-CV", "F1-P", "F1-BHGroup1"}.Select(Function(f) HoleDepth(part, f)).ToArray())
+        Assert.Equal({12.0, 15.0}, {HoleDepth(part, "P1-PORT", 14.3), HoleDepth(part, "C1-CV", 19.05)})
+        Assert.NotNull(part.FeatureByName("ENVELOPESKETCHID-C1"))
+    End Sub
+
     ' ---- job 8: insert cavities handed over from the schematic ----
 
     ''' <summary>A cavity as the schematic hands it over: its name, ID, type and first net.</summary>
@@ -137,6 +170,7 @@ Public Class InsertJobsTests
         Assert.Equal("B", cd.FaceLocation)
         Assert.Equal("20", cd.GetCircleDepth(12))
         Assert.Equal("T", cd.GetPortNetName(1))
+        Assert.True(success)
     End Sub
 
     ' A cavity whose ID is in use, or whose name no library holds, is not inserted: a message says why.
@@ -162,7 +196,7 @@ Public Class InsertJobsTests
     Public Sub SchematicOrificePlugIsMergedIntoThePickedCavity()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        Assert.NotNull(InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "40", "30"))
+        Assert.NotNull(InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "40", "30", ""))
         Dim orifice As VESTManifold980.Cavity = SchematicCavity("ORIFICE-M6", "OP1", "PORT", "P")
         orifice.IsOrifice = True
         Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
@@ -256,19 +290,22 @@ Public Class InsertJobsTests
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
         Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
-        Dim said As String = Nothing
+        Dim said As String = Nothing, proposed As String = Nothing
         WhileOpen(Sub() ec.InsertMountingHoles(),
                   Sub()
                       Find(Of ComboBox)("frmInsetMHnew", "cmbLibrary").SelectedItem = "Bolt Holes"
-                      Find(Of ComboBox)("frmInsetMHnew", "cmbCavity").SelectedItem = "M8x20"
+                      Find(Of ComboBox)("frmInsetMHnew", "cmbCavity").SelectedItem = "M10x25"
                   End Sub,
                   Sub() part.Pick("Face B", False),
                   Sub()
-                      Find(Of TextBox)("frmInsetMHnew", "txtDist").Text = "155"
+                      proposed = Find(Of TextBox)("frmInsetMHnew", "txtDist").Text
+                      Find(Of TextBox)("frmInsetMHnew", "txtDist").Text = "3"
                       Find(Of TextBox)("frmInsetMHnew", "txtComponentID").Text = "MH"
                       Find(Of Button)("frmInsetMHnew", "btnOK").PerformClick()
                   End Sub,
                   Sub() said = AnswerMessageBox())
+        ' The 10 mm hole (its step 0): 3 mm of wall and half the hole are proposed, and 3 puts it over the edge.
+        Assert.Equal("8", proposed)
         Assert.Equal("Holes are outside of the manifold face.", said)
         Assert.Empty(Centres(swApp, part))
     End Sub
@@ -395,6 +432,27 @@ Public Class InsertJobsTests
         Assert.Equal(CType(point.ArrayData, Double()), Centres(swApp, part)("U2"))
     End Sub
 
+    ' A cavity placed 60 mm off the block: the upgrade and the convert both refuse it with the code's own message, and no cavity is made.
+    <Fact>
+    Public Sub UpgradeOrConvertOffTheBlockIsRefused()
+        For Each convert As Boolean In {False, True}
+            Dim part As PartDoc = Nothing
+            Dim swApp As SldWorks = NewHost(part)
+            Dim point As MathPoint = Nothing
+            Dim face As Face2 = FaceAndPoint(swApp, part, "Face B", point)
+            point = CType(swApp.GetMathUtility, MathUtility).CreatePoint(New Double() {0.26, -0.075, 0})
+            Dim s As CCavityStructure = LibraryStructure(swApp, "Ports and Plugs", "SAE-6", New CCavityStructs)
+            Dim cbr As New VelneNex.CavityByRevolution(swApp, part, swLengthUnit_e.swMM)
+            Dim made As Boolean = True
+            Dim said As New List(Of String)
+            WhileOpen(Sub() made = If(convert, cbr.UpgradePrvCavityForConvert("U3", face, point, s, New CCavityStructs), cbr.UpgradePrvCavity("U3", face, point, s, New CCavityStructs)),
+                      Sub() said.Add(AnswerMessageBox()), Sub() said.Add(AnswerMessageBox()), Sub() said.Add(AnswerMessageBox()))
+            Assert.False(made)
+            Assert.Equal({"Unable to create cavity" & vbCrLf & "Cavity may be lying outside manifold block."}, said.Where(Function(m) m IsNot Nothing).ToArray())
+            Assert.Empty(Centres(swApp, part))
+        Next
+    End Sub
+
     ' ---- job 29: insert or re-create a cavity from structure data ----
 
     <Fact>
@@ -476,6 +534,67 @@ Public Class InsertJobsTests
         Assert.All(Enumerable.Range(1, coll.Count), Sub(i) Assert.Equal(fp.CavityID, coll.Item(i).FootPrintID))
         Assert.Equal({"21.5", "25.9"}, {coll.Item(1).CavityXDim, coll.Item(1).CavityYDim})
         Assert.Equal({"40.5", "-0.75"}, {coll.Item(6).CavityXDim, coll.Item(6).CavityYDim})
+    End Sub
+
+    ''' <summary>
+    ''' The insert dialog ends after its insertion, so the command opens it again; in multiple mode it
+    ''' comes back for the next cavity.
+    ''' </summary>
+    <Fact>
+    Public Sub InsertCavityRunsAgainAndComesBackInMultipleMode()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        ' Whether the user sees the insert dialog, after each insertion and after the command again.
+        Dim shown As New List(Of Boolean)
+        Dim look = Sub() shown.Add(Application.OpenForms.Cast(Of Form).Any(Function(f) f.Name = "frmInsertCavity" AndAlso f.Visible))
+        Dim insert = Sub(id As String, multiple As Boolean, face As String)
+                         Find(Of ListBox)("frmInsertCavity", "lstLibraryName").SelectedItem = "Ports and Plugs"
+                         Find(Of ListBox)("frmInsertCavity", "lstCavityName").SelectedItem = "SAE-6"
+                         Find(Of TextBox)("frmInsertCavity", "txtComponentID").Text = id
+                         Find(Of CheckBox)("frmInsertCavity", "chkMutipleCavity").Checked = multiple
+                         Find(Of Button)("frmInsertCavity", "cmdOK").PerformClick()
+                         If Application.OpenForms("frmSpecifyLocation") IsNot Nothing Then
+                             part.Pick(face, False)
+                             Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick()
+                         End If
+                         look()
+                     End Sub
+        WhileOpen(Sub()
+                      ec.InsertNewCavity()
+                      insert("P1", True, "Face A")
+                      insert("P2", False, "Face B")
+                      ec.InsertNewCavity()
+                      look()
+                  End Sub)
+        Assert.Equal({True, False, True}, shown)
+        Assert.Equal({"P1", "P2"}, Centres(swApp, part).Keys.ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' An orifice plug from the schematic, not merged, is a cavity of its own with the library's port
+    ''' and the schematic's net, which the picked cavity's bottom port takes as the message says.
+    ''' </summary>
+    <Fact>
+    Public Sub SchematicOrificePlugNotMergedKeepsItsPortAndGivesItsNet()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Assert.NotNull(InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "40", "30", "T"))
+        Dim orifice As VESTManifold980.Cavity = SchematicCavity("ORIFICE-M6", "OP1", "PORT", "P")
+        orifice.IsOrifice = True
+        Dim success As Boolean
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).InsertCavityfromSchematic({orifice}, success, True),
+                  Sub() part.Pick("C1-CV face", False),
+                  Sub()
+                      Find(Of CheckBox)("frmSelectOrificeCavity", "optMergeCavities").Checked = False
+                      Find(Of Button)("frmSelectOrificeCavity", "cmdOK").PerformClick()
+                  End Sub,
+                  Sub() AnswerMessageBox())
+        Assert.True(success)
+        Dim plug As CavityData = Read(swApp, part, "OP1-PORT")
+        Assert.Equal(1, plug.NumberOfPorts)
+        Assert.Equal("P", plug.GetPortNetName(1))
+        Assert.Equal("P", Read(swApp, part, "C1-CV").GetPortNetName(1))
     End Sub
 
 End Class

@@ -32,7 +32,7 @@ Public Class LibraryTests
         Assert.Equal(8, oChildren.Length)
         Assert.Equal("T", oChildren(1).PortApplicationName)
         Assert.Equal("12.7", oChildren(1).CavityXDim)
-        Assert.Equal("7.5", oChildren(1).GetCircleDia(12))
+        Assert.Equal("7.5", oChildren(1).GetCircleDia(0))
         Assert.True(IO.File.Exists(IO.Path.Combine(sFolder, "MMVESTMDToolsLibrary.mdb")))
     End Sub
 
@@ -109,6 +109,42 @@ Public Class LibraryTests
         Assert.Equal({"6;8", "8;10", "10;12"}, sPlugs)
         Assert.Null(sNone)
         Assert.True(IO.File.Exists(IO.Path.Combine(sFolder, "ToolingAndManufacturing.mdb")))
+    End Sub
+
+    ''' <summary>
+    ''' Connect takes a drill of the tool library, the add-in's setting being on: SAE-6 on face B to the
+    ''' side port of CV08-2 on face A may be drilled up to 14.2999 (below its 14.3 thread); the library's
+    ''' largest drill under that is 12.7. The drill reaches CV08-2's axis, 50 mm in.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectTakesADrillOfTheToolLibrary()
+        Dim part As SolidWorks.Interop.sldworks.PartDoc = Nothing
+        Dim swApp As SolidWorks.Interop.sldworks.SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "100", "50")
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Ports and Plugs", "SAE-6", "P1", "Face B", "100", "108")
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).ConnectToCavity(),
+                  Sub() part.Pick("P1-PORT face"),
+                  Sub() part.Pick("C1-CV face"),
+                  Sub() Find(Of Button)("frmConnectCavities", "cmdOK").PerformClick())
+        Dim cd As VESTReadCavityData980.Extensions.classes.CavityData = Read(swApp, part, "P1-PORT")
+        Assert.Equal("12.7", cd.GetDrillDia)
+        Assert.Equal(50.0, Val(cd.GetDrillDepth), 4)
+    End Sub
+
+    ''' <summary>A slot on CV08-2 may be moved within its largest drill (its MaxCircle12Dia of 14): no refusal.</summary>
+    <Fact>
+    Public Sub ASlotOnACartridgeCavityMovesWithinItsLargestDrill()
+        Dim part As SolidWorks.Interop.sldworks.PartDoc = Nothing
+        Dim swApp As SolidWorks.Interop.sldworks.SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "100", "50")
+        Dim slot As SolidWorks.Interop.sldworks.Feature = Nothing
+        Call New VESTCreateSlot980.Slots(swApp, part, NoLicenceCheck).DrawSlotFeature(part.FeatureByName("C1-CV"), "S1", 0.004, 0.005, 0.002, 0, "P", "GUID-S1", "", slot, Nothing, Nothing)
+        Dim said As String = "not asked"
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).MoveCavity(New Collection From {slot}),
+                  Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "2",
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
+                  Sub() said = AnswerMessageBox())
+        Assert.Null(said)
     End Sub
 
     <Fact>

@@ -404,4 +404,53 @@ Public Class PickCavityJobsTests
         Assert.Null(Application.OpenForms("frmSelectCavity"))
     End Sub
 
+    ' ---- the ID and the built-in undercut as the code writes them (jobs 23, 24) ----
+
+    ''' <summary>Replaced with a new ID, the cavity (its hole edited in place) reads back the ID typed.</summary>
+    <Fact>
+    Public Sub ReplaceCavityWithANewIDReadsItBack()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Dim cav As Feature = InsertCavity(app, part)
+
+        PickCavity(app, part, SelectCavityCalloutID.ReplaceCavity, cav,
+                   Choose("FReplaceCavity", "Ports and Plugs", "PLUG-M10x1"),
+                   Type("FReplaceCavity", "txtComponentID", "Q7"),
+                   Click("FReplaceCavity", "cmdOK"))
+
+        Assert.Equal("Q7", Read(app, part, cav).ComponentID)
+    End Sub
+
+    ''' <summary>Replace All edits each hole in place: each cavity keeps its ID.</summary>
+    <Fact>
+    Public Sub ReplaceAllCavityKeepsEachID()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Dim cav As Feature = InsertCavity(app, part)
+        InsertCavity(app, part, "C2")
+
+        PickCavity(app, part, SelectCavityCalloutID.ReplaceAllCavity, cav,
+                   Choose("FReplaceCavity", "Ports and Plugs", "SAE-6"),
+                   Click("FReplaceCavity", "cmdOK"))
+
+        Assert.Equal({"C1", "C2"}, Cavities(app, part).Cast(Of CavityData).Select(Function(c) c.ComponentID).ToArray)
+    End Sub
+
+    ''' <summary>An orifice plug merged into CV08-2 keeps the cavity's built-in undercut.</summary>
+    <Fact>
+    Public Sub InsertOrificePlugMergedKeepsTheBuiltInUndercut()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(app, part, "Cartridge Valves", "CV08-2", "V1", "Face A", "40", "30")
+
+        PickCavity(app, part, SelectCavityCalloutID.InsertOrificePlugonCavity, part.FeatureByName("V1-CV"),
+                   Choose("FInsertOrificePlugOnCavity", "Ports and Plugs", "ORIFICE-M6"),
+                   Type("FInsertOrificePlugOnCavity", "txtComponentID", "O1"),
+                   Sub() Find(Of CheckBox)("FInsertOrificePlugOnCavity", "optMergeCavities").Checked = True,
+                   Click("FInsertOrificePlugOnCavity", "cmdOK"),
+                   Click("frmMachiningSequence", "cmdOK"))
+
+        Assert.True(Read(app, part, "V1_UC_1").IsBulitInUC)
+    End Sub
+
 End Class

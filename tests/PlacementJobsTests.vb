@@ -383,4 +383,126 @@ Public Class PlacementJobsTests
         Assert.Equal(before, SolidWorks.Host.TreePrinter.Print(part))
     End Sub
 
+    ''' <summary>Copy started from the add-in with a picked cavity (handed to Copy): OK finishes it, with no second pick.</summary>
+    <Fact>
+    Public Sub CopyOfTheCavityPickedBeforeTheCommandIsFinishedWithOK()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A")
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        WhileOpen(Sub() ec.Copy(cavity),
+                  Sub() Find(Of TextBox)("frmCopyCavity", "txtComponentID").Text = "C2",
+                  Sub() Find(Of Button)("frmCopyCavity", "cmdOK").PerformClick(),
+                  Sub() part.Pick("Face B", False),
+                  Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
+        Assert.Equal("B", Read(swApp, part, "C2-DH").FaceLocation)
+    End Sub
+
+    ' ---- what belongs to a cavity goes where the cavity goes (jobs 9, 17) ----
+
+    ''' <summary>Opens the move dialog of a picked cavity or slot, types the increments and presses OK.</summary>
+    Private Shared Sub MoveBy(ByVal app As SldWorks, ByVal part As PartDoc, ByVal picked As Object, ByVal x As String, ByVal y As String)
+        Dim coll As New Collection
+        coll.Add(picked)
+        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).MoveCavity(coll),
+                  Sub()
+                      ' (Mono is still showing the dialog)
+                  End Sub,
+                  Sub()
+                      Find(Of TextBox)("frmMove", "txtIncDistX").Text = x
+                      Find(Of TextBox)("frmMove", "txtIncDistY").Text = y
+                  End Sub,
+                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+    End Sub
+
+    ''' <summary>The centre of each cavity of the part, by feature name.</summary>
+    Private Shared Function Centres(ByVal app As SldWorks, ByVal part As PartDoc) As Dictionary(Of String, Double())
+        Return New LayoutVariables(app, part).GetAllCavityDataCollection(app, part).Cast(Of CavityData).ToDictionary(Function(cd) cd.swFeature.Name, Function(cd) Centre(cd))
+    End Function
+
+    Private Shared Sub AssertAt(ByVal expected() As Double, ByVal actual() As Double)
+        For i As Integer = 0 To 2
+            Assert.Equal(expected(i), actual(i), 9)
+        Next
+    End Sub
+
+    ''' <summary>Moving a member of a footprint moves the whole footprint: its parent, each member and the bolt-hole group by the same offset.</summary>
+    <Fact>
+    Public Sub MoveOfAFootprintMemberMovesTheWholeFootprint()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+        Dim before As Dictionary(Of String, Double()) = Centres(swApp, part)
+
+        MoveBy(swApp, part, part.FeatureByName("F1-T"), "10", "5")
+
+        ' On face B the move's X is the model's +X and its Y the model's +Y.
+        Dim after As Dictionary(Of String, Double()) = Centres(swApp, part)
+        Assert.Equal({"F1-FP", "F1-P", "F1-T", "F1-A", "F1-B", "F1-BHGroup1"}, after.Keys)
+        For Each name As String In before.Keys
+            AssertAt({before(name)(0) + 0.01, before(name)(1) + 0.005, 0}, after(name))
+        Next
+    End Sub
+
+    ''' <summary>Aligning a member of a footprint with another cavity moves the whole footprint by the member's shift.</summary>
+    <Fact>
+    Public Sub AlignOfAFootprintMemberMovesTheWholeFootprint()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+        InsertDrill(swApp, part, "C2", "Face B", {0.15, -0.1, 0})
+        Dim before As Dictionary(Of String, Double()) = Centres(swApp, part)
+
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).AlignCavities(part.FeatureByName("F1-T")),
+                  Sub() part.Pick("C2-DH face", False),
+                  Sub() Find(Of Button)("frmAllignCavity", "cmdOK").PerformClick())
+
+        ' F1-T (Y -74.5) comes in line with C2 (Y -100) by the shorter shift, and the footprint with it.
+        Dim after As Dictionary(Of String, Double()) = Centres(swApp, part)
+        For Each name As String In before.Keys
+            AssertAt({before(name)(0), before(name)(1) + If(name = "C2-DH", 0, -0.0255), 0}, after(name))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' What is made on a cavity is tied to its centre: a new slot moves at the first OK of its move
+    ''' dialog (typed from the cavity's centre), and moving the cavity takes its undercut, O-ring
+    ''' groove and slot along.
+    ''' </summary>
+    <Fact>
+    Public Sub UndercutGrooveAndSlotGoWithTheirCavity()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim v5 As CavityData = InsertJobsTests.InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "V5", "Face A", "40", "30")
+        Dim slot As Feature = Nothing, groove As Feature = Nothing
+        Call New VESTCreateSlot980.Slots(swApp, part, NoLicenceCheck).DrawSlotFeature(v5.swFeature, "V5_SL_0", 0.002, 0.005, 0.002, 0, "P", "GUID-SL", "?", slot, Nothing, Nothing)
+        Call New VESTORingGroove980.OringGroove(swApp, part, swLengthUnit_e.swMM).CreateOringGroove(v5, 0.4, 17.4, 2.4, 1.6, "906", False, 28, "", groove)
+
+        ' On face A the move's X is the model's +X and its Y the model's -Z.
+        MoveBy(swApp, part, slot, "2", "1")
+        AssertAt({0.042, 0, -0.031}, Centre(Read(swApp, part, slot)))
+
+        MoveBy(swApp, part, v5.swFeature, "10", "5")
+        AssertAt({0.05, 0, -0.035}, Centre(Read(swApp, part, "V5-CV")))
+        AssertAt({0.05, 0, -0.035}, Centre(Read(swApp, part, "V5_UC_1")))
+        AssertAt({0.05, 0, -0.035}, Centre(Read(swApp, part, groove)))
+        AssertAt({0.052, 0, -0.036}, Centre(Read(swApp, part, slot)))
+    End Sub
+
+    ''' <summary>Cut and paste of a footprint member takes the whole footprint to the other face (its rotation read as a number).</summary>
+    <Fact>
+    Public Sub CutAndPasteOfAFootprintMemberMovesTheFootprint()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).CutAndPaste(part.FeatureByName("F1-T")),
+                  Sub() part.Pick("Face E", False),
+                  Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
+
+        Dim all As Collection = New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part)
+        Assert.Equal(6, all.Count)
+        Assert.All(all.Cast(Of CavityData), Sub(cd) Assert.Equal("E", cd.FaceLocation))
+    End Sub
+
 End Class

@@ -56,19 +56,33 @@ Public Class TeltaTo980Tests
         Assert.Equal("360", angle)
     End Sub
 
+    ''' <summary>
+    ''' The angle box is shown inside its frame, above the buttons, where the user can type in it;
+    ''' Cancel then turns nothing: the footprint keeps its angle, 30 (not 30 + the 90 offered).
+    ''' </summary>
     <Fact>
-    Public Sub CancelledAngleDialogGivesNothingAndKeepsTheAngle()
+    Public Sub RotateFootprintShowsTheAngleBoxAndCancelTurnsNothing()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        Dim angle As String = "90"
-        Dim chosen As Collection = New Collection
-
-        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 4, Nothing, angle),
-                  Sub() Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle").Text = "45",
+        InsertFootprint(swApp, part)
+        part.Pick("F1-P", False)
+        Dim picked As New Collection
+        picked.Add(CType(part.SelectionManager, SelectionMgr).GetSelectedObject6(1, -1))
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        ec.RotateFootprint(picked, "30")
+        Dim shown As Boolean
+        WhileOpen(Sub() ec.RotateFootprint(picked),
+                  Sub()
+                      Dim frame As GroupBox = Find(Of GroupBox)("frmSelectCavity", "frameShowPorts")
+                      Dim box As TextBox = Find(Of TextBox)("frmSelectCavity", "TxtRotationAngle")
+                      shown = box.Visible AndAlso frame.ClientRectangle.Contains(box.Bounds) AndAlso frame.Bottom <= Find(Of Button)("frmSelectCavity", "cmdOK").Top
+                      box.Text = "45"
+                  End Sub,
                   Sub() Find(Of Button)("frmSelectCavity", "cmdCancel").PerformClick())
-
-        Assert.Null(chosen)
-        Assert.Equal("90", angle)
+        Assert.True(shown)
+        For Each cavity As String In {"F1-P", "F1-T"}
+            Assert.Equal("30", Read(swApp, part, cavity).FPEnvelopeAngle)
+        Next
     End Sub
 
     ' ---- job 31: select a face, a cavity, several cavities ----
@@ -187,6 +201,21 @@ Public Class TeltaTo980Tests
         Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(sm.GetSelectionPoint2(1, -1)), MathPoint)
         Assert.True(New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM).ReCreateCavity(face, point, s, id, coll))
         part.ClearSelection2(True)
+    End Sub
+
+    ''' <summary>Turned by 30 and then by 45 (the angle handed in), the footprint's members hold 75.</summary>
+    <Fact>
+    Public Sub RotateFootprintTwiceAddsTheAngles()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
+        For Each angle As String In {"30", "45"}
+            Dim picked As New Collection
+            picked.Add(part.FeatureByName("F1-T"))
+            ec.RotateFootprint(picked, angle)
+        Next
+        Assert.Equal("75", Read(swApp, part, "F1-T").FPEnvelopeAngle)
     End Sub
 
 End Class

@@ -173,6 +173,8 @@ Partial Public Class CavityByRevolution
                            ByVal AlphaAngle As Double, ByVal BetaAngle As Double, _
                            ByVal strFootPrintName As String, ByVal Port1Name As String, ByVal Port1NetName As String) As Boolean
         On Error GoTo Err_Handler
+        ' The hole made last is forgotten first, so a refused insertion reads back no hole.
+        AngleHoleFeature = Nothing
         ' Port and footprint values go into class fields, not parameters, so they outlive this
         ' call.
         strP1Name = Port1Name

@@ -202,12 +202,12 @@ Public Module EEFunctions
 
                     If (dCavityDia >= dConnCavityDia) Then
                         CircleDiam1 = dCavityDia : CircleDiam2 = dConnCavityDia
-                        CircleAng1 = Math.Round(oCavity.GetCircleAngle(oCavity.GetDrillIndex), 1)
-                        CircleAng2 = Math.Round(oConnCavity.GetCircleAngle(oConnCavity.GetDrillIndex), 1)
+                        CircleAng1 = Math.Round(CDbl(oCavity.GetCircleAngle(oCavity.GetDrillIndex)), 1)
+                        CircleAng2 = Math.Round(CDbl(oConnCavity.GetCircleAngle(oConnCavity.GetDrillIndex)), 1)
                     Else
                         CircleDiam1 = dConnCavityDia : CircleDiam2 = dCavityDia
-                        CircleAng1 = Math.Round(oConnCavity.GetCircleAngle(oConnCavity.GetDrillIndex), 1)
-                        CircleAng2 = Math.Round(oCavity.GetCircleAngle(oCavity.GetDrillIndex), 1)
+                        CircleAng1 = Math.Round(CDbl(oConnCavity.GetCircleAngle(oConnCavity.GetDrillIndex)), 1)
+                        CircleAng2 = Math.Round(CDbl(oCavity.GetCircleAngle(oCavity.GetDrillIndex)), 1)
                     End If
 
                     ' SideOffset is how far the smaller bore's edge sits inside the larger bore's

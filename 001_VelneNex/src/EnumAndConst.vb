@@ -1512,7 +1512,7 @@ ERR_CARAddAttributeFromCavityStruct:
 
                                 If Not (oFeat.GetTypeName.ToUpperInvariant() = "RevCut".ToUpperInvariant() And EvaluateToDoubleT(oCavityData.CavityVersion) >= 6) Then
 
-                                    oCavityData.FPEnvelopeAngle = oCavityData.GetCorrectFPEnvelopeAngle((oCavityData.FPEnvelopeAngle & strFPRotAngle), True)
+                                    oCavityData.FPEnvelopeAngle = oCavityData.GetCorrectFPEnvelopeAngle((MOrificePlug.evaluateCircleDia(oCavityData.FPEnvelopeAngle) + MOrificePlug.evaluateCircleDia(strFPRotAngle)), True)
                                     oCavityData.Update(True)
                                 Else
                                     strAngle = FPAngle(oCavityData)
@@ -1538,7 +1538,7 @@ ERR_CARAddAttributeFromCavityStruct:
                                                         ' In the strAngle case, members get the new angle
                                                         ' text, while the parent itself gets its angle
                                                         ' dimension increased by RotAngle.
-                                                        oCavityData1.FPEnvelopeAngle = oCavityData.GetCorrectFPEnvelopeAngle((strAngle & strFPRotAngle), True)
+                                                        oCavityData1.FPEnvelopeAngle = oCavityData.GetCorrectFPEnvelopeAngle((MOrificePlug.evaluateCircleDia(strAngle) + MOrificePlug.evaluateCircleDia(strFPRotAngle)), True)
                                                         oCavityData1.Update(True)
                                                     Else
                                                         If oCavityData1.GetCavityOffsetSketch(oSketch) Then

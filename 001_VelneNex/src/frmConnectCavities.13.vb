@@ -94,9 +94,10 @@ Partial Class frmConnectCavities
                         dOffsetMovVector = dOffsetMovVector.Normalise
                     End If
 
-                    ' When the two points coincide, the direction comes out as zero. The cross
-                    ' product of the two axes then gives a direction perpendicular to both.
-                    If dOffsetMovVector.ArrayData(0) = 0 And dOffsetMovVector.ArrayData(1) = 0 And dOffsetMovVector.ArrayData(2) = 0 Then
+                    ' When the two points coincide (the axes cross), the direction between them
+                    ' is only rounding noise. The cross product of the two axes then gives a
+                    ' direction perpendicular to both.
+                    If IsTendsToZero(GetDistanceBetweenPoints(IntersectPt1, IntersectPt2)) Then
                         dOffsetMovVector = oWallThickCavAxis.Cross(oCavityAxis)
                     End If
                     ' This value replaces the one set above and is the one used. The

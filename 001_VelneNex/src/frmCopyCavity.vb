@@ -550,9 +550,11 @@ Public Class frmCopyCavity
             End If
         End If
 
-        ' From here on a cavity counts as selected and OK is enabled, whichever branch above ran.
+        ' From here on a cavity counts as selected and OK is shown and enabled, whichever branch
+        ' above ran.
         oCavData = Nothing
         bCavitySelected = True
+        cmdOK.Show()
         cmdOK.Enabled = True
         oCavData = Nothing
         chkSelectCavity.Checked = False

@@ -1003,8 +1003,9 @@ Public Class frmInsertCavity
         frmSpecifyLocation.SetResourceManager(resManager)
         Dim oSpecifyLocFace As frmSpecifyLocation = frmSpecifyLocation.GetInstance(swApp, partDoc, lengthUnit, cavityStruct, cavityStructures, Nothing, Nothing, Me)
         ' When GetInstance gives Nothing, no location form opens and nothing is inserted from this
-        ' call.
+        ' call; success tells the caller whether the cavity went to the location form.
         If oSpecifyLocFace IsNot Nothing Then
+            success = True
             oSpecifyLocFace.cavity = objCavity(0)
             oSpecifyLocFace.showForm(Nothing)
             oSpecifyLocFace.SelectFace("InsertfromSchematic")
@@ -1227,6 +1228,10 @@ Public Class frmInsertCavity
                 oFaceToInsert = Nothing
                 oPointToInsert = Nothing
                 partDoc.ClearSelection2(True)
+                ' The library that CollectCavDiameterData closed is opened and listed again, as
+                ' Apply does.
+                lstLibraryName.Items.Clear()
+                frmInsertCavity_Load(Nothing, Nothing)
                 Me.Visible = True
                 ' Toggling the box fires CheckStateChanged again, which proposes a fresh X-drill
                 ' ID for the next cavity.

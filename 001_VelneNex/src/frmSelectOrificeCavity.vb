@@ -138,6 +138,7 @@ Public Class frmSelectOrificeCavity
         If UseLibraryData = True Then
             CollectCavDiameterData(CavityName, LibraryName)
         End If
+        success = True
     End Sub
 
 
@@ -450,8 +451,7 @@ Public Class frmSelectOrificeCavity
                 ' A PORT cavity with Free6 = "1" takes the plug net without asking.
                 If selectedCavityData.Free6 = "1" And selectedCavityData.CavityType.ToUpperInvariant = "PORT".ToUpperInvariant Then
                     ChangeBottomPortNetName(selectedCavityData, Port2NetName)
-                    ' bLibraryData marks a non-virtual cavity whose net changed; virtual cavities
-                    ' are saved by ChangeBottomPortNetName instead.
+                    ' bLibraryData marks a non-virtual cavity whose net changed, to be recoloured.
                     If selectedCavityData.IsVirtual = False Then bLibraryData = True
                 Else
                     If MsgBox(resManager.GetString("NetNameNotSpecifiedForTheCavity") & " " & resManager.GetString("MdtoolsWillAssignTheOrificePlugNetNameForCavity") & vbNewLine & vbNewLine & resManager.GetString("ClickOkToContinue"), MsgBoxStyle.OkCancel, "MDTools") = MsgBoxResult.Ok Then
@@ -567,11 +567,7 @@ Public Class frmSelectOrificeCavity
         Else
             oCavity.SetPortNetName(oCavity.NumberOfPorts, NetName)
         End If
-        ' Only virtual cavities are written back here; non-virtual ones are handled through
-        ' bLibraryData in cmdOK_Click.
-        If oCavity.IsVirtual Then
-            oCavity.Update(True)
-        End If
+        oCavity.Update(True)
     End Sub
 
     Private Sub frmSelectCavity_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
@@ -683,6 +679,9 @@ Public Class frmSelectOrificeCavity
     Public Shared Sub CopyDataFromVESTCavity(ByVal vestCavity As Cavity, ByRef OrificePlugCavity As Cavity, Optional ByVal CopyAllProperties As Boolean = False)
         OrificePlugCavity.CavityName = vestCavity.CavityName
         OrificePlugCavity.CavityType = vestCavity.CavityType
+        OrificePlugCavity.PortApplicationName = vestCavity.PortApplicationName
+        OrificePlugCavity.NumberOfPorts = vestCavity.NumberOfPorts
+        OrificePlugCavity.NumberOfSteps = vestCavity.NumberOfSteps
         ' The machining ID is always reset to "?", whatever the source holds.
         OrificePlugCavity.CavityIDMachining = "?"
 

@@ -415,6 +415,10 @@ Partial Public Class frmSpecifyLocation
                         If objMDToolsBrowser IsNot Nothing Then
                             objMDToolsBrowser.UpdateBrowser()
                         End If
+                    ElseIf oInsertCavityFormObj IsNot Nothing Then
+                        ' The insert dialog inserts its cavity, then closes or, in multiple mode,
+                        ' comes back for the next one.
+                        oInsertCavityFormObj.InsertSelectedCavity(False)
                     Else
                         ' The insertion result is not checked; the flow continues to colouring and
                         ' rebuild either way.

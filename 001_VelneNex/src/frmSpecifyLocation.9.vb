@@ -567,6 +567,8 @@ Partial Public Class frmSpecifyLocation
                 ' The result is mapped through the coordinate system transform, the same
                 ' mapping that is re-applied after the X/Y boxes are filled from the inverse.
                 oNewCavityCenterPt = oNewCavityCenterPt.MultiplyTransform(oCoordinateSystem.GetTransformation())
+                ' The center has moved, so the distances to the cavities are taken from it again.
+                Cav1DistanceToCenter = dCavity1Depth + dOffsetDistance : Cav2DistanceToCenter = dCavity2Depth + dOffsetDistance
                 ' The deeper of the two cavities sets the depth, plus the height offset.
                 If dCavity1Depth > dCavity2Depth Then
                     CalculateDepthWRT1 = True

@@ -36,8 +36,9 @@ Public Class Utility
     ''' Face: oSelectedPoint gets the pick point; oCavityStructure and oFPStructures are previewed
     ''' on the picked face.
     ''' Cavities with command 4 (Rotate Footprint): strAngle is the angle shown first and gets the
-    ''' angle typed. With bShowTextBox the footprints are picked in the dialog (OK waits for a pick,
-    ''' and bMultipleSelection lets more than one be picked); without it only the angle is asked.
+    ''' angle typed, or "" (no turn) on Cancel. With bShowTextBox the footprints are picked in the
+    ''' dialog (OK waits for a pick, and bMultipleSelection lets more than one be picked); without it
+    ''' only the angle is asked.
     ''' Other Cavities: bShowOptionForFP shows the whole-footprint box.
     ''' </summary>
     Public Function SelectObject(ByVal SelectObjectType As SelectionObject, ByRef oSelectedPoint As MathPoint, ByVal bShowOptionForFP As Boolean, ByVal bShowTextBox As Boolean, ByVal bMultipleSelection As Boolean, ByRef strAngle As String, ByVal nCommand As Short, ByVal oCavityStructure As CCavityStructure, ByVal oFPStructures As CCavityStructs) As Collection
@@ -91,6 +92,9 @@ Public Class Utility
             frm.LblRotationAngle.Visible = True
             frm.TxtRotationAngle.Visible = True
             frm.lblDeg.Visible = True
+            ' The frame and the buttons are anchored: the form grows until the angle row fits in
+            ' the frame.
+            frm.Height += frm.TxtRotationAngle.Bottom + 10 - frm.frameShowPorts.Height
         End If
         frm.ShowForm()
 
@@ -136,9 +140,8 @@ Public Class Utility
         End While
 
         If frm.IsRotateFPCommand Then
-            If frm.IsOK Then
-                strAngle = strRotationAngle
-            Else
+            strAngle = strRotationAngle
+            If Not frm.IsOK Then
                 oCollection = Nothing
             End If
         End If

@@ -39,6 +39,7 @@ Partial Class frmSelectCavity
 		'
 		'cmdOK
 		'
+		Me.cmdOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 		Me.cmdOK.BackColor = System.Drawing.SystemColors.Control
 		Me.cmdOK.Cursor = System.Windows.Forms.Cursors.Default
 		Me.cmdOK.Font = New System.Drawing.Font("Arial", CType(8, Single), System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
@@ -54,6 +55,7 @@ Partial Class frmSelectCavity
 		'
 		'cmdCancel
 		'
+		Me.cmdCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 		Me.cmdCancel.BackColor = System.Drawing.SystemColors.Control
 		Me.cmdCancel.Cursor = System.Windows.Forms.Cursors.Default
 		Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
@@ -103,6 +105,7 @@ Partial Class frmSelectCavity
 		'
 		'frameShowPorts
 		'
+		Me.frameShowPorts.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 		Me.frameShowPorts.BackColor = System.Drawing.SystemColors.Control
 		Me.frameShowPorts.Controls.Add(Me.lblDeg)
 		Me.frameShowPorts.Controls.Add(Me.chkCavity)

@@ -1,7 +1,8 @@
 ' Written for this project from its callers in VelneNex (the maker's library is missing).
 ' What Slots and OringGroove share: cutting a ring about a cavity's axis or a slot into its face with
 ' the host calls CavityByRevolution uses (a sketch on the face, a plane at an angle through its line,
-' a profile sketch, a revolve cut), and writing the cavity attribute that CavityData reads back.
+' a profile sketch, a revolve cut), the centre tied to the cavity's centre point so that it goes where
+' the cavity goes, and writing the cavity attribute that CavityData reads back.
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
 Imports VESTReadCavityData980.Extensions.classes
@@ -35,13 +36,21 @@ Namespace VESTCreateSlot980
             Return Math.Round((New Utility).GetValueFromInternalUnit(dMetres, nUnit), 6).ToString(Globalization.CultureInfo.InvariantCulture)
         End Function
 
+        ''' <summary>The depth of the cavity's first step (step 0) below its face, in metres.</summary>
+        Public Function StepDepth(ByVal oCavity As CavityData) As Double
+            Dim u As New Utility
+            Return u.ChangeValueInInternalUnit(u.EvaluateCircleDia(oCavity.Circle0Depth), nUnit)
+        End Function
+
         ''' <summary>
         ''' A sketch on the cavity's face with the ring's (or slot's) centre as its first point: the
         ''' cavity's centre moved dOffset along the direction turned dRotation degrees from the
-        ''' sketch's X axis. Gives the centre and that direction in model coordinates.
+        ''' sketch's X axis, tied to the cavity's centre point (TieToCentre; the names of the
+        ''' dimensions that tie it in sDimensions). Gives the centre and that direction in model
+        ''' coordinates.
         ''' </summary>
         Private Function FaceSketch(ByVal oParent As CavityData, ByVal oCenter As MathPoint, ByVal dOffset As Double, ByVal dRotation As Double,
-                                    ByRef c() As Double, ByRef u() As Double) As Sketch
+                                    ByRef c() As Double, ByRef u() As Double, Optional ByRef sDimensions As String = "") As Sketch
             Dim oFace As Face2 = Nothing
             If oParent Is Nothing OrElse Not oParent.GetCavityFace(oFace) Then Return Nothing
             Dim oMath As MathUtility = swApp.GetMathUtility
@@ -55,10 +64,54 @@ Namespace VESTCreateSlot980
             Dim p() As Double = oCenter.MultiplyTransform(oSketch.ModelToSketchTransform).ArrayData
             Dim a As Double = dRotation * Math.PI / 180
             Dim d() As Double = {Math.Cos(a), Math.Sin(a), 0}
-            oModel.CreatePoint2(p(0) + d(0) * dOffset, p(1) + d(1) * dOffset, 0)
+            Dim oPoint As SketchPoint = oModel.CreatePoint2(p(0) + d(0) * dOffset, p(1) + d(1) * dOffset, 0)
             c = oMath.CreatePoint(New Double() {p(0) + d(0) * dOffset, p(1) + d(1) * dOffset, 0}).MultiplyTransform(oToModel).ArrayData
             u = oMath.CreateVector(d).MultiplyTransform(oToModel).ArrayData
+            sDimensions = TieToCentre(oParent, oSketch, oPoint)
             Return oSketch
+        End Function
+
+        ''' <summary>
+        ''' Ties a point of the sketch being edited to the cavity's centre point, as frmMove ties a
+        ''' slot it has moved (ConstrainCavity): coincident with it when it lies there, else held by a
+        ''' horizontal and a vertical dimension from it, so that the feature goes where the cavity
+        ''' goes. Gives the dimensions' names ("D1;D2"), or "" for a coincident point.
+        ''' </summary>
+        Private Function TieToCentre(ByVal oParent As CavityData, ByVal oSketch As Sketch, ByVal oPoint As SketchPoint) As String
+            Dim oCentre As SketchPoint = CentrePointOf(oParent)
+            If oCentre Is Nothing OrElse oPoint Is Nothing Then Return ""
+            Dim oMath As MathUtility = swApp.GetMathUtility
+            Dim oCentreSketch As Sketch = oCentre.GetSketch
+            Dim q() As Double = oMath.CreatePoint(New Double() {oCentre.X, oCentre.Y, oCentre.Z}).MultiplyTransform(oCentreSketch.ModelToSketchTransform.Inverse).MultiplyTransform(oSketch.ModelToSketchTransform).ArrayData
+            If Math.Round(q(0), 6) = Math.Round(oPoint.X, 6) AndAlso Math.Round(q(1), 6) = Math.Round(oPoint.Y, 6) Then
+                oSketch.RelationManager.AddRelation(New SketchPoint() {oPoint, oCentre}, swConstraintType_e.swConstraintType_COINCIDENT)
+                Return ""
+            End If
+            Dim sNames(1) As String
+            For i As Integer = 0 To 1
+                oModel.ClearSelection2(True)
+                oPoint.Select2(False, 0)
+                oCentre.Select2(True, 0)
+                Dim oDim As DisplayDimension = If(i = 0, oModel.AddHorizontalDimension2((oPoint.X + q(0)) / 2, (oPoint.Y + q(1)) / 2, 0),
+                                                          oModel.AddVerticalDimension2((oPoint.X + q(0)) / 2, (oPoint.Y + q(1)) / 2, 0))
+                If oDim IsNot Nothing Then sNames(i) = CType(oDim.GetDimension, Dimension).Name
+            Next
+            oModel.ClearSelection2(True)
+            Return sNames(0) & ";" & sNames(1)
+        End Function
+
+        ''' <summary>The cavity's centre point: the first point of its sketch on the face, or of its hole's position sketch.</summary>
+        Private Shared Function CentrePointOf(ByVal oParent As CavityData) As SketchPoint
+            Dim oPoint As SketchPoint = Nothing
+            If oParent.GetFPNonParentCavityCenterSketchPoint(oPoint) Then Return oPoint
+            If Not oParent.IsAdvanceHoleCavity OrElse oParent.swFeature Is Nothing Then Return Nothing
+            Dim f As Feature = oParent.swFeature.GetFirstSubFeature
+            Do While f IsNot Nothing
+                Dim oSketch As Sketch = TryCast(f.GetSpecificFeature2, Sketch)
+                If oSketch IsNot Nothing AndAlso oSketch.GetSketchPoints2 IsNot Nothing Then Return CType(oSketch.GetSketchPoints2, Object())(0)
+                f = f.GetNextSubFeature
+            Loop
+            Return Nothing
         End Function
 
         Private Function ToSketch(ByVal oSketch As Sketch, ByVal p() As Double) As Double()
@@ -73,10 +126,12 @@ Namespace VESTCreateSlot980
         ''' <summary>
         ''' A revolve cut named sName about an axis parallel to the cavity's, dOffset off it: the ring
         ''' from radius dR0 to dR1 between depths dZ0 and dZ1 below the face (metres). Its face sketch
-        ''' and work plane carry Cavity-ID- and WORKPLANEID- attributes that point at sCavityID.
+        ''' and work plane carry Cavity-ID- and WORKPLANEID- attributes that point at sCavityID. With
+        ''' dStepDepth (the depth of the cavity's step 0) its profile has that depth as a dimension
+        ''' along the axis from the face, the one the code links to the cavity's step 0.
         ''' </summary>
         Public Function RevolveRing(ByVal oParent As CavityData, ByVal sName As String, ByVal sCavityID As String, ByVal dOffset As Double, ByVal dRotation As Double,
-                                    ByVal dZ0 As Double, ByVal dZ1 As Double, ByVal dR0 As Double, ByVal dR1 As Double) As Feature
+                                    ByVal dZ0 As Double, ByVal dZ1 As Double, ByVal dR0 As Double, ByVal dR1 As Double, Optional ByVal dStepDepth As Double = 0) As Feature
             Dim c() As Double = Nothing, u() As Double = Nothing
             Dim oAxis As MathVector = Nothing
             If oParent Is Nothing OrElse Not oParent.CavityAxis(oAxis) Then Return Nothing
@@ -111,6 +166,16 @@ Namespace VESTCreateSlot980
             oModel.CreateLine2(p(3)(0), p(3)(1), 0, p(4)(0), p(4)(1), 0)
             oModel.CreateLine2(p(4)(0), p(4)(1), 0, p(5)(0), p(5)(1), 0)
             oModel.CreateLine2(p(5)(0), p(5)(1), 0, p(2)(0), p(2)(1), 0)
+            If dStepDepth > 0 Then
+                Dim q0() As Double = ToSketch(oProfile, Along(c, a, 0, u, 0)), q1() As Double = ToSketch(oProfile, Along(c, a, dStepDepth, u, 0))
+                Dim oTop As SketchPoint = oModel.CreatePoint2(q0(0), q0(1), 0)
+                Dim oStep As SketchPoint = oModel.CreatePoint2(q1(0), q1(1), 0)
+                oModel.ClearSelection2(True)
+                oTop.Select2(False, 0)
+                oStep.Select2(True, 0)
+                oModel.AddDimension2((q0(0) + q1(0)) / 2, (q0(1) + q1(1)) / 2, 0)
+                oModel.ClearSelection2(True)
+            End If
             oModel.InsertSketch2(True)
             oModel.ClearSelection2(True)
             oProfile.Select2(False, 0)
@@ -127,12 +192,13 @@ Namespace VESTCreateSlot980
 
         ''' <summary>
         ''' An extruded cut named sName: a slot dLength long (centre to centre) and dWidth wide on the
-        ''' cavity's face, centred on oCenter (or the cavity's centre), turned dRotation degrees, dDepth deep.
+        ''' cavity's face, centred on oCenter (or the cavity's centre), turned dRotation degrees, dDepth
+        ''' deep; sDimensions takes the names of the dimensions that tie it to the cavity's centre.
         ''' </summary>
         Public Function CutSlot(ByVal oParent As CavityData, ByVal sName As String, ByVal sCavityID As String, ByVal oCenter As MathPoint, ByVal dRotation As Double,
-                                ByVal dLength As Double, ByVal dWidth As Double, ByVal dDepth As Double) As Feature
+                                ByVal dLength As Double, ByVal dWidth As Double, ByVal dDepth As Double, Optional ByRef sDimensions As String = "") As Feature
             Dim c() As Double = Nothing, u() As Double = Nothing
-            Dim oSketch As Sketch = FaceSketch(oParent, oCenter, 0, dRotation, c, u)
+            Dim oSketch As Sketch = FaceSketch(oParent, oCenter, 0, dRotation, c, u, sDimensions)
             If oSketch Is Nothing Then Return Nothing
             Dim pc() As Double = ToSketch(oSketch, c)
             Dim a As Double = dRotation * Math.PI / 180

@@ -3,7 +3,9 @@
 ' the feature back. Each carries the cavity attribute (MDToolsS/WCCavityAttributes3_1) that
 ' VESTReadCavityData980's CavityData reads: CavityType UNDERCUT or SLOT, Free1 the parent's CavityID,
 ' Free2 whether it is built in, circle 0 its diameter, depth and height (undercut) or width (slot).
-' Its sketch on the block face (Cavity-ID-...) holds its centre, as a cavity's does.
+' Its sketch on the block face (Cavity-ID-...) holds its centre, as a cavity's does, tied to the
+' cavity's centre (a slot's tying dimensions named in Free8, as frmMove keeps them); an undercut's
+' profile has the depth of the cavity's step 0 as a dimension along the axis.
 ' SlotData and UnderCutdata read and write a slot's or undercut's data through CavityData.
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
@@ -28,7 +30,7 @@ Namespace VESTCreateSlot980
                                        ByVal bMandatory As Boolean)
             Dim oParent As CavityData = oCutter.ParentOf(oParentCavity)
             Dim dRotation As Double = oCutter.Number(oRotation)
-            oUnderCutFeature = oCutter.RevolveRing(oParent, sComponentID, sCavityID, dCenterOffset, dRotation, dDepth - dHeight / 2, dDepth + dHeight / 2, 0, dRadius)
+            oUnderCutFeature = oCutter.RevolveRing(oParent, sComponentID, sCavityID, dCenterOffset, dRotation, dDepth - dHeight / 2, dDepth + dHeight / 2, 0, dRadius, oCutter.StepDepth(oParent))
             If oUnderCutFeature Is Nothing Then Exit Sub
             oCutter.AddCavityAttribute(oUnderCutFeature, "UNDERCUT", oParent, sCavityID, sMachiningID, sNetName, bIsBuiltIn, 2 * dRadius, dDepth, dHeight, dRotation,
                                        New String() {"Centeroffset", oCutter.ToUnit(dCenterOffset), "Free5", oCutter.ToUnit(dCenterOffset)})
@@ -44,9 +46,12 @@ Namespace VESTCreateSlot980
                                    ByVal sMachiningID As String, ByRef oSlotFeature As Feature, ByVal oOption As Object, ByVal oCenterPoint As MathPoint)
             Dim oParent As CavityData = oCutter.ParentOf(oParentFeature)
             Dim dRotation As Double = oCutter.Number(oRotation)
-            oSlotFeature = oCutter.CutSlot(oParent, sComponentID, sCavityID, oCenterPoint, dRotation, dWidth, dDiameter, dDepth)
+            Dim sDimensions As String = ""
+            oSlotFeature = oCutter.CutSlot(oParent, sComponentID, sCavityID, oCenterPoint, dRotation, dWidth, dDiameter, dDepth, sDimensions)
             If oSlotFeature Is Nothing Then Exit Sub
-            oCutter.AddCavityAttribute(oSlotFeature, "SLOT", oParent, sCavityID, sMachiningID, sNetName, False, dDiameter, dDepth, dWidth, dRotation, Nothing)
+            ' Free8: the dimensions that tie the slot to the cavity's centre, as frmMove keeps them.
+            oCutter.AddCavityAttribute(oSlotFeature, "SLOT", oParent, sCavityID, sMachiningID, sNetName, False, dDiameter, dDepth, dWidth, dRotation,
+                                       If(sDimensions = "", Nothing, New String() {"Free8", sDimensions}))
         End Sub
     End Class
 

@@ -167,9 +167,11 @@ Namespace VESTManifold980
                 SetValue("PlugHeadHeight", value)
             End Set
         End Property
+        ''' <summary>Whether the cavity is a plug port, read as a Boolean; Nothing when unset, which its callers test first.</summary>
         Public Property PlugPort As String
             Get
-                Return GetValue("PlugPort")
+                Dim v As String = GetValue("PlugPort")
+                Return If(v = "", Nothing, v)
             End Get
             Set(ByVal value As String)
                 SetValue("PlugPort", value)

@@ -83,10 +83,13 @@ Namespace VESTReadCavityData980.Extensions.classes
             End Get
         End Property
 
-        ''' <summary>The name the user knows the cavity by: its feature's name.</summary>
+        ''' <summary>
+        ''' The name the user knows the cavity by: its ID (Replace All hands it on as the new ID), or
+        ''' for a footprint's cavity, which shares the footprint's ID, its feature's name.
+        ''' </summary>
         Public ReadOnly Property DisplayName As String
             Get
-                If oFeature Is Nothing Then Return ComponentID
+                If oFeature Is Nothing OrElse Not IsFootPrint Then Return ComponentID
                 Return oFeature.Name
             End Get
         End Property
@@ -131,6 +134,8 @@ Namespace VESTReadCavityData980.Extensions.classes
             Else
                 Return False
             End If
+            ' An undercut built into its cavity says so in its own Free2 ("1", as Slots writes it).
+            IsBulitInUC = UCase(Trim(CavityType)) = "UNDERCUT" AndAlso (UCase(Trim(Free2)) = "TRUE" OrElse Trim(Free2) = "1")
             ' The component ID is the feature's name without the "-PortApplicationName" ending.
             Dim n As String = oFeature.Name
             Dim suffix As String = "-" & PortApplicationName
@@ -612,13 +617,12 @@ Namespace VESTReadCavityData980.Extensions.classes
             End Get
         End Property
 
-        ''' <summary>Fills this cavity's undercuts into the structure (IsBulitInUC when one is built in).</summary>
+        ''' <summary>Marks the structure (IsBuiltInUC) when one of this cavity's undercuts is built in; IsBulitInUC stays the cavity's own.</summary>
         Public Sub PopulateAttachedUCs()
-            IsBulitInUC = False
+            IsBuiltInUC = False
             For Each u As mUndercutData In GetUndercutsAttachedWithThisCavity()
-                If u.IsBuiltInCavity Then IsBulitInUC = True
+                If u.IsBuiltInCavity Then IsBuiltInUC = True
             Next
-            IsBuiltInUC = IsBulitInUC
         End Sub
 
         ''' <summary>
@@ -689,6 +693,8 @@ Namespace VESTReadCavityData980.Extensions.classes
         Public Sub CopyDataInStructure(ByRef Target As CCavityStructure, Optional ByVal CopyFootprintData As Boolean = False)
             If Target Is Nothing Then Target = New CCavityStructure
             CopyTo(Target)
+            ' A footprint parent keeps its rotation as the name of its angle dimension; the structure takes the angle.
+            If FPEnvelopeAngle <> "" Then Target.FPEnvelopeAngle = CStr(GetFootprintRotationAngle())
             Target.AngleAlpha = AngleAlpha
             Target.AngleBeta = AngleBeta
             Dim pt As MathPoint = Nothing
@@ -834,11 +840,25 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return Nothing
         End Function
 
-        ''' <summary>The cavity axis: the unit vector from the face into the block.</summary>
+        ''' <summary>
+        ''' The cavity axis: the unit vector from the face into the block, tilted from the face's
+        ''' normal by beta towards the direction that alpha gives in the placement sketch (alpha
+        ''' measured from the sketch's X axis, as CavityByRevolution dimensions it).
+        ''' </summary>
         Public Function CavityAxis(ByRef oAxis As MathVector) As Boolean
             Dim n() As Double = FaceNormal()
             If n Is Nothing OrElse MathUtil() Is Nothing Then Return MyBase.GetCavityAxis(oAxis)
-            oAxis = CType(MathUtil.CreateVector(New Double() {-n(0), -n(1), -n(2)}), MathVector)
+            Dim a() As Double = {-n(0), -n(1), -n(2)}
+            Dim o As Sketch = Nothing
+            Dim beta As Double = AngleBeta * Math.PI / 180, alpha As Double = AngleAlpha * Math.PI / 180
+            If beta <> 0 AndAlso GetCavityOffsetSketch(o) Then
+                Dim t As MathTransform = CType(o.ModelToSketchTransform.Inverse, MathTransform)
+                Dim u() As Double = CType(CType(CType(MathUtil.CreateVector(New Double() {Math.Cos(alpha), Math.Sin(alpha), 0}), MathVector).MultiplyTransform(t), MathVector).ArrayData, Double())
+                For i As Integer = 0 To 2
+                    a(i) = a(i) * Math.Cos(beta) + u(i) * Math.Sin(beta)
+                Next
+            End If
+            oAxis = CType(MathUtil.CreateVector(a), MathVector)
             Return True
         End Function
 
@@ -970,11 +990,26 @@ Namespace VESTReadCavityData980.Extensions.classes
 
         ''' <summary>
         ''' Moves the cavity so that its centre is NewCenter (model coordinates): the insertion
-        ''' point on the face sketch and the placement point on the offset sketch move with it.
+        ''' point on the face sketch and the placement point on the offset sketch move with it. The
+        ''' parent of a footprint moves the footprint's reference sketch with it, to which the
+        ''' points of its cavities and bolt holes are tied. What is tied to the cavity (its
+        ''' footprint's members, its undercuts, slots and grooves) follows on the rebuild.
         ''' </summary>
         Public Function MoveCavity(ByVal NewCenter As MathPoint, Optional ByVal IsSunCavity As Boolean = False) As Boolean
             If NewCenter Is Nothing Then Return False
             Dim moved As Boolean = False
+            Dim fp As Sketch = Nothing, old As MathPoint = Nothing
+            If oModel IsNot Nothing AndAlso IsFootPrint AndAlso FootPrintID = CavityID AndAlso GetReferencedSketch("FOOTPRINTREFFEATUREID-", fp) AndAlso CavityCenterModelCord(old) Then
+                Dim a() As Double = CType(CType(old.MultiplyTransform(fp.ModelToSketchTransform), MathPoint).ArrayData, Double())
+                Dim b() As Double = CType(CType(NewCenter.MultiplyTransform(fp.ModelToSketchTransform), MathPoint).ArrayData, Double())
+                Dim skf As Feature = fp
+                oModel.ClearSelection2(True)
+                skf.Select2(False, 0)
+                oModel.EditSketch()
+                oModel.SketchModifyTranslate(a(0), a(1), b(0), b(1))
+                oModel.InsertSketch2(True)
+                moved = True
+            End If
             For Each prefix As String In {"Cavity-ID-", "PLANEPLACEMENTSKETCH-"}
                 Dim o As Sketch = Nothing
                 If GetReferencedSketch(prefix, o) Then
@@ -1000,7 +1035,8 @@ Namespace VESTReadCavityData980.Extensions.classes
 
         ''' <summary>
         ''' Moves a whole footprint so that this member's centre lands on NewCenter: every cavity of
-        ''' the footprint moves by the same offset.
+        ''' the footprint moves by the same offset (those tied to the parent follow it; the others
+        ''' are moved one by one).
         ''' </summary>
         Public Function MoveFootprintUsingChildCavity(ByVal NewCenter As MathPoint, Optional ByVal IsSunCavity As Boolean = False) As Boolean
             Dim old As MathPoint = Nothing
@@ -1009,15 +1045,23 @@ Namespace VESTReadCavityData980.Extensions.classes
             Dim members As New Collection
             GetAllCavitiesOfFootprint(members)
             If members.Count = 0 Then Return MoveCavity(NewCenter, IsSunCavity)
-            Dim ok As Boolean = True
+            Dim targets As New List(Of KeyValuePair(Of CavityData, Double()))
             For Each f As Feature In members
                 Dim cd As New CavityData(swApp, f, oModel, oLengthUnit)
                 Dim c As MathPoint = Nothing
                 If cd.CavityCenterModelCord(c) Then
                     Dim a() As Double = CType(c.ArrayData, Double())
-                    Dim target As MathPoint = CType(MathUtil.CreatePoint(New Double() {a(0) + n(0) - o(0), a(1) + n(1) - o(1), a(2) + n(2) - o(2)}), MathPoint)
-                    ok = cd.MoveCavity(target, cd.IsSunCavity) AndAlso ok
+                    targets.Add(New KeyValuePair(Of CavityData, Double())(cd, New Double() {a(0) + n(0) - o(0), a(1) + n(1) - o(1), a(2) + n(2) - o(2)}))
                 End If
+            Next
+            Dim ok As Boolean = True
+            For Each t As KeyValuePair(Of CavityData, Double()) In targets
+                Dim c As MathPoint = Nothing
+                If t.Key.CavityCenterModelCord(c) Then
+                    Dim a() As Double = CType(c.ArrayData, Double())
+                    If Math.Abs(a(0) - t.Value(0)) + Math.Abs(a(1) - t.Value(1)) + Math.Abs(a(2) - t.Value(2)) < 0.000000001 Then Continue For
+                End If
+                ok = t.Key.MoveCavity(CType(MathUtil.CreatePoint(t.Value), MathPoint), t.Key.IsSunCavity) AndAlso ok
             Next
             Return ok
         End Function

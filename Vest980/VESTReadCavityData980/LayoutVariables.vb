@@ -20,7 +20,17 @@ Namespace VESTReadCavityData980.Extensions.classes
         Private swApp As SldWorks
         Private oModel As ModelDoc2
 
-        Public Property UseStandardDiameter As Boolean
+        ''' <summary>
+        ''' The add-in's setting "use standard diameters", for the whole application: drills are sized
+        ''' to a tool of the tool library (PickTool). On unless the add-in turns it off.
+        ''' </summary>
+        Public Shared Property UseStandardDiameterSetting As Boolean = True
+        ''' <summary>Whether drills are sized to a tool of the tool library: the add-in's setting.</summary>
+        Public ReadOnly Property UseStandardDiameter As Boolean
+            Get
+                Return UseStandardDiameterSetting
+            End Get
+        End Property
         Public Property IsFullBoreDepth As Boolean
         Public Property BrowserGroupByFace As Boolean
         Public Property CircleForSuppressedFootprintCavities As Boolean
@@ -429,23 +439,33 @@ Namespace VESTReadCavityData980.Extensions.classes
             End If
             If cavities.Count = 0 Then cavities.Add(cd)
             For Each c As CavityData In cavities
-                If c.swFeature IsNot Nothing AndAlso Not list.Contains(c.swFeature) Then list.Add(c.swFeature)
+                ' The cavity and, when asked, its undercuts, slots and O-ring grooves: each with what it was built from.
+                Dim own As New List(Of CavityData) From {c}
                 If WithAttached Then
                     For Each coll As Collection In {c.GetAllUnderCutsAttachedToCavity, c.GetAllSlotSketchesAttachedToCavity}
                         For Each f As Feature In coll
-                            If Not list.Contains(f) Then list.Add(f)
+                            own.Add(New CavityData(swApp, f, Model, swLengthUnit_e.swMM))
                         Next
                     Next
-                    For Each o As CavityData In c.GetAllORingGroovesAttachedToCavity
-                        If Not list.Contains(o.swFeature) Then list.Add(o.swFeature)
-                    Next
+                    own.AddRange(c.GetAllORingGroovesAttachedToCavity.Cast(Of CavityData))
                 End If
-                If WithReferences Then
-                    For Each prefix As String In {"WORKPLANEID-", "PLANEPLACEMENTSKETCH-", "OFFSETPLANEID-", "Cavity-ID-", "FOOTPRINTREFFEATUREID-", "EID-", "ENVELOPESKETCHID"}
-                        Dim f As Feature = c.FindReferencedFeature(prefix)
-                        If f IsNot Nothing AndAlso Not list.Contains(f) Then list.Add(f)
-                    Next
-                End If
+                For Each o As CavityData In own
+                    If o.swFeature IsNot Nothing AndAlso Not list.Contains(o.swFeature) Then list.Add(o.swFeature)
+                    If WithReferences Then
+                        For Each prefix As String In {"WORKPLANEID-", "PLANEPLACEMENTSKETCH-", "OFFSETPLANEID-", "Cavity-ID-", "FOOTPRINTREFFEATUREID-", "EID-", "ENVELOPESKETCHID"}
+                            Dim f As Feature = o.FindReferencedFeature(prefix)
+                            If f IsNot Nothing AndAlso Not list.Contains(f) Then list.Add(f)
+                        Next
+                        ' A bolt-hole group's attributes on the faces of its holes (CavityByRevolution.AddAttributesForFPBHs).
+                        Dim faces As Object() = If(o.swFeature Is Nothing, Nothing, TryCast(o.swFeature.GetFaces, Object()))
+                        For Each face As Object In If(faces, New Object() {})
+                            For Each setName As String In {"MDToolsGroupBH", "MDToolsGroupBH1"}
+                                Dim att As Feature = TryCast(CType(face, Entity).FindAttribute(swApp.DefineAttribute(setName), 0), Feature)
+                                If att IsNot Nothing AndAlso Not list.Contains(att) Then list.Add(att)
+                            Next
+                        Next
+                    End If
+                Next
             Next
             Return list
         End Function
@@ -460,7 +480,10 @@ Namespace VESTReadCavityData980.Extensions.classes
             Dim m As ModelDoc2 = ModelOf(swApp, Model)
             Dim f As Feature = TryCast(Feature, Feature)
             If m Is Nothing OrElse f Is Nothing Then Return False
-            Dim list As List(Of Feature) = FeaturesToChange(swApp, m, f, DeleteAttached, DeleteReferences, WholeFootprint)
+            Return DeleteFeatures(m, FeaturesToChange(swApp, m, f, DeleteAttached, DeleteReferences, WholeFootprint))
+        End Function
+
+        Private Shared Function DeleteFeatures(ByVal m As ModelDoc2, ByVal list As List(Of Feature)) As Boolean
             m.ClearSelection2(True)
             Dim selected As Boolean = False
             For Each x As Feature In list
@@ -472,11 +495,21 @@ Namespace VESTReadCavityData980.Extensions.classes
             Return ok
         End Function
 
-        ''' <summary>Deletes one cavity (as DeleteCavityOrFootPrint), the cavity's data given or read.</summary>
-        Public Function DeleteCavity(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, ByVal WholeFootprint As Boolean, ByVal DeleteReferences As Boolean,
+        ''' <summary>
+        ''' Deletes one cavity (as DeleteCavityOrFootPrint, never the other cavities of its
+        ''' footprint), the cavity's data given or read. IsFootPrintParent: the cavity is a
+        ''' footprint's parent that is made again (EditCavity.ReCreateChildFpCavityToRev), so the
+        ''' footprint's sketch, which holds the members' points and becomes the new parent's, stays.
+        ''' </summary>
+        Public Function DeleteCavity(ByVal swApp As SldWorks, ByVal Model As Object, ByVal Feature As Object, ByVal IsFootPrintParent As Boolean, ByVal DeleteReferences As Boolean,
                                      Optional ByVal Cavity As CavityData = Nothing, Optional ByVal DeleteAttached As Boolean = True) As Boolean
             If Feature Is Nothing AndAlso Cavity IsNot Nothing Then Feature = Cavity.swFeature
-            Return DeleteCavityOrFootPrint(swApp, Model, Feature, WholeFootprint, DeleteReferences, DeleteAttached)
+            Dim m As ModelDoc2 = ModelOf(swApp, Model)
+            Dim f As Feature = TryCast(Feature, Feature)
+            If m Is Nothing OrElse f Is Nothing Then Return False
+            Dim list As List(Of Feature) = FeaturesToChange(swApp, m, f, DeleteAttached, DeleteReferences, False)
+            If IsFootPrintParent Then list.Remove(New CavityData(swApp, f, m, swLengthUnit_e.swMM).FindReferencedFeature("FOOTPRINTREFFEATUREID-"))
+            Return DeleteFeatures(m, list)
         End Function
 
         ''' <summary>Deletes every cavity of a collection (features or cavity data); False when any one fails.</summary>

@@ -83,6 +83,10 @@ Namespace SolidWorks.Interop.sldworks
         Friend Specific As Object
         Friend Definition As Object
         Friend MaterialValues As Object
+        ''' <summary>A cut's tool: the boxes it takes as its sketch and definition now stand (min x, y, z, max x, y, z each).</summary>
+        Friend Tool As Func(Of Double()())
+        ''' <summary>The error a cut reports when its tool misses the body (any code but none: the stand-in knows no other failure).</summary>
+        Friend Const ErrorMissesBody As Integer = 1
 
         Friend Sub New(ByVal doc As ModelDoc2, ByVal name As String, ByVal typeName As String)
             Me.Doc = doc
@@ -193,14 +197,25 @@ Namespace SolidWorks.Interop.sldworks
             Return Nothing
         End Function
 
+        ''' <summary>The dimensions of the feature, then those of the sketches it absorbed.</summary>
+        Private Function DisplayedDimensions() As List(Of Dimension)
+            Dim l As New List(Of Dimension)(Dimensions)
+            For Each s As Feature In SubFeatures
+                If TypeOf s Is Sketch Then l.AddRange(s.Dimensions)
+            Next
+            Return l
+        End Function
+
         Public Function GetFirstDisplayDimension() As Object
-            If Dimensions.Count = 0 Then Return Nothing
-            Return Dimensions(0).Display
+            Dim l As List(Of Dimension) = DisplayedDimensions()
+            If l.Count = 0 Then Return Nothing
+            Return l(0).Display
         End Function
 
         Public Function GetNextDisplayDimension(ByVal DispDim As Object) As Object
-            For i As Integer = 0 To Dimensions.Count - 2
-                If Dimensions(i).Display Is DispDim Then Return Dimensions(i + 1).Display
+            Dim l As List(Of Dimension) = DisplayedDimensions()
+            For i As Integer = 0 To l.Count - 2
+                If l(i).Display Is DispDim Then Return l(i + 1).Display
             Next
             Return Nothing
         End Function
@@ -241,13 +256,15 @@ Namespace SolidWorks.Interop.sldworks
             Return l.ToArray()
         End Function
 
+        ''' <summary>An error when the feature is a cut, not suppressed, whose tool misses the body.</summary>
         Public Function GetErrorCode() As Integer
-            Return swFeatureError_e.swFeatureErrorNone
+            If Tool Is Nothing OrElse Suppressed OrElse Doc Is Nothing OrElse Tool().All(Function(b) Doc.FeatureManager.Touches(b)) Then Return swFeatureError_e.swFeatureErrorNone
+            Return ErrorMissesBody
         End Function
 
         Public Function GetErrorCode2(ByRef IsWarning As Boolean) As Integer
             IsWarning = False
-            Return swFeatureError_e.swFeatureErrorNone
+            Return GetErrorCode()
         End Function
 
         Public Function SetMaterialPropertyValues2(ByVal MaterialPropertyValues As Object, ByVal Config_opt As Integer, ByVal Config_names As Object) As Boolean
@@ -636,12 +653,22 @@ Namespace SolidWorks.Interop.sldworks
         Friend Display As DisplayDimension
         Private sysValue As Double
         Public Property DimensionLineDirection As Object
+        ''' <summary>The two sketch points a sketch dimension measures (else Nothing), its kind (0 aligned, 1 horizontal, 2 vertical), and where they stood and its value when it last held.</summary>
+        Friend Between() As SketchPoint
+        Friend Kind As Integer
+        Friend HeldAt()() As Double
+        Friend HeldValue As Double
 
         Friend Sub New(ByVal owner As Feature, ByVal name As String, ByVal value As Double)
             Me.Owner = owner
             Me.Name = name
             sysValue = value
             Display = New DisplayDimension(Me)
+        End Sub
+
+        Friend Sub Hold()
+            If Between IsNot Nothing Then HeldAt = {Between(0).PickPoint(), Between(1).PickPoint()}
+            HeldValue = sysValue
         End Sub
 
         Friend ReadOnly Property FullName As String

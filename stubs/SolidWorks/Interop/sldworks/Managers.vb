@@ -189,9 +189,17 @@ Namespace SolidWorks.Interop.sldworks
             Dim a0() As Double = sk.ToModel(axis.StartPoint.X, axis.StartPoint.Y, axis.StartPoint.Z)
             Dim a1() As Double = sk.ToModel(axis.EndPoint.X, axis.EndPoint.Y, axis.EndPoint.Z)
             Dim dir() As Double = MathVector.Norm(New Double() {a1(0) - a0(0), a1(1) - a0(1), a1(2) - a0(2)})
-            ' the revolved points: every sketch point and its mirror through the axis
-            Dim mn() As Double = {Double.MaxValue, Double.MaxValue, Double.MaxValue}
-            Dim mx() As Double = {Double.MinValue, Double.MinValue, Double.MinValue}
+            Dim f As Feature = MakeCut(sk, "Cut-Revolve", "RevCut", RevolveBox(sk, axis), dir, a0)
+            If f IsNot Nothing Then f.Tool = Function() {RevolveBox(sk, axis)}
+            Return f
+        End Function
+
+        ''' <summary>The box a full turn of the sketch about the axis line takes, as the sketch stands: every sketch point and its mirror through the axis (min x, y, z, max x, y, z).</summary>
+        Private Shared Function RevolveBox(ByVal sk As Sketch, ByVal axis As SketchSegment) As Double()
+            Dim a0() As Double = sk.ToModel(axis.StartPoint.X, axis.StartPoint.Y, axis.StartPoint.Z)
+            Dim a1() As Double = sk.ToModel(axis.EndPoint.X, axis.EndPoint.Y, axis.EndPoint.Z)
+            Dim dir() As Double = MathVector.Norm(New Double() {a1(0) - a0(0), a1(1) - a0(1), a1(2) - a0(2)})
+            Dim box() As Double = {Double.MaxValue, Double.MaxValue, Double.MaxValue, Double.MinValue, Double.MinValue, Double.MinValue}
             For Each p As SketchPoint In sk.Points
                 Dim m() As Double = sk.ToModel(p.X, p.Y, p.Z)
                 Dim t As Double = (m(0) - a0(0)) * dir(0) + (m(1) - a0(1)) * dir(1) + (m(2) - a0(2)) * dir(2)
@@ -200,11 +208,11 @@ Namespace SolidWorks.Interop.sldworks
                 For k As Integer = 0 To 2
                     ' a circle of radius r about the axis reaches r * sqrt(1 - dir(k)^2) along axis k
                     Dim reach As Double = r * Math.Sqrt(Math.Max(0, 1 - dir(k) * dir(k)))
-                    mn(k) = Math.Min(mn(k), foot(k) - reach)
-                    mx(k) = Math.Max(mx(k), foot(k) + reach)
+                    box(k) = Math.Min(box(k), foot(k) - reach)
+                    box(k + 3) = Math.Max(box(k + 3), foot(k) + reach)
                 Next
             Next
-            Return MakeCut(sk, "Cut-Revolve", "RevCut", mn, mx, dir, a0)
+            Return box
         End Function
 
         ''' <summary>An extruded cut from the selected (or open) sketch, D1 deep against the sketch's normal (Flip turns it); Nothing when it misses the block.</summary>
@@ -223,7 +231,19 @@ Namespace SolidWorks.Interop.sldworks
             If doc.ActiveSketch Is sk Then doc.ActiveSketch = Nothing
             Dim toModel As MathTransform = CType(sk.ModelToSketch.Inverse(), MathTransform)
             Dim n() As Double = MathVector.Norm(toModel.ApplyVector(New Double() {0, 0, If(Flip, 1, -1)}))
-            ' the swept points: every sketch point (an arc's reach its radius) and its copy D1 along n
+            Dim f As Feature = MakeCut(sk, "Cut-Extrude", "Cut", ExtrudeBox(sk, Flip, D1), n, toModel.ApplyPoint(New Double() {sk.Points(0).X, sk.Points(0).Y, sk.Points(0).Z}))
+            If f IsNot Nothing Then
+                f.Definition = New ExtrudeFeatureData2 With {.Thickness = D1}
+                f.Tool = Function() {ExtrudeBox(sk, Flip, CType(f.Definition, ExtrudeFeatureData2).Thickness)}
+            End If
+            Return f
+        End Function
+
+        ''' <summary>The box the sketch swept Depth against its normal (Flip turns it) takes, as the sketch stands (min x, y, z, max x, y, z).</summary>
+        Private Shared Function ExtrudeBox(ByVal sk As Sketch, ByVal Flip As Boolean, ByVal Depth As Double) As Double()
+            Dim toModel As MathTransform = CType(sk.ModelToSketch.Inverse(), MathTransform)
+            Dim n() As Double = MathVector.Norm(toModel.ApplyVector(New Double() {0, 0, If(Flip, 1, -1)}))
+            ' the swept points: every sketch point (an arc's reach its radius) and its copy Depth along n
             Dim pts As New List(Of Double())
             For Each p As SketchPoint In sk.Points
                 pts.Add(New Double() {p.X, p.Y, p.Z})
@@ -232,23 +252,21 @@ Namespace SolidWorks.Interop.sldworks
                 Dim r As Double = a.GetRadius()
                 pts.AddRange({New Double() {a.CenterPoint.X - r, a.CenterPoint.Y - r, 0}, New Double() {a.CenterPoint.X + r, a.CenterPoint.Y + r, 0}})
             Next
-            Dim mn() As Double = {Double.MaxValue, Double.MaxValue, Double.MaxValue}
-            Dim mx() As Double = {Double.MinValue, Double.MinValue, Double.MinValue}
+            Dim box() As Double = {Double.MaxValue, Double.MaxValue, Double.MaxValue, Double.MinValue, Double.MinValue, Double.MinValue}
             For Each p() As Double In pts
                 Dim m() As Double = toModel.ApplyPoint(p)
                 For k As Integer = 0 To 2
-                    mn(k) = Math.Min(mn(k), Math.Min(m(k), m(k) + n(k) * D1))
-                    mx(k) = Math.Max(mx(k), Math.Max(m(k), m(k) + n(k) * D1))
+                    box(k) = Math.Min(box(k), Math.Min(m(k), m(k) + n(k) * Depth))
+                    box(k + 3) = Math.Max(box(k + 3), Math.Max(m(k), m(k) + n(k) * Depth))
                 Next
             Next
-            Dim f As Feature = MakeCut(sk, "Cut-Extrude", "Cut", mn, mx, n, toModel.ApplyPoint(pts(0)))
-            If f IsNot Nothing Then f.Definition = New ExtrudeFeatureData2 With {.Thickness = D1}
-            Return f
+            Return box
         End Function
 
-        ''' <summary>A cut feature made from a sketch: the sketch goes under it, and it gets one (curved) face over the box it removes.</summary>
-        Friend Function MakeCut(ByVal sk As Sketch, ByVal prefix As String, ByVal typeName As String, ByVal mn() As Double, ByVal mx() As Double, ByVal dir() As Double, ByVal pointOn() As Double) As Feature
-            If Not Touches(mn, mx) Then Return Nothing
+        ''' <summary>A cut feature made from a sketch and the box its tool takes (min x, y, z, max x, y, z): the sketch goes under it, and it gets one (curved) face over the box it removes; Nothing when it misses the block.</summary>
+        Friend Function MakeCut(ByVal sk As Sketch, ByVal prefix As String, ByVal typeName As String, ByVal tool() As Double, ByVal dir() As Double, ByVal pointOn() As Double) As Feature
+            If Not Touches(tool) Then Return Nothing
+            Dim mn() As Double = {tool(0), tool(1), tool(2)}, mx() As Double = {tool(3), tool(4), tool(5)}
             ' the face lies where the cut meets the body
             If doc.Bodies.Count > 0 Then
                 Dim box() As Double = CType(doc.Bodies(0).GetBodyBox(), Double())
@@ -278,13 +296,32 @@ Namespace SolidWorks.Interop.sldworks
             Return f
         End Function
 
-        Private Function Touches(ByVal mn() As Double, ByVal mx() As Double) As Boolean
+        ''' <summary>Whether a tool's box (min x, y, z, max x, y, z) meets the block; a box with a corner that is no number meets nothing.</summary>
+        Friend Function Touches(ByVal tool() As Double) As Boolean
             If doc.Bodies.Count = 0 Then Return True
             Dim box() As Double = CType(doc.Bodies(0).GetBodyBox(), Double())
             For k As Integer = 0 To 2
-                If mx(k) < box(k) - 0.000000001 OrElse mn(k) > box(k + 3) + 0.000000001 Then Return False
+                If Not (tool(k + 3) >= box(k) - 0.000000001 AndAlso tool(k) <= box(k + 3) + 0.000000001) Then Return False
             Next
             Return True
+        End Function
+
+        ''' <summary>The box a hole takes from its point on the start face against the face's normal n: as deep as its elements go, as wide as the widest (min x, y, z, max x, y, z).</summary>
+        Private Shared Function HoleBox(ByVal at() As Double, ByVal n() As Double, ByVal elements As Object) As Double()
+            Dim depth As Double = 0, dia As Double = 0
+            For Each e As Object In If(TryCast(elements, Array), New Object() {})
+                Dim el As AdvancedHoleElementData = TryCast(e, AdvancedHoleElementData)
+                If el Is Nothing Then Continue For
+                depth += Math.Max(el.BlindDepth, el.Length)
+                dia = Math.Max(dia, el.Diameter)
+            Next
+            Dim box(5) As Double
+            For k As Integer = 0 To 2
+                Dim reach As Double = dia / 2 * Math.Sqrt(Math.Max(0, 1 - n(k) * n(k)))
+                box(k) = Math.Min(at(k), at(k) - n(k) * depth) - reach
+                box(k + 3) = Math.Max(at(k), at(k) - n(k) * depth) + reach
+            Next
+            Return box
         End Function
 
         ''' <summary>A hole from its elements (steps), into the selected face or plane at the pick point (or at a selected sketch point).</summary>
@@ -308,7 +345,7 @@ Namespace SolidWorks.Interop.sldworks
                 If TypeOf s.Obj Is SketchPoint Then at = CType(s.Obj, SketchPoint).PickPoint()
             Next
             If start Is Nothing OrElse at Is Nothing Then Return Nothing
-            Dim depth As Double = 0, dia As Double = 0
+            Dim dia As Double = 0
             Dim elements As New List(Of Object)
             If TypeOf NearSideElements Is Array Then
                 For Each e As Object In CType(NearSideElements, Array)
@@ -316,26 +353,18 @@ Namespace SolidWorks.Interop.sldworks
                     Dim el As AdvancedHoleElementData = TryCast(e, AdvancedHoleElementData)
                     If el IsNot Nothing Then
                         elements.Add(el)
-                        depth += Math.Max(el.BlindDepth, el.Length)
                         dia = Math.Max(dia, el.Diameter)
                     End If
                 Next
             End If
             If elements.Count = 0 Then Return Nothing
-            Dim bottom() As Double = {at(0) - n(0) * depth, at(1) - n(1) * depth, at(2) - n(2) * depth}
-            Dim mn(2), mx(2) As Double
-            For k As Integer = 0 To 2
-                Dim reach As Double = dia / 2 * Math.Sqrt(Math.Max(0, 1 - n(k) * n(k)))
-                mn(k) = Math.Min(at(k), bottom(k)) - reach
-                mx(k) = Math.Max(at(k), bottom(k)) + reach
-            Next
             ' its position sketch: one point on the face
             Dim sk As New Sketch(doc, doc.NextName("Sketch"), ModelDoc2.SketchTransformOn(start), start)
             Dim skf As Feature = sk
             Dim local() As Double = sk.ModelToSketch.ApplyPoint(at)
             sk.NewPoint(local(0), local(1), 0, True)
             doc.AddFeature(skf)
-            Dim f As Feature = MakeCut(sk, "Advanced Hole", "AdvHoleWzd", mn, mx, n, at)
+            Dim f As Feature = MakeCut(sk, "Advanced Hole", "AdvHoleWzd", HoleBox(at, n, elements.ToArray()), n, at)
             If f Is Nothing Then
                 doc.RemoveFeature(skf)
                 Return Nothing
@@ -343,6 +372,8 @@ Namespace SolidWorks.Interop.sldworks
             Dim data As New AdvancedHoleFeatureData
             data.SetNearSideElements(elements.ToArray())
             f.Definition = data
+            ' its tool: the hole at each point of its position sketch, with its elements as they stand
+            f.Tool = Function() sk.Points.Where(Function(p) p.Standalone).Select(Function(p) HoleBox(p.PickPoint(), n, CType(f.Definition, AdvancedHoleFeatureData).GetNearSideElements())).ToArray()
             If owner IsNot Nothing Then f.Parents.Add(owner)
             doc.FitHoleFaces(f, sk, dia / 2)
             Return f

@@ -253,11 +253,14 @@ Namespace SolidWorks.Interop.sldworks
 
         ' ---- rebuild, display and undo: nothing to do in the stand-in ----
 
+        ''' <summary>A rebuild keeps the ties between sketches (Sketch.HoldTies); no geometry is made again.</summary>
         Public Function EditRebuild3() As Boolean
+            Sketch.HoldTies(Me)
             Return True
         End Function
 
         Public Sub EditRebuild()
+            Sketch.HoldTies(Me)
         End Sub
 
         Public Sub GraphicsRedraw2()
@@ -592,10 +595,10 @@ Namespace SolidWorks.Interop.sldworks
             Next
             If ents.Count = 0 Then Return
             sk.Relations.Add(New SketchRelation(RelationTypeOf(IdStr), ents))
-            ' a point tied to the point of another sketch that stands alone in the tree makes that sketch a parent of this one
+            ' a point tied to the point of another sketch (standing alone or absorbed in a feature) makes that sketch a parent of this one
             If ents.Count = 2 AndAlso ents.All(Function(e) TypeOf e Is SketchPoint AndAlso CType(e, SketchPoint).Standalone) Then
                 For Each e As SketchPoint In ents
-                    If e.Sketch IsNot sk AndAlso e.Sketch.ParentFeature Is Nothing AndAlso Not sk.Parents.Contains(e.Sketch) Then sk.Parents.Add(e.Sketch)
+                    If e.Sketch IsNot sk AndAlso Not sk.Parents.Contains(e.Sketch) Then sk.Parents.Add(e.Sketch)
                 Next
             End If
         End Sub
@@ -682,12 +685,16 @@ Namespace SolidWorks.Interop.sldworks
             Dim sk As Sketch = SketchInWork()
             If sk Is Nothing OrElse sk.Feature Is Nothing Then Return Nothing
             Dim pts As New List(Of Double())
+            Dim points As New List(Of SketchPoint)
             Dim arc As SketchArc = Nothing
             Dim lines As New List(Of SketchSegment)
             For Each s As SelectedItem In Selection
                 If TypeOf s.Obj Is SketchPoint Then
                     Dim p As SketchPoint = CType(s.Obj, SketchPoint)
-                    pts.Add(New Double() {p.X, p.Y})
+                    ' a point of another sketch is measured where it lies in this one
+                    Dim at() As Double = If(p.Sketch Is sk, New Double() {p.X, p.Y}, sk.ModelToSketch.ApplyPoint(p.PickPoint()))
+                    pts.Add(New Double() {at(0), at(1)})
+                    points.Add(p)
                 ElseIf TypeOf s.Obj Is SketchArc Then
                     arc = CType(s.Obj, SketchArc)
                 ElseIf TypeOf s.Obj Is SketchSegment Then
@@ -724,6 +731,21 @@ Namespace SolidWorks.Interop.sldworks
             Dim d As New Dimension(sk.Feature, "D" & (sk.Feature.Dimensions.Count + 1), value)
             d.IsAngle = isAngle
             d.Display.Annotation.SetPosition(X, Y, Z)
+            ' its line in the model: from the first point to the second (along the sketch's X or Y for
+            ' a horizontal or vertical one), else along the first line, else the sketch's X
+            Dim dir() As Double = {1, 0, 0}
+            If pts.Count >= 2 AndAlso lines.Count = 0 Then
+                dir = {If(kind = 2, 0, pts(1)(0) - pts(0)(0)), If(kind = 1, 0, pts(1)(1) - pts(0)(1)), 0}
+                If kind < 3 AndAlso points.Count = 2 Then
+                    d.Between = points.ToArray()
+                    d.Kind = kind
+                End If
+            ElseIf lines.Count > 0 Then
+                dir = {lines(0).EndPoint.X - lines(0).StartPoint.X, lines(0).EndPoint.Y - lines(0).StartPoint.Y, 0}
+            End If
+            If dir(0) = 0 AndAlso dir(1) = 0 Then dir = {1, 0, 0}
+            d.DimensionLineDirection = New MathVector(MathVector.Norm(CType(sk.ModelToSketch.Inverse(), MathTransform).ApplyVector(dir)))
+            d.Hold()
             sk.Feature.Dimensions.Add(d)
             Return d.Display
         End Function

@@ -1,4 +1,5 @@
-' Stand-in for the CAD host: sketches with their points, segments, relations and dimensions.
+' Stand-in for the CAD host: sketches with their points, segments, relations and dimensions, and the
+' ties between sketches that a rebuild keeps.
 Imports SolidWorks.Interop.swconst
 
 Namespace SolidWorks.Interop.sldworks
@@ -113,6 +114,101 @@ Namespace SolidWorks.Interop.sldworks
         ''' <summary>A sketch point (in sketch coordinates) in model space.</summary>
         Friend Function ToModel(ByVal x As Double, ByVal y As Double, ByVal z As Double) As Double()
             Return CType(ModelToSketch.Inverse(), MathTransform).ApplyPoint(New Double() {x, y, z})
+        End Function
+
+        ''' <summary>
+        ''' What a rebuild keeps of the ties between sketches (the stand-in solves nothing else). A
+        ''' point of a sketch tied to a point of another sketch follows it: made coincident, it keeps
+        ''' the offset it had when that point has moved; dimensioned from it, it is put at the
+        ''' dimension's value from it (along the sketch's X or Y for a horizontal or vertical one, on
+        ''' the side it was) when that point has moved or the value has changed. A sketch with one
+        ''' tied point moves whole with it (what it holds is taken as laid out from that point); a
+        ''' hole follows the points of its position sketch. The tied point is the one of the sketch
+        ''' that holds the relation or dimension.
+        ''' </summary>
+        Friend Shared Sub HoldTies(ByVal doc As ModelDoc2)
+            Dim sketches As List(Of Sketch) = doc.AllFeatures().OfType(Of Sketch)().ToList()
+            For pass As Integer = 0 To sketches.Count
+                Dim moved As New List(Of Sketch)
+                For Each sk As Sketch In sketches
+                    ' where the tied points of this sketch go (sketch coordinates)
+                    Dim tied As New List(Of SketchPoint)
+                    Dim goes As New Dictionary(Of SketchPoint, Double())
+                    For Each r As SketchRelation In sk.Relations
+                        Dim i As Integer = FollowerIndex(sk, r.Entities)
+                        If i < 0 OrElse r.RelationType <> swConstraintType_e.swConstraintType_COINCIDENT Then Continue For
+                        Dim p As SketchPoint = CType(r.Entities(i), SketchPoint), q As SketchPoint = CType(r.Entities(1 - i), SketchPoint)
+                        If Not tied.Contains(p) Then tied.Add(p)
+                        If Distance(q.PickPoint(), r.HeldAt(1 - i)) > 0.000000001 Then goes(p) = sk.Follow(p, q, r.HeldAt(i), r.HeldAt(1 - i), goes)
+                    Next
+                    For Each d As Dimension In sk.Dimensions
+                        Dim i As Integer = If(d.Between Is Nothing, -1, FollowerIndex(sk, d.Between))
+                        If i < 0 Then Continue For
+                        Dim p As SketchPoint = d.Between(i), q As SketchPoint = d.Between(1 - i)
+                        If Not tied.Contains(p) Then tied.Add(p)
+                        If Distance(q.PickPoint(), d.HeldAt(1 - i)) <= 0.000000001 AndAlso Math.Abs(d.SystemValue - d.HeldValue) <= 0.000000001 Then Continue For
+                        Dim at() As Double = sk.Follow(p, q, d.HeldAt(i), d.HeldAt(1 - i), goes)
+                        Dim lead() As Double = sk.ModelToSketch.ApplyPoint(q.PickPoint())
+                        Dim v As Double = Math.Abs(d.SystemValue)
+                        If d.Kind = 1 Then
+                            at(0) = lead(0) + If(at(0) < lead(0), -v, v)
+                        ElseIf d.Kind = 2 Then
+                            at(1) = lead(1) + If(at(1) < lead(1), -v, v)
+                        Else
+                            Dim l As Double = Math.Sqrt((at(0) - lead(0)) ^ 2 + (at(1) - lead(1)) ^ 2)
+                            If l > 0 Then at = New Double() {lead(0) + (at(0) - lead(0)) / l * v, lead(1) + (at(1) - lead(1)) / l * v, at(2)}
+                        End If
+                        goes(p) = at
+                    Next
+                    If goes.Count > 0 Then
+                        If tied.Count = 1 Then
+                            Dim p As SketchPoint = tied(0)
+                            Dim dx As Double = goes(p)(0) - p.X, dy As Double = goes(p)(1) - p.Y, dz As Double = goes(p)(2) - p.Z
+                            For Each o As SketchPoint In sk.Points
+                                o.SetCoords(o.X + dx, o.Y + dy, o.Z + dz)
+                            Next
+                        Else
+                            For Each kv As KeyValuePair(Of SketchPoint, Double()) In goes
+                                kv.Key.SetCoords(kv.Value(0), kv.Value(1), kv.Value(2))
+                            Next
+                        End If
+                        moved.Add(sk)
+                    End If
+                    For Each r As SketchRelation In sk.Relations
+                        r.Hold()
+                    Next
+                    For Each d As Dimension In sk.Dimensions
+                        d.Hold()
+                    Next
+                Next
+                For Each sk As Sketch In moved
+                    If sk.ParentFeature IsNot Nothing AndAlso sk.ParentFeature.TypeName = "AdvHoleWzd" Then doc.FitHoleFaces(sk.ParentFeature, sk, 0)
+                Next
+                If moved.Count = 0 Then Exit For
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Where point p of this sketch goes (sketch coordinates) when the point q it is tied to has
+        ''' moved: as far from q as it was held (at "was", q at "from", model), unless a tie met
+        ''' before has already placed it.
+        ''' </summary>
+        Private Function Follow(ByVal p As SketchPoint, ByVal q As SketchPoint, ByVal was() As Double, ByVal from() As Double, ByVal goes As Dictionary(Of SketchPoint, Double())) As Double()
+            If goes.ContainsKey(p) Then Return CType(goes(p).Clone(), Double())
+            Dim lead() As Double = q.PickPoint()
+            Return ModelToSketch.ApplyPoint(New Double() {lead(0) + was(0) - from(0), lead(1) + was(1) - from(1), lead(2) + was(2) - from(2)})
+        End Function
+
+        ''' <summary>Of two points, the index of the one in this sketch when the other is in another sketch; else -1.</summary>
+        Private Shared Function FollowerIndex(ByVal sk As Sketch, ByVal entities As IList) As Integer
+            If entities.Count <> 2 OrElse Not TypeOf entities(0) Is SketchPoint OrElse Not TypeOf entities(1) Is SketchPoint Then Return -1
+            Dim a As Boolean = CType(entities(0), SketchPoint).Sketch Is sk, b As Boolean = CType(entities(1), SketchPoint).Sketch Is sk
+            If a = b Then Return -1
+            Return If(a, 0, 1)
+        End Function
+
+        Private Shared Function Distance(ByVal a() As Double, ByVal b() As Double) As Double
+            Return Math.Sqrt((a(0) - b(0)) ^ 2 + (a(1) - b(1)) ^ 2 + (a(2) - b(2)) ^ 2)
         End Function
     End Class
 
@@ -301,10 +397,20 @@ Namespace SolidWorks.Interop.sldworks
     Public Class SketchRelation
         Friend ReadOnly RelationType As Integer
         Friend ReadOnly Entities As New List(Of Object)
+        ''' <summary>Where its points stood in the model when it last held (Nothing for other entities).</summary>
+        Friend ReadOnly HeldAt As New List(Of Double())
 
         Friend Sub New(ByVal relationType As Integer, ByVal entities As IEnumerable(Of Object))
             Me.RelationType = relationType
             Me.Entities.AddRange(entities)
+            Hold()
+        End Sub
+
+        Friend Sub Hold()
+            HeldAt.Clear()
+            For Each e As Object In Entities
+                HeldAt.Add(If(TypeOf e Is SketchPoint, CType(e, SketchPoint).PickPoint(), Nothing))
+            Next
         End Sub
 
         Public Function GetRelationType() As Integer
@@ -343,6 +449,7 @@ Namespace SolidWorks.Interop.sldworks
                 If p.Sketch Is sketch AndAlso q.Sketch IsNot sketch Then
                     Dim at() As Double = sketch.ModelToSketch.ApplyPoint(q.PickPoint())
                     p.SetCoords(at(0), at(1), at(2))
+                    r.Hold()
                 End If
             End If
             Return r
