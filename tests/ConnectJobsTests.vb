@@ -388,4 +388,47 @@ Public Class ConnectJobsTests
         Assert.Equal(c2c, depth, 3)
     End Sub
 
+    ''' <summary>
+    ''' A drill hole of a D03 footprint (F1-P, 7.5 mm, 20 deep) is connected to a 10 mm drill from face A
+    ''' whose axis it crosses 50 mm below face B: it is drilled to that axis with the library's 6.8 drill.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectFromAFootprintDrillHoleTakesALibraryDrill()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(app, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+        Drill(app, part, "Face A", "C1", "10", "100", {0.0215, 0, 0})
+        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).ConnectToCavity(),
+                  Sub() part.Pick("F1-P face"),
+                  Sub() part.Pick("C1-DH face"),
+                  Sub() Find(Of Button)("frmConnectCavities", "cmdOK").PerformClick())
+        Dim hole As Feature = part.FeatureByName("F1-P")
+        Assert.Equal("6.8", Read(app, part, hole).GetDrillDia)
+        Assert.Equal(50.0, Val(Read(app, part, hole).GetDrillDepth), 4)
+        Assert.Equal(0.05, CType(CType(CType(hole.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).Last, AdvancedHoleElementData).BlindDepth, 6)
+    End Sub
+
+    ''' <summary>
+    ''' A drill on face B is connected to two drills whose axes cross 50 mm below face B, 20 mm off the
+    ''' drill in X and in Y: it moves above the crossing and is drilled 50 deep, as when it stood there.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectToTwoCavitiesDepthDoesNotDependOnWhereTheDrillStood()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Drill(app, part, "Face A", "C1", "8", "100", {0.02, 0, 0})
+        Drill(app, part, "Face E", "C2", "8", "120", {0, -0.02, 0})
+        Dim cav3 As Feature = Drill(app, part, "Face B", "C3", "8", "30")
+        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).ConnectToCavity(),
+                  Sub() part.Pick("C3-DH face"),
+                  Sub() part.Pick("C1-DH face"),
+                  Sub() Find(Of CheckBox)("frmConnectCavities", "chkConnectingCavity2").Checked = True,
+                  Sub() part.Pick("C2-DH face"),
+                  Sub() Find(Of Button)("frmConnectCavities", "cmdOK").PerformClick())
+        Dim c As MathPoint = Nothing
+        Assert.True(Read(app, part, cav3).CavityCenterModelCord(c))
+        Assert.Equal(New Double() {0.12, -0.095, 0}, CType(c.ArrayData, Double()).Select(Function(v) Math.Round(v, 9)))
+        Assert.Equal(50.0, Val(Read(app, part, cav3).GetDrillDepth), 4)
+    End Sub
+
 End Class

@@ -537,17 +537,20 @@ Public Class InsertJobsTests
     End Sub
 
     ''' <summary>
-    ''' The insert dialog ends after its insertion, so the command opens it again; in multiple mode it
-    ''' comes back for the next cavity.
+    ''' The insert dialog ends after its insertion, on a real and on a virtual part, and when the
+    ''' location is cancelled, so the command opens it again; in multiple mode it comes back for the
+    ''' next cavity.
     ''' </summary>
-    <Fact>
-    Public Sub InsertCavityRunsAgainAndComesBackInMultipleMode()
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub InsertCavityRunsAgainAndComesBackInMultipleMode(ByVal virtualPart As Boolean)
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
+        If virtualPart Then VelneNex.CommonFunctions.StoreVirtualPartAttribute(swApp, part)
         Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
         ' Whether the user sees the insert dialog, after each insertion and after the command again.
         Dim shown As New List(Of Boolean)
         Dim look = Sub() shown.Add(Application.OpenForms.Cast(Of Form).Any(Function(f) f.Name = "frmInsertCavity" AndAlso f.Visible))
+        ' No face: the location dialog is cancelled.
         Dim insert = Sub(id As String, multiple As Boolean, face As String)
                          Find(Of ListBox)("frmInsertCavity", "lstLibraryName").SelectedItem = "Ports and Plugs"
                          Find(Of ListBox)("frmInsertCavity", "lstCavityName").SelectedItem = "SAE-6"
@@ -555,20 +558,22 @@ Public Class InsertJobsTests
                          Find(Of CheckBox)("frmInsertCavity", "chkMutipleCavity").Checked = multiple
                          Find(Of Button)("frmInsertCavity", "cmdOK").PerformClick()
                          If Application.OpenForms("frmSpecifyLocation") IsNot Nothing Then
-                             part.Pick(face, False)
-                             Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick()
+                             If face IsNot Nothing Then part.Pick(face, False)
+                             Find(Of Button)("frmSpecifyLocation", If(face Is Nothing, "cmdCancel", "cmdOK")).PerformClick()
                          End If
                          look()
                      End Sub
-        WhileOpen(Sub()
-                      ec.InsertNewCavity()
-                      insert("P1", True, "Face A")
-                      insert("P2", False, "Face B")
-                      ec.InsertNewCavity()
-                      look()
-                  End Sub)
-        Assert.Equal({True, False, True}, shown)
-        Assert.Equal({"P1", "P2"}, Centres(swApp, part).Keys.ToArray())
+        RunModeless(Sub()
+                        ec.InsertNewCavity()
+                        insert("P1", True, "Face A")
+                        insert("P2", False, "Face B")
+                        ec.InsertNewCavity()
+                        insert("P3", False, Nothing)
+                        ec.InsertNewCavity()
+                        look()
+                    End Sub)
+        Assert.Equal({True, False, False, True}, shown)
+        Assert.Equal({"P1", "P2"}, New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part).Cast(Of CavityData).Select(Function(c) c.ComponentID))
     End Sub
 
     ''' <summary>

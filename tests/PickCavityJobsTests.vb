@@ -14,9 +14,9 @@ Public Class PickCavityJobsTests
 
     ''' <summary>
     ''' Puts a cavity on face A with CavityByRevolution (a 20 x 10 step over a 10 x 40 drill, port 1
-    ''' on net P, one machining row) and returns its feature, "C1-CV" (id and type).
+    ''' on net P, one machining row), tilted by beta (alpha then 15), and returns its feature, "C1-CV" (id and type).
     ''' </summary>
-    Private Shared Function InsertCavity(ByVal app As SldWorks, ByVal part As PartDoc, Optional ByVal id As String = "C1", Optional ByVal type As String = "CV") As Feature
+    Private Shared Function InsertCavity(ByVal app As SldWorks, ByVal part As PartDoc, Optional ByVal id As String = "C1", Optional ByVal type As String = "CV", Optional ByVal beta As Double = 0) As Feature
         part.Pick("Face A", False)
         Dim sm As SelectionMgr = part.SelectionManager
         Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
@@ -28,6 +28,7 @@ Public Class PickCavityJobsTests
         s.SetCircleDia(1, "10") : s.SetCircleDepth(1, "40") : s.SetCircleAngle(1, "118")
         s.NumberofPorts = 1 : s.SetPortNetName(1, "P")
         s.SetMachineOperation(1, "DRILL") : s.SetMachineDia(1, "10") : s.SetMachineDepth(1, "40")
+        s.AngleBeta = beta : If beta <> 0 Then s.AngleAlpha = 15
         Dim cbr As New CavityByRevolution(app, part, swLengthUnit_e.swMM)
         Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(pick), MathPoint)
         Assert.True(cbr.ReCreateCavity(face, point, s, id, New CCavityStructs))
@@ -194,6 +195,25 @@ Public Class PickCavityJobsTests
 
         Assert.Contains("greater than 20", messages.Single())
         Assert.Equal("20", Read(app, part, cav).GetCircleDia(0))
+    End Sub
+
+    ''' <summary>
+    ''' A counterbore on CV08-2 (a Hole Wizard cavity) puts its old first step, 1 deep, below the
+    ''' counterbore: its ports and its built-in undercut go 1 deeper.
+    ''' </summary>
+    <Fact>
+    Public Sub AddCounterBoreTakesTheUndercutDownWithThePorts()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(app, part, "Cartridge Valves", "CV08-2", "V1", "Face A", "40", "30")
+
+        PickCavity(app, part, SelectCavityCalloutID.AddCounterBore, part.FeatureByName("V1-CV"),
+                   Type("frmAddCounterBore", "TextDia", "32"),
+                   Type("frmAddCounterBore", "TextDepth", "2"),
+                   Click("frmAddCounterBore", "cmdOK"))
+
+        Assert.Equal("27", Read(app, part, "V1-CV").GetPortDepth(2))
+        Assert.Equal("27", Read(app, part, "V1_UC_1").Circle0Depth)
     End Sub
 
     ' ---- job 22: insert an offset hole ----
@@ -451,6 +471,25 @@ Public Class PickCavityJobsTests
                    Click("frmMachiningSequence", "cmdOK"))
 
         Assert.True(Read(app, part, "V1_UC_1").IsBulitInUC)
+        ' Its ports: the plug's and the cavity's two.
+        Assert.Equal(3, Read(app, part, "O1-CV").NumberofPorts)
+    End Sub
+
+    ''' <summary>
+    ''' An ID changed as Edit Cavity's OK changes it (ComponentID, then Update) reads back changed:
+    ''' a Hole Wizard cavity's and an inclined (revolved) one's.
+    ''' </summary>
+    <Fact>
+    Public Sub IDChangedAsEditCavityChangesItReadsBack()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        For Each cav As Feature In {InsertCavity(app, part, type:="DH", beta:=30), InsertCavity(app, part, "C2")}
+            Dim cd As CavityData = Read(app, part, cav)
+            cd.ComponentID = "E" & cd.ComponentID
+            cd.Update(True)
+        Next
+
+        Assert.Equal({"EC1", "EC2"}, Cavities(app, part).Cast(Of CavityData).Select(Function(c) c.ComponentID).ToArray)
     End Sub
 
 End Class

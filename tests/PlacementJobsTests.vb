@@ -61,6 +61,7 @@ Public Class PlacementJobsTests
                   Sub() Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick())
 
         Dim copy As CavityData = Read(swApp, part, "C2-DH")
+        Assert.Equal("C2", copy.ComponentID)
         Assert.Equal("B", copy.FaceLocation)
         Assert.Equal("10", copy.GetCircleDia(0))
         ' Placed where face B was picked, the original left where it was.
@@ -98,6 +99,7 @@ Public Class PlacementJobsTests
 
         Dim p1 As CavityData = Read(swApp, part, "F2-P1")
         Dim p2 As CavityData = Read(swApp, part, "F2-P2")
+        Assert.Equal({"F2", "F2"}, {p1.ComponentID, p2.ComponentID})
         Assert.Equal("B", p1.FaceLocation)
         Assert.Equal("B", p2.FaceLocation)
         Assert.NotEqual("FP-1", p1.FootPrintID)
@@ -204,16 +206,8 @@ Public Class PlacementJobsTests
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
         Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
-        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
-        Dim picked As New Collection
-        picked.Add(cavity)
 
-        WhileOpen(Sub() ec.MoveCavity(picked),
-                  Sub()
-                      Find(Of TextBox)("frmMove", "txtIncDistX").Text = "10"
-                      Find(Of TextBox)("frmMove", "txtIncDistY").Text = "5"
-                  End Sub,
-                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+        MoveBy(swApp, part, cavity, "10", "5")
 
         Dim moved() As Double = Centre(Read(swApp, part, "C1-DH"))
         Assert.Equal(0.11, moved(0), 9)
@@ -227,14 +221,11 @@ Public Class PlacementJobsTests
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
         Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
-        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
-        Dim picked As New Collection
-        picked.Add(cavity)
         Dim target As MathPoint = CType(CType(swApp.GetMathUtility, MathUtility).CreatePoint(New Double() {0.08, 0, -0.03}), MathPoint)
 
-        WhileOpen(Sub() ec.MoveCavity(picked),
-                  Sub() part.ModelViewManager.Manipulators(0).Drag(0, target),
-                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+        WhileMoveOpen(swApp, part, cavity,
+                      Sub() part.ModelViewManager.Manipulators(0).Drag(0, target),
+                      Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
 
         Dim moved() As Double = Centre(Read(swApp, part, "C1-DH"))
         Assert.Equal(0.08, moved(0), 9)
@@ -252,24 +243,18 @@ Public Class PlacementJobsTests
         Dim swApp As SldWorks = NewHost(part)
         Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
         InsertDrill(swApp, part, "C2", "Face A", {0.05, 0, -0.03})
-        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
-        Dim picked As New Collection
-        picked.Add(cavity)
         Dim shown As String = Nothing
 
-        WhileOpen(Sub() ec.MoveCavity(picked),
-                  Sub()
-                      ' (Mono is still showing the dialog)
-                  End Sub,
-                  Sub() Find(Of Button)("frmMove", "cmdChangeOrigin").PerformClick(),
-                  Sub() Find(Of RadioButton)("frmChangeOrigin", "OptOrigin").Checked = True,
-                  Sub() part.Pick("C2-DH face", False),
-                  Sub() Find(Of Button)("frmChangeOrigin", "cmdOK").PerformClick(),
-                  Sub()
-                      shown = Find(Of TextBox)("frmMove", "txtDistX").Text & ";" & Find(Of TextBox)("frmMove", "txtDistY").Text
-                      Find(Of TextBox)("frmMove", "txtDistX").Text = "30"
-                  End Sub,
-                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+        WhileMoveOpen(swApp, part, cavity,
+                      Sub() Find(Of Button)("frmMove", "cmdChangeOrigin").PerformClick(),
+                      Sub() Find(Of RadioButton)("frmChangeOrigin", "OptOrigin").Checked = True,
+                      Sub() part.Pick("C2-DH face", False),
+                      Sub() Find(Of Button)("frmChangeOrigin", "cmdOK").PerformClick(),
+                      Sub()
+                          shown = Find(Of TextBox)("frmMove", "txtDistX").Text & ";" & Find(Of TextBox)("frmMove", "txtDistY").Text
+                          Find(Of TextBox)("frmMove", "txtDistX").Text = "30"
+                      End Sub,
+                      Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
 
         ' On face A the move's X is +X and its Y is -Z.
         Assert.Equal("50;20", shown)
@@ -308,18 +293,15 @@ Public Class PlacementJobsTests
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
         Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
-        Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
-        Dim picked As New Collection
-        picked.Add(cavity)
         Dim said As New List(Of String)
 
-        WhileOpen(Sub() ec.MoveCavity(picked),
-                  Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "ten",
-                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
-                  Sub() said.Add(AnswerMessageBox()),
-                  Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "500",
-                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
-                  Sub() said.Add(AnswerMessageBox()))
+        WhileMoveOpen(swApp, part, cavity,
+                      Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "ten",
+                      Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
+                      Sub() said.Add(AnswerMessageBox()),
+                      Sub() Find(Of TextBox)("frmMove", "txtIncDistX").Text = "500",
+                      Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick(),
+                      Sub() said.Add(AnswerMessageBox()))
 
         Assert.Equal({"Please enter a numeric value.", "The cavity could not be moved beyond the block face."}, said)
         Assert.Equal(New Double() {0.1, 0, -0.05}, Centre(Read(swApp, part, "C1-DH")))
@@ -400,19 +382,27 @@ Public Class PlacementJobsTests
 
     ' ---- what belongs to a cavity goes where the cavity goes (jobs 9, 17) ----
 
-    ''' <summary>Opens the move dialog of a picked cavity or slot, types the increments and presses OK.</summary>
-    Private Shared Sub MoveBy(ByVal app As SldWorks, ByVal part As PartDoc, ByVal picked As Object, ByVal x As String, ByVal y As String)
+    ''' <summary>
+    ''' Opens the move dialog of a picked cavity or slot, then does the steps. The dialog is modeless:
+    ''' MoveCavity returns once it has loaded. Its load lets waiting events run, so a step begun
+    ''' with it could run in the middle of the load, before the boxes and the triad are set.
+    ''' </summary>
+    Private Shared Sub WhileMoveOpen(ByVal app As SldWorks, ByVal part As PartDoc, ByVal picked As Object, ByVal ParamArray steps() As Action)
         Dim coll As New Collection
         coll.Add(picked)
-        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).MoveCavity(coll),
-                  Sub()
-                      ' (Mono is still showing the dialog)
-                  End Sub,
-                  Sub()
-                      Find(Of TextBox)("frmMove", "txtIncDistX").Text = x
-                      Find(Of TextBox)("frmMove", "txtIncDistY").Text = y
-                  End Sub,
-                  Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
+        Call New VelneNex.EditCavity(app, part, NoLicenceCheck).MoveCavity(coll)
+        WhileOpen(Sub()
+                  End Sub, steps)
+    End Sub
+
+    ''' <summary>Opens the move dialog of a picked cavity or slot, types the increments and presses OK.</summary>
+    Private Shared Sub MoveBy(ByVal app As SldWorks, ByVal part As PartDoc, ByVal picked As Object, ByVal x As String, ByVal y As String)
+        WhileMoveOpen(app, part, picked,
+                      Sub()
+                          Find(Of TextBox)("frmMove", "txtIncDistX").Text = x
+                          Find(Of TextBox)("frmMove", "txtIncDistY").Text = y
+                      End Sub,
+                      Sub() Find(Of Button)("frmMove", "cmdOk").PerformClick())
     End Sub
 
     ''' <summary>The centre of each cavity of the part, by feature name.</summary>
@@ -466,8 +456,8 @@ Public Class PlacementJobsTests
 
     ''' <summary>
     ''' What is made on a cavity is tied to its centre: a new slot moves at the first OK of its move
-    ''' dialog (typed from the cavity's centre), and moving the cavity takes its undercut, O-ring
-    ''' groove and slot along.
+    ''' dialog (typed from the cavity's centre) and again at a later one, and moving the cavity
+    ''' takes its undercut, O-ring groove and slot along.
     ''' </summary>
     <Fact>
     Public Sub UndercutGrooveAndSlotGoWithTheirCavity()
@@ -487,6 +477,23 @@ Public Class PlacementJobsTests
         AssertAt({0.05, 0, -0.035}, Centre(Read(swApp, part, "V5_UC_1")))
         AssertAt({0.05, 0, -0.035}, Centre(Read(swApp, part, groove)))
         AssertAt({0.052, 0, -0.036}, Centre(Read(swApp, part, slot)))
+
+        MoveBy(swApp, part, slot, "3", "2")
+        AssertAt({0.053, 0, -0.037}, Centre(Read(swApp, part, slot)))
+    End Sub
+
+    ''' <summary>A slot on a drill hole, a cavity of a lone step 0, moves within the drill.</summary>
+    <Fact>
+    Public Sub SlotOnADrillHoleMoves()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim drill As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        Dim slot As Feature = Nothing
+        Call New VESTCreateSlot980.Slots(swApp, part, NoLicenceCheck).DrawSlotFeature(drill, "C1_SL_0", 0.002, 0.005, 0.002, 0, "P", "GUID-SL", "?", slot, Nothing, Nothing)
+
+        MoveBy(swApp, part, slot, "1", "1")
+
+        AssertAt({0.101, 0, -0.051}, Centre(Read(swApp, part, slot)))
     End Sub
 
     ''' <summary>Cut and paste of a footprint member takes the whole footprint to the other face (its rotation read as a number).</summary>

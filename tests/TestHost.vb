@@ -64,6 +64,32 @@ Friend Module TestHost
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Runs a job whose dialogs are all modeless, driven from within it, then closes the forms left
+    ''' open (but the host's). No time limit cuts a slow job short; should it wait on a dialog after
+    ''' all, the forms are closed after 30 s, so that the test fails instead of hanging.
+    ''' </summary>
+    Public Sub RunModeless(ByVal job As Action)
+        Dim closeAll As Action = Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                         If Not TypeOf f Is SolidWorks.Host.MainForm Then f.Close()
+                                     Next
+                                 End Sub
+        Using guard As New Timer With {.Interval = 30000}
+            AddHandler guard.Tick, Sub()
+                                       guard.Stop()
+                                       closeAll()
+                                   End Sub
+            guard.Start()
+            Try
+                job()
+            Finally
+                guard.Stop()
+                closeAll()
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>The cavity a feature holds, read back through the project's reader.</summary>
     Public Function Read(ByVal app As SldWorks, ByVal part As PartDoc, ByVal feature As Feature) As VESTReadCavityData980.Extensions.classes.CavityData
         Dim cd As New VESTReadCavityData980.Extensions.classes.CavityData(app, feature, part, SolidWorks.Interop.swconst.swLengthUnit_e.swMM)

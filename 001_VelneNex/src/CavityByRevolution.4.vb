@@ -694,6 +694,10 @@ Partial Public Class CavityByRevolution
 
                 Exit Function
             Else
+                Try
+                    oCavityStruct.ComponentID = strComponentFootprintID
+                Catch
+                End Try
                 CreateAxisPlanes()
                 ' The attribute name is "Att", the component ID, "-" and the port application
                 ' name. For example, "C12" and "P1" give "AttC12-P1".
@@ -753,10 +757,6 @@ Partial Public Class CavityByRevolution
                     Exit Function
 
                 End If
-                Try
-                    oCavityStruct.ComponentID = strComponentFootprintID
-                Catch
-                End Try
                 oParentFtr = partDoc.FeatureByName(strComponentFootprintID & "-" & oCavityStruct.CavityType)
                 Try
                     If Not oParentFtr Is Nothing Then

@@ -686,8 +686,8 @@ Partial Public Class CavityByRevolution
                 selectedFeature.ModifyDefinition(AdvHoleDef, partDoc, Nothing)
 
                 ' The stored structure string is replaced so that later reads of this feature see
-                ' the new parameters; the feature takes the ID given, as the orifice merge renames it.
-                selectedFeature.Name = strComponentFootprintID & "-" & cavStruct.PortApplicationName
+                ' the new parameters.
+                cavStruct.ComponentID = strComponentFootprintID
                 SetVirtualCavAttribute(swApp, partDoc, selectedFeature, "FeatureCavityStructure", cavStruct.GetString)
 
 

@@ -1012,7 +1012,7 @@ Public Class EditCavity
             oStructure = New VESTCavityStructure980.CCavityStructure
             CopyDataInStructureFromCavity(oCavityData, oStructure, True, False)
             oStructure.FootPrintID = oCavityData.FootPrintID
-            oStructure.FPEnvelopeAngle = oCavityData.FPEnvelopeAngle
+            oStructure.FPEnvelopeAngle = CStr(oCavityData.GetFootprintRotationAngle)
             oStructure.FaceLocation = oCavityData.FaceLocation
             oStructure.CavityIDMachining = oCavityData.CavityIDMachining
         End If

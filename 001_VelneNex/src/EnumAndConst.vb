@@ -1906,13 +1906,12 @@ ERR_CARAddAttributeFromCavityStruct:
 
                 While (bLoopFlag = True And FaceAngle <= 12)
                     ' k is the next step with a non-zero diameter. Steps whose diameter evaluates
-                    ' to 0 are skipped, so the taper runs straight to step k, which is capped at
-                    ' 12.
+                    ' to 0 are skipped, so the taper runs straight to step k. With no step after
+                    ' this one (step 12, or a lone step 0) k is 13 and the walk ends after it.
                     k = FaceAngle + 1
-                    While (MOrificePlug.evaluateCircleDia(oCavData.GetCircleDia(k)) = 0)
+                    While (k <= 12 AndAlso MOrificePlug.evaluateCircleDia(oCavData.GetCircleDia(k)) = 0)
                         k = k + 1
                     End While
-                    If k > 12 Then k = 12
                     ' Steps 0 and 12 use their stored depth as is. Steps 1 to 11 have step 0's
                     ' depth added, so their depths are counted from the end of step 0.
                     If FaceAngle = 0 Or FaceAngle = 12 Then

@@ -476,6 +476,8 @@ Partial Friend Class frmConnectCavities
                 ' The returned point is moved by oCoordSystem's transformation, the same step used
                 ' after the X/Y fields are filled.
                 oNewCavityCenterPt = oNewCavityCenterPt.MultiplyTransform(oCoordSystem.GetTransformation())
+                ' The center has moved, so the distances to the cavities are taken from it again.
+                Cav1DistanceToCenter = dCavity1Depth + dblUOZAdapAssy : Cav2DistanceToCenter = dCavity2Depth + dblUOZAdapAssy
                 'Assign the Insertion Depth as per the port with more length.
                 If dCavity1Depth > dCavity2Depth Then
                     CalculateDepthWRT1 = True

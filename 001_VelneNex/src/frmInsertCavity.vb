@@ -1217,7 +1217,8 @@ Public Class frmInsertCavity
                 End If
 
             Else
-                If oImportCavity.InsertCavity(cavityStruct, cavityStructures, Trim(lstCavityName.Text), CDbl(0), CDbl(0)) Then
+                ' A virtual cavity the location dialog has inserted already.
+                If IsVirtualCavity OrElse oImportCavity.InsertCavity(cavityStruct, cavityStructures, Trim(lstCavityName.Text), CDbl(0), CDbl(0)) Then
                     txtComponentID.Text = ""
                 End If
 

@@ -231,6 +231,7 @@ Partial Public Class frmMove
                 oChildCavData.Free8 = FulllDimensionText
             End If
         End If
+        oChildCavData.Update()
         oChildDim = Nothing
         oSlotSketchPoint = Nothing
         oParentSketchCenter = Nothing

@@ -415,6 +415,8 @@ Partial Public Class frmSpecifyLocation
                         If objMDToolsBrowser IsNot Nothing Then
                             objMDToolsBrowser.UpdateBrowser()
                         End If
+                        ' The insert dialog closes or comes back, as after a cavity not virtual.
+                        If oInsertCavityFormObj IsNot Nothing Then oInsertCavityFormObj.InsertSelectedCavity(False)
                     ElseIf oInsertCavityFormObj IsNot Nothing Then
                         ' The insert dialog inserts its cavity, then closes or, in multiple mode,
                         ' comes back for the next one.

@@ -61,6 +61,10 @@ Partial Public Class frmSpecifyLocation
             If Not oCutCavityFormObj Is Nothing Then
                 oCutCavityFormObj.Close()
             End If
+            ' The insert dialog ends too when this dialog was cancelled.
+            If Not oInsertCavityFormObj Is Nothing And isCancel = True Then
+                oInsertCavityFormObj.Close()
+            End If
 
             ' The manipulator must be removed from the view before its reference is dropped, or
             ' the triad stays on screen.

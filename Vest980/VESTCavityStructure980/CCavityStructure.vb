@@ -534,9 +534,10 @@ Namespace VESTCavityStructure980
             If AddedOperations.TryGetValue(Index, op) Then Return op
             Return New AddedOperation With {.StepIndex = -1}
         End Function
+        ''' <summary>Puts an operation in slot Index (the callers number the slots 1 to 12); NoOfAddedOperation is the last slot used.</summary>
         Public Sub SetAddedOperation(ByVal Index As Integer, ByVal Operation As AddedOperation)
             AddedOperations(Index) = Operation
-            If Index + 1 > NoOfAddedOperation Then NoOfAddedOperation = CShort(Index + 1)
+            If Index > NoOfAddedOperation Then NoOfAddedOperation = CShort(Index)
         End Sub
 
         Public Sub SetCavityAxis(ByVal Axis As MathVector)

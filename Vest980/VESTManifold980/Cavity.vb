@@ -15,7 +15,20 @@ Namespace VESTManifold980
         Public Property IsDimensionedFromThisCav As Boolean
         Public Property IsConstructionPort As Boolean
         Public Property IsOrifice As Boolean
+        Private nPorts As Integer
+        ''' <summary>How many ports the cavity has: as set, or up to the last port that holds a depth.</summary>
         Public Property NumberOfPorts As Integer
+            Get
+                Dim n As Integer = nPorts
+                For i As Short = 1 To 6
+                    If Trim(GetPortDepth(i)) <> "" Then n = Math.Max(n, i)
+                Next
+                Return n
+            End Get
+            Set(ByVal value As Integer)
+                nPorts = value
+            End Set
+        End Property
         Public Property NumberOfSteps As Integer
         ''' <summary>The face the cavity is preferably put on (index of the block face).</summary>
         Public Property FacePreference As Integer

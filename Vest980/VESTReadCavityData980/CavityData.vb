@@ -37,6 +37,7 @@ Namespace VESTReadCavityData980.Extensions.classes
         Private ReadOnly ParamNames As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Private strAlphaParamName As String = ""
         Private strBetaParamName As String = ""
+        Private strNameID As String = ""
 
         Public Property IsActiveCavity As Boolean
         Public Property IsBulitInUC As Boolean
@@ -126,6 +127,7 @@ Namespace VESTReadCavityData980.Extensions.classes
                 ReadCavityAttribute()
                 IsVirtual = False
             ElseIf oStructureParameter IsNot Nothing Then
+                ComponentID = ""
                 If Not LoadFromString(oStructureParameter.GetStringValue) Then Return False
                 ' The Hole Wizard attribute keeps the version beside the structure text.
                 If structureVersion IsNot Nothing AndAlso Clean(structureVersion.GetStringValue) <> "" Then CavityVersion = Clean(structureVersion.GetStringValue)
@@ -136,11 +138,17 @@ Namespace VESTReadCavityData980.Extensions.classes
             End If
             ' An undercut built into its cavity says so in its own Free2 ("1", as Slots writes it).
             IsBulitInUC = UCase(Trim(CavityType)) = "UNDERCUT" AndAlso (UCase(Trim(Free2)) = "TRUE" OrElse Trim(Free2) = "1")
-            ' The component ID is the feature's name without the "-PortApplicationName" ending.
+            ' The component ID: a Hole Wizard or virtual cavity keeps it in its structure text (the
+            ' code writes it there, Edit Cavity changes it there). A revolve cut's attribute holds
+            ' none, nor does a text the code wrote without one; and the members of a footprint
+            ' that is not virtual share the footprint's ID, which the code names each of them by
+            ' while their texts are copies of member data. For these it is the feature's name
+            ' without the "-PortApplicationName" ending.
             Dim n As String = oFeature.Name
             Dim suffix As String = "-" & PortApplicationName
             If PortApplicationName <> "" AndAlso n.EndsWith(suffix, StringComparison.OrdinalIgnoreCase) Then n = n.Substring(0, n.Length - suffix.Length)
-            ComponentID = n
+            strNameID = n
+            If IsIDInName() OrElse Trim(ComponentID) = "" Then ComponentID = n
             ' A bolt hole of a group: the group's data with the bolt hole's own ID, application and place.
             Dim member As SolidWorks.Interop.sldworks.Attribute = If(oMemberFace Is Nothing, Nothing, GroupMemberAttribute(oMemberFace))
             If member IsNot Nothing Then
@@ -153,6 +161,11 @@ Namespace VESTReadCavityData980.Extensions.classes
                 IsDimensionedFromThisCav = (UCase(v("IsDimensionFromThisCavity")) = "TRUE")
             End If
             Return True
+        End Function
+
+        ''' <summary>Whether the cavity's ID is its feature's name (see PrepareCavityForRead), not its structure text.</summary>
+        Private Function IsIDInName() As Boolean
+            Return oAttribute IsNot Nothing OrElse (IsFootPrint AndAlso Not IsVirtual)
         End Function
 
         Private Shared Function Clean(ByVal s As String) As String
@@ -287,6 +300,11 @@ Namespace VESTReadCavityData980.Extensions.classes
                 If IsAdvanceHoleCavity Then MoveHoleDrill(oStructureParameter.GetStringValue)
                 oStructureParameter.SetStringValue2(GetString, swInConfigurationOpts_e.swAllConfiguration, "")
             End If
+            ' A new ID of a cavity whose ID is its feature's name goes into the name.
+            If IsIDInName() AndAlso ComponentID <> strNameID AndAlso Trim(ComponentID) <> "" Then
+                oFeature.Name = ComponentID & oFeature.Name.Substring(strNameID.Length)
+                strNameID = ComponentID
+            End If
             If Rebuild AndAlso oModel IsNot Nothing Then oModel.EditRebuild3()
         End Sub
 
@@ -340,10 +358,15 @@ Namespace VESTReadCavityData980.Extensions.classes
             If p IsNot Nothing Then p.SetStringValue2(If(Value = "", " ", Value), swInConfigurationOpts_e.swAllConfiguration, "")
         End Sub
 
-        ''' <summary>The name of the dimension that drives the depth of circle Index ("" if none).</summary>
+        ''' <summary>
+        ''' The name of the dimension that drives the depth of circle Index ("" if none). A Hole
+        ''' Wizard cavity keeps its circles in its structure text, where the depth of circle Index
+        ''' goes by the name CircleDepth(Index), as in the cavity attribute.
+        ''' </summary>
         Public Function GetCircleDepthParamName(ByVal Index As Short) As String
             Dim s As String = Nothing
             If ParamNames.TryGetValue("CircleDepth" & Index, s) Then Return s
+            If oAttribute Is Nothing AndAlso IsAdvanceHoleCavity AndAlso CStr(GetCircleDepth(Index)) <> "" Then Return "CircleDepth" & Index
             Return ""
         End Function
 
@@ -703,9 +726,9 @@ Namespace VESTReadCavityData980.Extensions.classes
             If CavityAxis(ax) Then Target.SetCavityAxis(ax)
         End Sub
 
-        ''' <summary>Adds an operation (a counterbore ...) to the cavity, and writes it when asked.</summary>
+        ''' <summary>Adds an operation (a counterbore ...) to the cavity in the next slot, and writes it when asked.</summary>
         Public Sub AddOperation(ByVal Operation As AddedOperation, Optional ByVal WriteToPart As Boolean = False)
-            SetAddedOperation(NoOfAddedOperation, Operation)
+            SetAddedOperation(NoOfAddedOperation + 1, Operation)
             If WriteToPart Then Update(False)
         End Sub
 
