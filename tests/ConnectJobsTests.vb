@@ -11,10 +11,10 @@ Public Class ConnectJobsTests
 
     ''' <summary>
     ''' Puts a drill (one bottom port on net P) with CavityByRevolution.ReCreateCavity at the centre
-    ''' of a face of the block, or shifted from it; named "ID-DH". Face A is +Y, B +Z, C -Y (block
+    ''' of a face of the block, or shifted from it, tilted by beta (alpha 0); named "ID-DH". Face A is +Y, B +Z, C -Y (block
     ''' 200 x 150 x 100 mm).
     ''' </summary>
-    Private Shared Function Drill(ByVal app As SldWorks, ByVal part As PartDoc, ByVal faceName As String, ByVal id As String, ByVal dia As String, ByVal depth As String, Optional ByVal shift() As Double = Nothing) As Feature
+    Private Shared Function Drill(ByVal app As SldWorks, ByVal part As PartDoc, ByVal faceName As String, ByVal id As String, ByVal dia As String, ByVal depth As String, Optional ByVal shift() As Double = Nothing, Optional ByVal beta As Double = 0) As Feature
         part.Pick(faceName, False)
         Dim sm As SelectionMgr = part.SelectionManager
         Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
@@ -22,7 +22,7 @@ Public Class ConnectJobsTests
         If shift IsNot Nothing Then pick = {pick(0) + shift(0), pick(1) + shift(1), pick(2) + shift(2)}
         Dim s As New CCavityStructure
         s.CavityID = "GUID-" & id : s.CavityType = "DH" : s.PortApplicationName = "DH" : s.CavityName = "Drill"
-        s.SetCircleDia(0, dia) : s.SetCircleDepth(0, depth) : s.SetCircleAngle(0, "118")
+        s.SetCircleDia(0, dia) : s.SetCircleDepth(0, depth) : s.SetCircleAngle(0, "118") : s.AngleBeta = beta
         s.NumberofPorts = 1 : s.SetPortNetName(1, "P")
         s.SetMachineOperation(1, "DRILL")
         Dim cbr As New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM)
@@ -345,20 +345,6 @@ Public Class ConnectJobsTests
         Assert.Equal(50.0, Val(plug.GetDrillDepth), 4)
     End Sub
 
-    ''' <summary>A drill as Drill puts it (30 deep), but dx mm along X from the face's centre and tilted by beta (alpha 0).</summary>
-    Private Shared Function DrillAt(ByVal app As SldWorks, ByVal part As PartDoc, ByVal faceName As String, ByVal id As String, ByVal dia As String, ByVal dx As Double, ByVal beta As Double) As Feature
-        part.Pick(faceName, False)
-        Dim sm As SelectionMgr = part.SelectionManager
-        Dim pick() As Double = CType(sm.GetSelectionPoint2(1, -1), Double())
-        pick(0) += dx / 1000
-        Dim s As New CCavityStructure
-        s.CavityID = "GUID-" & id : s.CavityType = "DH" : s.PortApplicationName = "DH" : s.CavityName = "Drill"
-        s.SetCircleDia(0, dia) : s.SetCircleDepth(0, "30") : s.SetCircleAngle(0, "118") : s.AngleBeta = beta : s.NumberofPorts = 1
-        Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(pick), MathPoint)
-        Assert.True(New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM).ReCreateCavity(CType(sm.GetSelectedObject6(1, -1), Face2), point, s, id, New CCavityStructs))
-        Return CType(part.FeatureByName(id & "-DH"), Feature)
-    End Function
-
     ''' <summary>
     ''' A 6 mm drill on face C, parallel to a 10 mm drill from face A 3 mm off its axis: 150 across
     ''' less the other's 30, and the overlap allowance 1.1 * sqrt(6² - 5²).
@@ -367,8 +353,8 @@ Public Class ConnectJobsTests
     Public Sub RecommendedDepthOfParallelDrillsFromOppositeFaces()
         Dim part As PartDoc = Nothing
         Dim app As SldWorks = NewHost(part)
-        Dim cav1 As Feature = DrillAt(app, part, "Face A", "C1", "10", 3, 0)
-        Dim cav2 As Feature = DrillAt(app, part, "Face C", "C2", "6", 0, 0)
+        Dim cav1 As Feature = Drill(app, part, "Face A", "C1", "10", "30", {0.003, 0, 0})
+        Dim cav2 As Feature = Drill(app, part, "Face C", "C2", "6", "30")
         Dim cur, offset As Double
         Dim depth As Double = VelneNex.EEFunctions.GetRecommendedDepth(app, swLengthUnit_e.swMM, Read(app, part, cav2), Read(app, part, cav1), 1, cur, offset)
         Assert.Equal(120 + 1.1 * Math.Sqrt(11), depth, 4)
@@ -381,7 +367,7 @@ Public Class ConnectJobsTests
         Dim part As PartDoc = Nothing
         Dim app As SldWorks = NewHost(part)
         Dim cav1 As Feature = Drill(app, part, "Face E", "C1", "10", "150")
-        Dim cav2 As Feature = DrillAt(app, part, "Face B", "C2", "10", 0, 30)
+        Dim cav2 As Feature = Drill(app, part, "Face B", "C2", "10", "30", Nothing, 30)
         Dim cur, offset, c2c As Double
         Dim depth As Double = VelneNex.EEFunctions.GetRecommendedDepth(app, swLengthUnit_e.swMM, Read(app, part, cav2), Read(app, part, cav1), 1, cur, offset, c2c, Nothing, True)
         Assert.Equal(50 / Math.Cos(Math.PI / 6), c2c, 3)
