@@ -33,8 +33,8 @@ Public Class DisplayJobsTests
         Return cavity
     End Function
 
-    ''' <summary>A footprint F1 on face A: its parent drill P, a drill T 20 mm off and the bolt hole BH1 that brings its envelope.</summary>
-    Private Shared Sub InsertFootprint(ByVal app As SldWorks, ByVal part As PartDoc)
+    ''' <summary>A footprint F1 on face A: its parent drill P, a drill T 20 mm off and the bolt hole BH1 that brings its envelope; the parent gets a port of the net given.</summary>
+    Private Shared Sub InsertFootprint(ByVal app As SldWorks, ByVal part As PartDoc, Optional ByVal parentPort As String = "")
         part.Pick("Face A", False)
         Dim sm As SelectionMgr = part.SelectionManager
         Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
@@ -45,9 +45,10 @@ Public Class DisplayJobsTests
             Dim s As New CCavityStructure
             s.CavityID = m(0) : s.PortApplicationName = m(1) : s.CavityXDim = m(2) : s.CavityYDim = "0"
             s.CavityType = m(3) : s.IsFootPrint = True : s.FootPrintID = "FP-0" : s.Free9 = "46;46;60"
-            s.SetCircleDia(0, "8") : s.SetCircleDepth(0, "20") : s.SetCircleAngle(0, "118")
+            s.SetCircleDia(0, "8") : s.SetCircleDepth(0, "20") : s.SetCircleAngle(0, "59") ' half the drill point's 118
             If parent Is Nothing Then parent = s Else coll.Add(s)
         Next
+        If parentPort <> "" Then parent.NumberofPorts = 1 : parent.SetPortNetName(1, parentPort)
         Dim cbr As New VelneNex.CavityByRevolution(app, part, swLengthUnit_e.swMM)
         Dim point As MathPoint = CType(CType(app.GetMathUtility, MathUtility).CreatePoint(pick), MathPoint)
         Assert.True(cbr.ReCreateCavity(face, point, parent, "F1", coll))
@@ -392,16 +393,24 @@ Public Class DisplayJobsTests
         Assert.DoesNotContain("MDToolsGroupBH", tree)
     End Sub
 
-    ''' <summary>The footprint's parent made again inclined: its members and the footprint's sketch stay.</summary>
+    ''' <summary>The footprint's parent, with a port, made again inclined at its centre: its port, its members' face and the footprint's sketch stay.</summary>
     <Fact>
     Public Sub FootprintParentIsReCreatedInclinedKeepingItsMembers()
         Dim part As PartDoc = Nothing
         Dim swApp As SldWorks = NewHost(part)
-        InsertFootprint(swApp, part)
+        InsertFootprint(swApp, part, "FP")
         Dim parent As CavityData = Read(swApp, part, "F1-FP")
+        Dim centre As MathPoint = Nothing, c As MathPoint = Nothing, face As Face2 = Nothing
+        parent.CavityCenterModelCord(centre)
         parent.AngleBeta = 30
         Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).ReCreateChildFpCavityToRev(swApp, part, parent, swLengthUnit_e.swMM)
-        Assert.Equal(30.0, Read(swApp, part, "F1-FP").AngleBeta, 9)
+        Dim after As CavityData = Read(swApp, part, "F1-FP")
+        Assert.Equal(30.0, after.AngleBeta, 9)
+        Assert.Equal("FP", after.GetPortNetName(1))
+        Assert.True(after.CavityCenterModelCord(c))
+        Assert.Equal(CType(centre.ArrayData, Double()), CType(c.ArrayData, Double()))
         Assert.True(Read(swApp, part, "F1-T").GetFootPrintSelectionSketch(Nothing))
+        Read(swApp, part, "F1-T").GetCavityFace2(face)
+        Assert.Equal("Face A", face.Name)
     End Sub
 End Class

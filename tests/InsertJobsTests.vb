@@ -212,10 +212,11 @@ Public Class InsertJobsTests
                   Sub() Find(Of Button)("frmMachiningSequence", "cmdOK").PerformClick())
         ' The cavity had no net at its bottom port: the user was asked before it took the plug's.
         Assert.StartsWith("Net name not specified for the cavity", asked)
-        ' Merged: one cavity, still C1, whose last step is the plug's drill and whose machining
-        ' sequence starts with it.
+        ' Merged: one cavity, now under the ID the dialog made of C1 and the plug's (C1-OP1), whose
+        ' last step is the plug's drill and whose machining sequence starts with it.
         Assert.DoesNotContain("OP1", Centres(swApp, part).Keys)
-        Dim cd As New CavityData(swApp, part.FeatureByName("C1-CV"), part, swLengthUnit_e.swMM)
+        Dim cd As CavityData = Read(swApp, part, "C1-OP1-CV")
+        Assert.Equal("C1-OP1", cd.ComponentID)
         Assert.Equal("CV08-2-ORIFICE-M6", cd.CavityName)
         Assert.Equal("4", cd.GetCircleDia(12))
         Assert.Equal("Drill 4", cd.GetMachineTool(1))

@@ -266,27 +266,28 @@ Public Class PickCavityJobsTests
     Public Sub InsertOrificePlugMergesThePlugIntoTheCavity()
         Dim part As PartDoc = Nothing
         Dim app As SldWorks = NewHost(part)
-        Dim cav As Feature = InsertCavity(app, part)
+        InsertJobsTests.InsertLibraryCavity(app, part, "Cartridge Valves", "CV08-2", "V1", "Face B", "40", "50", "N1")
 
-        PickCavity(app, part, SelectCavityCalloutID.InsertOrificePlugonCavity, cav,
+        PickCavity(app, part, SelectCavityCalloutID.InsertOrificePlugonCavity, part.FeatureByName("V1-CV"),
                    Choose("FInsertOrificePlugOnCavity", "Ports and Plugs", "ORIFICE-M6"),
-                   Type("FInsertOrificePlugOnCavity", "txtComponentID", "O1"),
+                   Type("FInsertOrificePlugOnCavity", "txtComponentID", "OR1"),
                    Sub() Find(Of CheckBox)("FInsertOrificePlugOnCavity", "optMergeCavities").Checked = True,
                    Click("FInsertOrificePlugOnCavity", "cmdOK"),
                    Click("frmMachiningSequence", "cmdOK"))
 
-        ' One cavity: the plug's steps follow the cavity's, its drill is the new bottom step.
-        Dim all As Collection = Cavities(app, part)
-        Assert.Equal(1, all.Count)
-        Dim cd As CavityData = CType(all(1), CavityData)
-        Assert.True(cd.PrepareCavityForRead)
-        Assert.Equal("CV10-ORIFICE-M6", cd.CavityName)
-        Assert.Equal("GUID-C1", cd.CavityID)
-        Assert.Equal("10", cd.GetCircleDia(1))
-        Assert.Equal("9", cd.GetCircleDia(2))
+        ' One cavity under the typed ID: the plug's steps follow the cavity's, its drill is the new
+        ' bottom step; the plug's port comes first, then the cavity's bottom port with its net, then
+        ' the side port without one. The cavity's built-in undercut stays.
+        Dim cd As CavityData = Read(app, part, "OR1-CV")
+        Assert.Equal("OR1", cd.ComponentID)
+        Assert.Equal("CV08-2-ORIFICE-M6", cd.CavityName)
+        Assert.Equal("9", cd.GetCircleDia(5))
         Assert.Equal("4", cd.GetCircleDia(12))
         Assert.Equal(0.004, CType(CType(CType(cd.swFeature.GetDefinition, AdvancedHoleFeatureData).GetNearSideElements, Object()).Last, AdvancedHoleElementData).Diameter, 6)
         Assert.Contains("ORIFICE-M6", cd.AddedOrificeData)
+        Assert.Equal({"", "N1", ""}, {cd.GetPortNetName(1), cd.GetPortNetName(2), cd.GetPortNetName(3)})
+        Assert.Equal("15.88", cd.GetPortDiameter(3))
+        Assert.True(Read(app, part, "V1_UC_1").IsBulitInUC)
     End Sub
 
     ' The cavity ID is asked for before anything is inserted.
@@ -454,25 +455,6 @@ Public Class PickCavityJobsTests
                    Click("FReplaceCavity", "cmdOK"))
 
         Assert.Equal({"C1", "C2"}, Cavities(app, part).Cast(Of CavityData).Select(Function(c) c.ComponentID).ToArray)
-    End Sub
-
-    ''' <summary>An orifice plug merged into CV08-2 keeps the cavity's built-in undercut.</summary>
-    <Fact>
-    Public Sub InsertOrificePlugMergedKeepsTheBuiltInUndercut()
-        Dim part As PartDoc = Nothing
-        Dim app As SldWorks = NewHost(part)
-        InsertJobsTests.InsertLibraryCavity(app, part, "Cartridge Valves", "CV08-2", "V1", "Face A", "40", "30")
-
-        PickCavity(app, part, SelectCavityCalloutID.InsertOrificePlugonCavity, part.FeatureByName("V1-CV"),
-                   Choose("FInsertOrificePlugOnCavity", "Ports and Plugs", "ORIFICE-M6"),
-                   Type("FInsertOrificePlugOnCavity", "txtComponentID", "O1"),
-                   Sub() Find(Of CheckBox)("FInsertOrificePlugOnCavity", "optMergeCavities").Checked = True,
-                   Click("FInsertOrificePlugOnCavity", "cmdOK"),
-                   Click("frmMachiningSequence", "cmdOK"))
-
-        Assert.True(Read(app, part, "V1_UC_1").IsBulitInUC)
-        ' Its ports: the plug's and the cavity's two.
-        Assert.Equal(3, Read(app, part, "O1-CV").NumberofPorts)
     End Sub
 
     ''' <summary>

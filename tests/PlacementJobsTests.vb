@@ -512,4 +512,27 @@ Public Class PlacementJobsTests
         Assert.All(all.Cast(Of CavityData), Sub(cd) Assert.Equal("E", cd.FaceLocation))
     End Sub
 
+    ''' <summary>A footprint whose holes would leave the block (X 190, Y 95 on face A of 200 x 100) is refused, and nothing moves.</summary>
+    <Fact>
+    Public Sub CutAndPasteRefusesAFootprintWhoseHolesLeaveTheBlock()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertJobsTests.InsertLibraryCavity(swApp, part, "Footprints", "D03", "F1", "Face B", "100", "60")
+        Dim said As String = Nothing
+
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).CutAndPaste(part.FeatureByName("F1-A")),
+                  Sub() part.Pick("Face A", False),
+                  Sub()
+                      Find(Of TextBox)("frmSpecifyLocation", "txtXVal").Text = "190"
+                      Find(Of TextBox)("frmSpecifyLocation", "txtYVal").Text = "95"
+                      Find(Of Button)("frmSpecifyLocation", "cmdOK").PerformClick()
+                  End Sub,
+                  Sub() said = AnswerMessageBox())
+
+        Assert.Equal("Drill holes of the footprint are outside the manifold. Relocate the footprint such that it intersects the manifold.", said)
+        Dim all As Collection = New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part)
+        Assert.Equal(6, all.Count)
+        Assert.All(all.Cast(Of CavityData), Sub(cd) Assert.Equal("B", cd.FaceLocation))
+    End Sub
+
 End Class

@@ -329,7 +329,7 @@ Partial Public Class CavityByRevolution
                     oOrificePlugCavStr.AngleBeta = dAngleBeta
                 End If
 
-                oOrificePlugCavStr.ComponentID = orificePlugCavity.ComponentID
+                oOrificePlugCavStr.ComponentID = strComponentFootprintID
                 oOrificePlugCavStr.Free6 = (orificePlugCavity.Free6)
                 Dim circleDia As Double
                 ' Taken before the shared temporary structure is cleared below. Zero means no

@@ -468,7 +468,7 @@ Partial Public Class CavityByRevolution
                     tmpCavStruc.AngleBeta = dAngleBeta
                 End If
 
-                tmpCavStruc.ComponentID = orificePlugCavity.ComponentID
+                tmpCavStruc.ComponentID = strComponentFootprintID
                 tmpCavStruc.Free6 = orificePlugCavity.Free6
 
                 Dim fpAngle As Double
@@ -734,6 +734,7 @@ Partial Public Class CavityByRevolution
                             Next
                         Else
                             selectedCavityData.ComponentID = strComponentFootprintID
+                            aaFeature.Name = strComponentFootprintID & "-" & tmpCavStruc.PortApplicationName
                             ' This CavityData is read in metres regardless of LengthUnit.
                             Dim nFpFoature As New VESTReadCavityData980.Extensions.classes.CavityData(swApp, aaFeature, partDoc, SolidWorks.Interop.swconst.swLengthUnit_e.swMETER)
                             nFpFoature.CavityType = "CV"

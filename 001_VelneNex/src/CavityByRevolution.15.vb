@@ -186,7 +186,7 @@ Partial Public Class CavityByRevolution
                                                 utility.ChangeValueInInternalUnit(CDbl(oCavityStruct.GetPortDepth(iPortIndex)) + dPortDia, LengthUnit)
                 Else
                     dPortData(iPortIndex, 0) = dInitialOffsetLength + _
-                                                utility.ChangeValueInInternalUnit(CDbl(oCavityStruct.GetPortDepth(iPortIndex)), LengthUnit)
+                                                utility.ChangeValueInInternalUnit(mOrificePlug.evaluateCircleDia(oCavityStruct.GetPortDepth(iPortIndex)), LengthUnit)
                     ' A bottom port runs from its depth to the cavity tip. When several ports have
                     ' no diameter, BottomPortIndex keeps the last one.
                     dPortData(iPortIndex, 1) = rLen

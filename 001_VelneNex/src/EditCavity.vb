@@ -1382,7 +1382,6 @@ Public Class EditCavity
             End If
 
             'Creating punch point
-            oPt = oSelectionPoint
             oPartDoc.ClearSelection2(True)
             swEntity = oSelectionFace
             boolstatus = swEntity.Select4(False, swSelData)
@@ -1392,6 +1391,7 @@ Public Class EditCavity
             ' feature is kept in cpSketchFeature so the point can be tied to the footprint after
             ' the cut.
             oPartDoc.InsertSketch2(True)
+            oPt = oSelectionPoint.MultiplyTransform(oPartDoc.GetActiveSketch2.ModelToSketchTransform)
             swSketchPoint = oPartDoc.CreatePoint2(oPt.ArrayData(0), oPt.ArrayData(1), oPt.ArrayData(2))
             oPartDoc.InsertSketch2(True)
             objFeature = oPartDoc.Extension.GetLastFeatureAdded

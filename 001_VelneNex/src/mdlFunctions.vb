@@ -437,10 +437,10 @@ Module mdlFunctions
         Dim d As Double
         ' d is the distance along the line to the plane: ((PlanePoint - LinePoint) · n) /
         ' (LineVector · n). It is computed with LineVector as given but applied to its normalised
-        ' form, so LineVector must have unit length. A line parallel to the plane makes the
-        ' divisor zero.
+        ' form, so LineVector must have unit length. A line parallel to the plane (the view
+        ' direction in the face plane) skips the division, as the move handler does.
         d = PlanePoint.Subtract(LinePoint).Dot(PlaneNormal)
-        d = d / LineVector.Dot(PlaneNormal)
+        If Not LineVector.Dot(PlaneNormal) = 0 Then d = d / LineVector.Dot(PlaneNormal)
         Return LinePoint.AddVector(LineVector.Normalise().Scale(d))
 
     End Function

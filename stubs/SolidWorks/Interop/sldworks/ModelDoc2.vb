@@ -387,7 +387,7 @@ Namespace SolidWorks.Interop.sldworks
                 If firstOnly AndAlso t < -0.000000001 Then Continue For
                 Dim inside As Boolean = True
                 For i As Integer = 0 To 2
-                    If h(i) < f.BoxMin(i) - 0.000000001 OrElse h(i) > f.BoxMax(i) + 0.000000001 Then inside = False
+                    If Not (h(i) >= f.BoxMin(i) - 0.000000001 AndAlso h(i) <= f.BoxMax(i) + 0.000000001) Then inside = False
                 Next
                 If inside Then hits.Add(New KeyValuePair(Of Double, Face2)(t, f))
             Next
