@@ -67,7 +67,7 @@ Partial Public Class CavityByRevolution
         Dim TotalCavityHeight As Double
         ' This is captured before Circle0Depth can change below. Circle0Depth minus this value is
         ' therefore only the depth added for this placement.
-        TotalCavityHeight = orificePlugCavity.Circle0Depth
+        TotalCavityHeight = evaluateCircleDia(orificePlugCavity.Circle0Depth)
 
         Dim PrevStepDepth As Double = 0
         cntr = 1
@@ -223,7 +223,7 @@ Partial Public Class CavityByRevolution
             Dim lowStepNumber As Short
             lowStepNumber = cntr_a
             'Update orifice cavity to calculate the last step depth
-            UpdateLastStepDepth(orificePlugCavity, CDbl(orificePlugCavity.Circle0Depth) - TotalCavityHeight)
+            UpdateLastStepDepth(orificePlugCavity, evaluateCircleDia(orificePlugCavity.Circle0Depth) - TotalCavityHeight)
             'update total filled cav height to be used later for last step depth and so on. Ignore the 0th point
             TotalCavityHeight = evaluateCircleDia(orificePlugCavity.Circle0Depth)
 
