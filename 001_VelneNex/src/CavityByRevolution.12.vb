@@ -19,6 +19,9 @@ Partial Public Class CavityByRevolution
     Private Sub CreateOrificePlugOnCavity(ByRef oOrificePlugFormObj As FInsertOrificePlugOnCavity, ByRef orificePlugCavity As Cavity, ByRef oface As Face2, ByRef oPoint As MathPoint, _
                                          Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0, Optional ByRef oFPColl As CCavityStructs = Nothing, _
                                                      Optional ByRef parentCavityStructure As CCavityStructure = Nothing, Optional ByRef CavityXDim As Double = 0, Optional ByRef CavityYDim As Double = 0)
+        Dim bUndoOpen As Boolean = False
+        Dim bPrefChanged As Boolean = False
+        Dim bPrefVal As Boolean
         Try
             If oOrificePlugFormObj.optMergeCavities.CheckState = CheckState.Unchecked Then
                 strComponentFootprintID = Trim$(oOrificePlugFormObj.txtComponentID.Text)
@@ -57,6 +60,7 @@ Partial Public Class CavityByRevolution
                 ' Everything from here until FinishRecordingUndoObject becomes one undo step.
                 ' Every exit below must finish the recording and restore the display flags first.
                 partDoc.Extension.StartRecordingUndoObject()
+                bUndoOpen = True
                 If selectedCavityData.IsVirtual = True Then
                     ' Free1 records the parent cavity ID on the new virtual cavity.
                     oOrificePlugCavStr.Free1 = selectedCavityData.CavityID
@@ -152,6 +156,8 @@ Partial Public Class CavityByRevolution
                     ' The user's setting is saved here and written back after the sketch work
                     ' below, so a normal run leaves the user preference unchanged.
                     bPerVal = swApp.GetUserPreferenceToggle(196)
+                    bPrefVal = bPerVal
+                    bPrefChanged = True
 
                     swApp.SetUserPreferenceToggle(196, False)
 
@@ -246,6 +252,7 @@ Partial Public Class CavityByRevolution
                     oModelView.EnableGraphicsUpdate = True
                     oModelView.SuppressWaitCursorDuringRedraw = True
                     swApp.SetUserPreferenceToggle(196, bPerVal)
+                    bPrefChanged = False
                     partDoc.EditRebuild3()
                     FeatureSketchPt = Nothing
                     sketchPointOnFace = Nothing
@@ -413,6 +420,7 @@ Partial Public Class CavityByRevolution
                 ' Starts the undo step for the merge path. The non-merge path opens its own step
                 ' earlier.
                 partDoc.Extension.StartRecordingUndoObject() 'this is added to have only feature (not value feature) while creating orifice plug
+                bUndoOpen = True
                 oModelView.SuppressWaitCursorDuringRedraw = False
                 partDoc.SetAddToDB(True)
                 partDoc.SetDisplayWhenAdded(False)
@@ -750,6 +758,18 @@ Partial Public Class CavityByRevolution
             footprintSketch = Nothing
             mathTrans = Nothing
         Catch ex As Exception
+            If bUndoOpen Then
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+            End If
+            If bPrefChanged Then
+                swApp.SetUserPreferenceToggle(196, bPrefVal)
+            End If
             ' Any failure in the insert ends here with a message box.
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
         End Try
