@@ -22,6 +22,9 @@ Partial Public Class CavityByRevolution
                                             Optional ByRef EmbossText As VESTManifold980.EmbossText = Nothing)
 
 
+        Dim isUndoRecording As Boolean = False
+        Dim isPref196Changed As Boolean = False
+        Dim savedPref196 As Boolean = False
         Try
 
             If oOrificePlugFormObj.optMergeCavities.CheckState = CheckState.Unchecked Then
@@ -62,6 +65,7 @@ Partial Public Class CavityByRevolution
                 ' Every exit after this point must close the undo recording, including the failure
                 ' exits below, so the insert stays one undo step.
                 partDoc.Extension.StartRecordingUndoObject()
+                isUndoRecording = True
                 '***********************Start Insert Orificeplug in Virtual Cavity**********************
                 'Insert Cavity in Virtual part
                 If selectedCavityData.IsVirtual Then
@@ -288,6 +292,8 @@ Partial Public Class CavityByRevolution
                     Dim systemOptionState As Boolean = swApp.GetUserPreferenceToggle(196)
 
                     swApp.SetUserPreferenceToggle(196, False)
+                    savedPref196 = systemOptionState
+                    isPref196Changed = True
 
                     oModelView.SuppressWaitCursorDuringRedraw = False
                     partDoc.SetAddToDB(True)
@@ -387,6 +393,7 @@ Partial Public Class CavityByRevolution
                     oModelView.SuppressWaitCursorDuringRedraw = True
                     ' Restores the preference value saved before the constraint step.
                     swApp.SetUserPreferenceToggle(196, systemOptionState)
+                    isPref196Changed = False
                     partDoc.EditRebuild3()
 
                     opSketchPoint = Nothing
@@ -549,6 +556,7 @@ Partial Public Class CavityByRevolution
                 End If
 
                 partDoc.Extension.StartRecordingUndoObject()
+                isUndoRecording = True
                 oModelView.SuppressWaitCursorDuringRedraw = False
                 partDoc.SetAddToDB(True)
                 partDoc.SetDisplayWhenAdded(False)
@@ -684,7 +692,7 @@ Partial Public Class CavityByRevolution
                         aaFeature = partDoc.FeatureByName(Trim(selectedCavityData.ComponentID & "-" & selectedCavityData.PortApplicationName))
                         Dim oAdvancedHoleData As SolidWorks.Interop.sldworks.AdvancedHoleFeatureData = aaFeature.GetDefinition
                         ' AccessSelections must come before the definition is changed.
-                        ' ModifyDefinition applies the change and ends that access.
+                        ' ModifyDefinition applies the change and ends that access when it succeeds.
                         oAdvancedHoleData.AccessSelections(partDoc, Nothing)
                         Dim oAdancedHoleElement() As SolidWorks.Interop.sldworks.AdvancedHoleElementData = Nothing
                         Call EditCreateCavityWithParamHole(tmpCavStruc, True, oAdancedHoleElement)
@@ -694,6 +702,18 @@ Partial Public Class CavityByRevolution
 
                         If aaFeature.ModifyDefinition(oAdvancedHoleData, partDoc, Nothing) Then
                             isRedefined = True
+                        Else
+                            oAdvancedHoleData.ReleaseSelectionAccess()
+                            partDoc.FeatureManager.EnableFeatureTree = True
+                            partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                            oModelView.EnableGraphicsUpdate = True
+                            partDoc.SetDisplayWhenAdded(True)
+                            partDoc.SetAddToDB(False)
+                            oModelView.SuppressWaitCursorDuringRedraw = True
+                            partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+                            tmpCavStruc = Nothing
+                            tmpCavStrucC = Nothing
+                            Exit Sub
                         End If
 
                         If selectedCavityData.IsFootPrint Then
@@ -919,6 +939,18 @@ Partial Public Class CavityByRevolution
 
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "MDTools")
+            If isUndoRecording Then
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOrificePlug"))
+            End If
+            If isPref196Changed Then
+                swApp.SetUserPreferenceToggle(196, savedPref196)
+            End If
         End Try
 
     End Sub

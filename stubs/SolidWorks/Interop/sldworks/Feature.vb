@@ -871,6 +871,9 @@ Namespace SolidWorks.Interop.sldworks
             Return True
         End Function
 
+        Public Sub ReleaseSelectionAccess()
+        End Sub
+
         Public Function SetNearSideElements(ByVal Elements As Object) As Boolean
             NearSide = Elements
             Return True
