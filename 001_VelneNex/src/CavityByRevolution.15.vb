@@ -146,9 +146,9 @@ Partial Public Class CavityByRevolution
         Next
 
         Dim iMax As Short = 12
-        ' Finds the last section with a nonzero diameter. Its depth, diameter and angle give the
-        ' cavity length rLen.
-        While iMax >= 0 And dCavityData(iMax, 0) = 0
+        ' Finds the last section with a nonzero diameter, or row 0 when there is none. Its depth,
+        ' diameter and angle give the cavity length rLen.
+        While iMax > 0 AndAlso dCavityData(iMax, 0) = 0
             iMax = iMax - 1
         End While
 
