@@ -122,7 +122,7 @@ Partial Public Class CavityByRevolution
     End Function
     ''' <summary>
     ''' Unlike CreateDimensionNew, this has no Nothing check. If AddDimension2 returns Nothing,
-    ''' GetAnnotation throws, the Catch swallows it, and both entities stay selected.
+    ''' GetAnnotation throws, and the Catch deselects both entities and swallows it.
     ''' </summary>
     Function CreateDimensionBold(ByVal oObj1 As SketchPoint, ByVal oObj2 As SketchPoint, ByVal X As Double, ByVal Y As Double, ByVal Z As Double, ByVal sketchToModeltransform As MathTransform) As DisplayDimension
         Try
@@ -168,7 +168,8 @@ Partial Public Class CavityByRevolution
             swTextFormat = Nothing
             swMathPt = Nothing
         Catch ex As Exception
-
+            If oObj1 IsNot Nothing Then oObj1.DeSelect()
+            If oObj2 IsNot Nothing Then oObj2.DeSelect()
         End Try
     End Function
     ''' <summary>
