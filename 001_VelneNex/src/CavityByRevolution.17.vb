@@ -15,8 +15,7 @@ Partial Public Class CavityByRevolution
         ' a failure stops the build.
         On Error Resume Next
         ' Reads the current value of user preference toggle 9 and turns it off while the
-        ' sketch is built. The saved value is written back just before the function returns
-        ' True.
+        ' sketch is built. The saved value is written back before the function returns.
         Dim _blnRestoreModelMgrTreeItemSelect As Integer = swApp.GetUserPreferenceToggle(9)
         swApp.SetUserPreferenceToggle(9, False)
         oParametersName = New Collection
@@ -128,7 +127,7 @@ Partial Public Class CavityByRevolution
         swDisplayDimension = CreateDimensionNew(startPoint, endPoint, endPoint.X - 0.0254 / 2, dbMiddle, 0, InvTransform)
         If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(startPoint, endPoint, endPoint.X - 0.0254 / 2, dbMiddle, 0, InvTransform)
         If swDisplayDimension Is Nothing Then
-            Return False
+            Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
         End If
         dimWidth = swDisplayDimension.GetDimension
 
@@ -260,7 +259,7 @@ Partial Public Class CavityByRevolution
                                                            InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt = swDispDim.GetDimension
                             ' Column 2 of the port row is a Double used as an array index
@@ -305,7 +304,7 @@ Partial Public Class CavityByRevolution
                             swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt2 = swDispDim.GetDimension
                             oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 2) = dimBetweenPt2.Name
@@ -356,7 +355,7 @@ Partial Public Class CavityByRevolution
                                 swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                                 If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                                 If swDispDim Is Nothing Then
-                                    Return False
+                                    Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                                 End If
                                 dimBetweenPt = swDispDim.GetDimension
                                 oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 1) = dimBetweenPt.Name
@@ -415,7 +414,7 @@ Partial Public Class CavityByRevolution
                                     End If
                                 End If
                                 If swDispDim Is Nothing Then
-                                    Return False
+                                    Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                                 End If
                                 DimCirc = swDispDim.GetDimension
                                 oParametersName.Add(DimCirc.Name & ";CircleDepth_" & bConePortIndex)
@@ -439,7 +438,7 @@ Partial Public Class CavityByRevolution
                                 If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                                 If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                                 If swDispDim Is Nothing Then
-                                    Return False
+                                    Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                                 End If
                                 dimBetweenPt = swDispDim.GetDimension
                                 oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 1) = dimBetweenPt.Name
@@ -492,7 +491,7 @@ Partial Public Class CavityByRevolution
                                     End If
                                 End If
                                 If swDispDim Is Nothing Then
-                                    Return False
+                                    Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                                 End If
                                 DimCirc = swDispDim.GetDimension
                                 oParametersName.Add(DimCirc.Name & ";CircleDepth_" & bConePortIndex)
@@ -575,7 +574,7 @@ Partial Public Class CavityByRevolution
                             swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (centerSketchPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt2 = swDispDim.GetDimension
                             oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 2) = dimBetweenPt2.Name
@@ -646,7 +645,7 @@ Partial Public Class CavityByRevolution
                             End If
                         End If
                         If swDispDim Is Nothing Then
-                            Return False
+                            Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                         End If
                         DimCirc = swDispDim.GetDimension
                         oParametersName.Add(DimCirc.Name & ";CircleDepth_" & bConePortIndex)
@@ -685,7 +684,7 @@ Partial Public Class CavityByRevolution
                     angleDimension2 = CreateAngularDimension(sketchSegmentPerepndic, sketchSegment, InvTransform)
                     If angleDimension2 Is Nothing Then angleDimension2 = CreateAngularDimension(sketchSegmentPerepndic, sketchSegment, InvTransform)
                     If angleDimension2 Is Nothing Then
-                        Return False
+                        Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                     End If
                     oParametersName.Add(angleDimension2.Name & ";CircleAngle_" & bConePortIndex)
                     startPoint = CObj(sketchSegment).GetStartPoint2
@@ -695,9 +694,9 @@ Partial Public Class CavityByRevolution
                         ' The diameter at the step end belongs to the next non-empty row, so
                         ' it is tagged with bConePortIndexToProcess, not the current row.
                         swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                        If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                        If swDispDim Is Nothing Then
-                            Return False
+                        If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
+                        If swDisplayDimension Is Nothing Then
+                            Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                         End If
                         circleDia = swDisplayDimension.GetDimension
                         oParametersName.Add(circleDia.Name & ";CircleDia_" & bConePortIndexToProcess)
@@ -731,14 +730,14 @@ Partial Public Class CavityByRevolution
                             swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt = swDispDim.GetDimension
                             oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 1) = dimBetweenPt.Name
                             swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then
-                                Return False
+                            If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
 
                             dAngle2 = nIntrPoint + 2 * (dCurrintPrevPoint - ptLocalPtY) * Math.Tan(arrCircleDim(bConePortIndex, 2))
@@ -750,14 +749,14 @@ Partial Public Class CavityByRevolution
                             swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt2 = swDispDim.GetDimension
                             oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 2) = dimBetweenPt2.Name
                             swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then
-                                Return False
+                            If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             angleDimension1 = swDisplayDimension.GetDimension
 
@@ -774,15 +773,15 @@ Partial Public Class CavityByRevolution
                             swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt = swDispDim.GetDimension
                             oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 1) = dimBetweenPt.Name
                             nSecondArrayIndex = Math.Abs(endPoint.Y)
                             swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then
-                                Return False
+                            If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             angleDimension1 = swDisplayDimension.GetDimension
 
@@ -800,14 +799,14 @@ Partial Public Class CavityByRevolution
                             swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(LineSegForDim, endPoint, dblPercentLength * 0.0254, (startPoint.Y + endPoint.Y) / 2, 0, InvTransform)
                             If swDispDim Is Nothing Then
-                                Return False
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             dimBetweenPt2 = swDispDim.GetDimension
                             oPortDimParametersName(portDimPointBetweenRadius(nIndex, 2), 2) = dimBetweenPt2.Name
                             swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then
-                                Return False
+                            If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             angleDimension1 = swDisplayDimension.GetDimension
                         End If
@@ -824,7 +823,7 @@ Partial Public Class CavityByRevolution
                         angleDimension2 = CreateAngularDimension(sketchSegmentPerepndic, sketchSegment, InvTransform)
                         If angleDimension2 Is Nothing Then angleDimension2 = CreateAngularDimension(sketchSegmentPerepndic, sketchSegment, InvTransform)
                         If angleDimension2 Is Nothing Then
-                            Return False
+                            Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                         End If
                         oParametersName.Add(angleDimension2.Name & ";CircleAngle_" & bConePortIndex)
                         startPoint = CObj(sketchSegment).GetStartPoint2
@@ -832,9 +831,9 @@ Partial Public Class CavityByRevolution
 
                         If Not (nIntrPoint = 0) Then
                             swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then swDispDim = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
-                            If swDispDim Is Nothing Then
-                                Return False
+                            If swDisplayDimension Is Nothing Then swDisplayDimension = CreateDimensionNew(endPoint, sketchSegmentPerepndic, 0.0127, startPoint.Y, 0, InvTransform, True)
+                            If swDisplayDimension Is Nothing Then
+                                Return EndCavityBuildFailed(_blnRestoreModelMgrTreeItemSelect)
                             End If
                             circleDia = swDisplayDimension.GetDimension
                             oParametersName.Add(circleDia.Name & ";CircleDia_" & bConePortIndexToProcess)
@@ -873,6 +872,14 @@ Partial Public Class CavityByRevolution
         ' Clears any error left over from the skipped failing calls so it is not seen after
         ' the function returns.
         If Err.Number Then Err.Clear()
+    End Function
+
+    ' Closes the sketch and puts user preference toggle 9 back when the build stops early.
+    Private Function EndCavityBuildFailed(ByVal nRestoreToggle As Integer) As Boolean
+        On Error Resume Next
+        partDoc.InsertSketch2(True)
+        swApp.SetUserPreferenceToggle(9, nRestoreToggle)
+        Return False
     End Function
 #End Region
 
