@@ -875,9 +875,9 @@ Partial Public Class CavityByRevolution
                                     Else
                                         ReDim Preserve advHoleArr(advHoleArr.Length)
                                         If NumOfPort = 12 Then
-                                            advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, DiaAngHDataActual(NumOfPort, 0), keys - PrevLimDiaHole, DiaAngHDataActual(NumOfPort, 2), False, LengthUnit)
+                                            advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, ptreleaceDia, keys - PrevLimDiaHole, DiaAngHDataActual(NumOfPort, 2), False, LengthUnit)
                                         Else
-                                            advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, DiaAngHDataActual(NumOfPort, 0), keys - PrevLimDiaHole, DiaAngHDataActual(NumOfPort, 2), True, LengthUnit)
+                                            advHoleArr(advHoleArr.Length - 1) = CreateCylinderUsingAdvancedHole(partDoc, ptreleaceDia, keys - PrevLimDiaHole, DiaAngHDataActual(NumOfPort, 2), True, LengthUnit)
                                         End If
                                     End If
 
