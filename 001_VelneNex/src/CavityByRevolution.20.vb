@@ -255,7 +255,7 @@ Partial Public Class CavityByRevolution
                                          i, oCCRFeature, oWorkPlaneFeature, strCavityID, _
                                          IsFootPrint, oCavityStructColl, False, Nothing, "", False, False) Then
 
-                    CreateCavityFromStructureDataHole = False
+                    Return False
                 End If
             Else
 
@@ -324,7 +324,7 @@ Partial Public Class CavityByRevolution
 
                         swSketch = partDoc.GetActiveSketch2
                         Transform = swSketch.ModelToSketchTransform
-                        oPoint7 = CType(partDoc.CreatePoint2(FirstPoint.X, FirstPoint.Y, FirstPoint.Y), SketchPoint)
+                        oPoint7 = CType(partDoc.CreatePoint2(FirstPoint.X, FirstPoint.Y, FirstPoint.Z), SketchPoint)
                         partDoc.InsertSketch2(True)
                         swSketchRelMan = swSketch.RelationManager
 
@@ -866,7 +866,7 @@ Partial Public Class CavityByRevolution
 
                     swSketch = partDoc.GetActiveSketch2
                     Transform = swSketch.ModelToSketchTransform
-                    oPoint7 = CType(partDoc.CreatePoint2(FirstPoint.X, FirstPoint.Y, FirstPoint.Y), SketchPoint)
+                    oPoint7 = CType(partDoc.CreatePoint2(FirstPoint.X, FirstPoint.Y, FirstPoint.Z), SketchPoint)
                     partDoc.InsertSketch2(True)
                     swSketchRelMan = swSketch.RelationManager
 
@@ -1192,9 +1192,13 @@ Partial Public Class CavityByRevolution
                         cavityStructure.FPEnvelopeAngle = CStr(MOrificePlug.evaluateCircleDia(ActualCavity.FPEnvelopeAngle))    'passing the rotation angle to all cavities
 
                         If IsDataFromXML = True Then
+                            Dim nameIdx As Integer = 0
+                            For k As Integer = 1 To oCavityStructColl.Count
+                                If oCavityStructColl.Item(k) Is cavityStructure Then nameIdx = k - 1
+                            Next
 
-                            If strFPcavitiesNames(m - 1) <> "" Then
-                                strCv = CStr(strFPcavitiesNames(m - 1))
+                            If strFPcavitiesNames(nameIdx) <> "" Then
+                                strCv = CStr(strFPcavitiesNames(nameIdx))
                                 strAttr = "Att" + strCv
                             Else
                                 strCv = strComponentFootprintID + "-" + cavityStructure.PortApplicationName
@@ -1265,6 +1269,7 @@ Partial Public Class CavityByRevolution
                             ActualPoint = FPCavityPoint
 
                             ConvertSketchPointtoMathPoint(FPCavityPoint, oSelectionPoint)
+                            Transform = oTempFeatureM.GetSpecificFeature2().ModelToSketchTransform
 
                             ' oSelectionPoint is ByRef, so from here on the caller's point is
                             ' replaced by this member's position.
@@ -1716,6 +1721,7 @@ Partial Public Class CavityByRevolution
                                 blnstatus = partDoc.Extension.SelectByID2("Line1@" + FeatName, "EXTSKETCHSEGMENT", 0, 0, 0, True, 4, Nothing, 0)
                                 oRevfeature = swfeatmngr.FeatureRevolveCut(2 * 3.14159265358979, False, 0, 0, 0, True, True)
                                 If oRevfeature Is Nothing Then
+                                    swApp.AllowFailedFeatureCreation(False)
                                     If Not SuppressCavityFailureMsg Then
                                         MsgBox(resManager.GetString("UnableToCreateCavity") + vbCrLf + resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                                     End If
