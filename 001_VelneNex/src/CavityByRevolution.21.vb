@@ -14,8 +14,9 @@ Partial Public Class CavityByRevolution
         Dim oSketch As SolidWorks.Interop.sldworks.Sketch = Nothing
 
         oFeat = oFeat.GetFirstSubFeature()
+        If oFeat Is Nothing Then Return oSketch
 
-        Dim oFeatSketch As SolidWorks.Interop.sldworks.Sketch = oFeat.GetSpecificFeature2
+        Dim oFeatSketch As Object = oFeat.GetSpecificFeature2
 
         ' Only a first sub-feature that is itself a ProfileFeature gets searched, and the sketch
         ' returned comes from its child, not from it.
