@@ -97,8 +97,8 @@ Partial Public Class CavityByRevolution
         Dim attSuffix As Short
         Dim attNameWIthSuffix As String
 
-        ' Any exception ends the function silently. The result is then whatever was last assigned,
-        ' or False if nothing was.
+        ' Any exception ends the function with False and, unless messages are suppressed, a
+        ' message.
         Try
             ' Sun cavities are offset from the face. The offset is Circle0 depth plus the depth of
             ' circle LSCircleNumber, minus Free3 when it is given, or minus LSDepth otherwise.
@@ -601,6 +601,7 @@ Partial Public Class CavityByRevolution
                 oRevfeature = swfeatmngr.FeatureRevolveCut(6.28318530717958, False, 0, 0, 0, True, True)
                 If oRevfeature Is Nothing Then
                     If SuppressCavityFailureMsg = False Then MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), vbCritical + vbOKOnly, "MDTools")
+                    swApp.AllowFailedFeatureCreation(False)
 
                     CreateCavityFromStructureData = False
                     Exit Function
@@ -1400,6 +1401,7 @@ Partial Public Class CavityByRevolution
                         oRevfeature = swfeatmngr.FeatureRevolveCut(6.28318530717958, False, 0, 0, 0, True, True)
                         If oRevfeature Is Nothing Then
                             If SuppressCavityFailureMsg = False Then MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), vbCritical + vbOKOnly, "MDTools")
+                            swApp.AllowFailedFeatureCreation(False)
                             CreateCavityFromStructureData = False
                             Exit Function
                         End If
@@ -1639,6 +1641,8 @@ Partial Public Class CavityByRevolution
             ' the loop leaves the last member in cavityStructure.
             cavityStructure = oRetCavityStructure
         Catch ex As Exception
+            CreateCavityFromStructureData = False
+            If SuppressCavityFailureMsg = False Then MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & ex.Message, vbCritical + vbOKOnly, "MDTools")
         End Try
 
     End Function
