@@ -105,9 +105,9 @@ Partial Public Class CavityByRevolution
             Dim oTextFormat As TextFormat
             oAnnotation = swDisplayDimension.GetAnnotation
             ' Only the last text format is changed, to 10 pt.
-            oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount())
+            oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount() - 1)
             oTextFormat.CharHeightInPts = 10
-            boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount(), False, oTextFormat)
+            boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount() - 1, False, oTextFormat)
             CreateAngularDimension = swDisplayDimension.GetDimension()
             oAnnotation = Nothing
             ol1.DeSelect()
@@ -185,7 +185,7 @@ Partial Public Class CavityByRevolution
             Exit Function
         End If
 
-        If (partDoc.GetType <> swDocumentTypes_e.swDocPART) Then
+        If (partDoc IsNot Nothing AndAlso partDoc.GetType <> swDocumentTypes_e.swDocPART) Then
             MsgBox(resManager.GetString("ThisCommandIsOnlyApplicableToPartDocument"), MsgBoxStyle.Critical, "MDTools")
             Exit Function
         End If
@@ -236,7 +236,7 @@ Err_Handler:
         swNormVec = oNormVect.Normalise
         Dim oTmpVec As MathVector
         oTmpVec = swMathUtil.CreateVector(oStartPoint.ArrayData)
-        oTmpVec = oTmpVec.Add(swNormVec)
+        oTmpVec = oTmpVec.Add(swNormVec.Scale(dLength))
         GetPointPerToFace = oTmpVec.ConvertToPoint
         swNormVec = Nothing
         oTmpVec = Nothing
