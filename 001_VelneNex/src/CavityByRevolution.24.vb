@@ -234,6 +234,7 @@ Partial Public Class CavityByRevolution
 
         swDispDim = Nothing
         swSketchPoint = Nothing
+        CreateEnvelope = True
     End Function
     ''' <summary>
     ''' Same as the private overload but takes the coded string directly. The parsing, face and
@@ -426,6 +427,7 @@ Partial Public Class CavityByRevolution
 
         swDispDim = Nothing
         swSketchPoint = Nothing
+        CreateEnvelope = True
     End Function
 #End Region
 
