@@ -73,7 +73,7 @@ Partial Public Class CavityByRevolution
             If Not oFD Is Nothing Then
 
                 oFD.ComponetID = strComponentFootprintID
-                oFD.InsertCavity(oface, oPoint, FootPrintRotation, True, True)
+                oFD.InsertCavity(oface, oPoint, FPRotation, True, True)
 
             End If
             oFD = Nothing
