@@ -452,6 +452,8 @@ Partial Public Class CavityByRevolution
             EmbossText = Nothing
             oMathPoint = Nothing
             oModelView.EnableGraphicsUpdate = True
+        Else
+            oModelView.EnableGraphicsUpdate = True
         End If
     End Sub
 
