@@ -36,6 +36,7 @@ Partial Public Class CavityByRevolution
 
         oModelView.EnableGraphicsUpdate = False
 
+        Try
         If oFeature IsNot Nothing Then
 
             swStamping = New VESTEmbossText980.Stamping(swApp, partDoc, partDoc, LengthUnit)
@@ -129,6 +130,9 @@ Partial Public Class CavityByRevolution
             oEmbossPoint2 = Nothing
             oModelView.EnableGraphicsUpdate = True
         End If
+        Finally
+            oModelView.EnableGraphicsUpdate = True
+        End Try
 
     End Sub
 
