@@ -54,7 +54,7 @@ Partial Public Class CavityByRevolution
         End Try
     End Sub
     Private Sub CreateSlotForCavity(attachedToCavityID As String, oSlotIndexInColl As Short, oCavityStruct As VESTCavityStructure980.CCavityStructure, CutAndPaste As Boolean, ByRef oSlotCavityColl As Collection, oFace As Face2, Optional CP As MathPoint = Nothing)
-        Dim nSlotNoForCavity As Short = 0
+        Dim nSlotNoForCavity As Short = CShort(oSlotIndexInColl - 1)
         Try
             Dim SlotCompID As String
             Dim SlotCavityID As String
@@ -69,8 +69,8 @@ Partial Public Class CavityByRevolution
                 ' On cut-and-paste the source IDs are kept. On copy the slot gets a new component
                 ' ID and a fresh GUID.
                 If Not CutAndPaste Then
-                    ' nSlotNoForCavity starts at 0 on every call, so each slot copied through here
-                    ' gets a component ID ending in "_SL_0".
+                    ' nSlotNoForCavity follows the slot's position in oSlotCavityColl, so each slot
+                    ' copied through here gets its own component ID.
                     SlotCompID = oCavityStruct.ComponentID & "_SL_" & nSlotNoForCavity.ToString
                     nSlotNoForCavity += 1
                     SlotCavityID = EnumAndConst.GetGUID()
@@ -85,7 +85,7 @@ Partial Public Class CavityByRevolution
 
                 DrawSlot(CP, attachedToCavityID, oSlotCavityColl(oSlotIndexInColl).Circle0Dia, oSlotCavityColl(oSlotIndexInColl).Circle0Depth, _
                     oSlotCavityColl(oSlotIndexInColl).Circle0Angle, oSlotCavityColl(oSlotIndexInColl).AngleAlpha, oSlotCavityColl(oSlotIndexInColl).Port1NetName, SlotCompID, _
-                    GetMachiInfoInArray(oSlotCavityColl(oSlotIndexInColl)), oSlotCavityColl(oSlotIndexInColl).CavityIDMachining, oSlotCavityColl(oSlotIndexInColl).CavityID)
+                    GetMachiInfoInArray(oSlotCavityColl(oSlotIndexInColl)), oSlotCavityColl(oSlotIndexInColl).CavityIDMachining, SlotCavityID)
             End If
         Catch ex As Exception
             MsgBox("The following error occurred while copying the Cavity UnderCut" + vbCrLf + Err.Description + ".", MsgBoxStyle.OkOnly, "MDTools")
@@ -93,8 +93,7 @@ Partial Public Class CavityByRevolution
     End Sub
     Friend Sub DrawSlot(SlotCenterPoint As MathPoint, ParentCavID As String, SlotDia As Double, SlotDepth As Double, SlotWidth As Double, SlotAplhaAngle As Double, SlotNet As String, SlotCompID As String, Optional MachiningSeq() As String = Nothing,
                            Optional SlotIDMachining As String = "", Optional SlotCavityID As String = "")
-        ' Any error here ends the call without a message, so callers cannot tell whether the slot
-        ' was drawn.
+        ' Any error here ends the call with a message.
         Try
             Dim genCav As classes.CavityData
             genCav = layoutVariables.GetCavityDataWithGUID(swApp, partDoc, ParentCavID)
@@ -138,7 +137,7 @@ Partial Public Class CavityByRevolution
             pFeatData = Nothing
             genCav = Nothing
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
         End Try
     End Sub
     Private Function GetCavityByID1(swApp As SldWorks, cavities As Collection, partDoc As ModelDoc2, cavityID As String) As Feature
