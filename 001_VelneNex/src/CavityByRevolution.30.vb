@@ -63,6 +63,7 @@ Partial Public Class CavityByRevolution
             oModelView.EnableGraphicsUpdate = False
 
             For i = 0 To AttachedStampings.Count - 1
+                Try
                 oCavityExtrudeFeat = oLayoutCavObjects.GetCavityWithGUID(swApp, AttachedStampings.Values(i))
                 DatumSkt = GetSketchByName(oPartdoc, AttachedStampings.Keys(i))
                 oPartAttachedSketch = GetAttachedSketch(DatumSkt)
@@ -97,15 +98,17 @@ Partial Public Class CavityByRevolution
 
                             ' A footprint whose own id differs from FootPrintID is dimensioned
                             ' against the cavity data for that footprint instead.
+                            oSketch = Nothing
                             If RefCavObj.IsFootPrint = True And (Not RefCavObj.CavityID = RefCavObj.FootPrintID) Then
                                 RefCavObj = oLayoutCavObjects.GetCavityDataWithGUID(swApp, oPartdoc, RefCavObj.FootPrintID)
-                                CreateConstrain(swApp, oPartAttachedSketch, RefCavObj, oSketch)
+                                If RefCavObj IsNot Nothing Then CreateConstrain(swApp, oPartAttachedSketch, RefCavObj, oSketch)
                             Else
                                 CreateConstrain(swApp, oPartAttachedSketch, RefCavObj, oSketch)
                             End If
 
                             ' oSketch is filled through the ByRef argument of CreateConstrain and
                             ' holds the cavity or footprint selection sketch.
+                            If oSketch Is Nothing Then Continue For
                             Dim osketchNameMy As String = oSketch.Name
                             Dim bStatus As Boolean
                             ' Both sketches are moved after the selection sketch, the text sketch
@@ -146,6 +149,10 @@ Partial Public Class CavityByRevolution
                     End If
                 End If
 
+                Catch ex As Exception
+                    oPartAttSketchFeat = Nothing
+                    oPartSubAttSketchFeat = Nothing
+                End Try
             Next
         Catch ex As Exception
         Finally
@@ -382,6 +389,7 @@ Partial Public Class CavityByRevolution
         Dim sObjArr As Object = Nothing
         Dim swSketchPnt As SketchPoint = Nothing
 
+        If ConLnPt1 Is Nothing OrElse ConLnPt2 Is Nothing Then Exit Sub
         oPartDoc.ClearSelection2(True)
         oPartDoc.SketchConstraintsDelAll()
         ' The sketch that owns ConLnPt1 is opened for editing, because sketch dimensions can only
