@@ -284,7 +284,7 @@ Partial Public Class CavityByRevolution
                 swDisplayDimension = CreateDimensionNew(spOne, sp2, (spOne.X + sp2.X) / 2, (spOne.Y + sp2.Y) / 2, 0, InvTransform, False)
             End If
             If swDisplayDimension Is Nothing Then
-
+                partDoc.InsertSketch2(True)
                 Return False
             End If
 
@@ -306,7 +306,7 @@ Partial Public Class CavityByRevolution
                 swDisplayDimension = CreateDimensionNew(spOne, sp2, (spOne.X + sp2.X) / 2, (spOne.Y + sp2.Y) / 2, 0, InvTransform, False)
             End If
             If swDisplayDimension Is Nothing Then
-
+                partDoc.InsertSketch2(True)
                 Return False
             End If
 
@@ -319,7 +319,7 @@ Partial Public Class CavityByRevolution
                 swDisplayDimension = CreateDimensionNew(spOne, sp2, (spOne.X + sp2.X) / 2, (spOne.Y + sp2.Y) / 2, 0, InvTransform, False)
             End If
             If swDisplayDimension Is Nothing Then
-
+                partDoc.InsertSketch2(True)
                 Return False
             End If
 
@@ -332,7 +332,7 @@ Partial Public Class CavityByRevolution
                 swDisplayDimension = CreateDimensionNew(spOne, sp2, (spOne.X + sp2.X) / 2, (spOne.Y + sp2.Y) / 2, 0, InvTransform, False)
             End If
             If swDisplayDimension Is Nothing Then
-
+                partDoc.InsertSketch2(True)
                 Return False
             End If
 
@@ -627,6 +627,7 @@ Partial Public Class CavityByRevolution
                 If Not SuppressCavityFailureMsg Then
                     MsgBox(resManager.GetString("UnableToCreateCavity") & vbNewLine & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")  ' "Unable to Create Cavity"
                 End If
+                swApp.AllowFailedFeatureCreation(False)
                 Return False
             End If
             swApp.AllowFailedFeatureCreation(False)
