@@ -91,7 +91,7 @@ Partial Public Class CavityByRevolution
                                     ' The key is "k-" plus PortApplicationName and the value is
                                     ' the source CavityID. This map goes to CopyUCAndOrings,
                                     ' CopySlots and CopyOrifice after the paste.
-                                    collCavitiesWithOrifices.Add(oCavityData.CavityID, "k" & "-" & oCavityData.PortApplicationName)
+                                    If Not collCavitiesWithOrifices.Contains("k" & "-" & oCavityData.PortApplicationName) Then collCavitiesWithOrifices.Add(oCavityData.CavityID, "k" & "-" & oCavityData.PortApplicationName)
                                     ' These collections hold only the current cavity's items and
                                     ' are replaced on each pass. The copy objects collect in
                                     ' collectionUnderCutObjects and the other object collections.
@@ -261,7 +261,7 @@ Partial Public Class CavityByRevolution
                                     Dim orGroove As New CORing
                                     oCavityDataOR.PopulateCavityObject(orGroove)
                                     If IsCalledFromCopyMultiple Then
-                                        oCavityDataOR.CavityIDMachining = "?"
+                                        orGroove.MachiningID = "?"
                                     End If
                                     orGroove.IsBuiltInOR = oCavityDataOR.IsBulitInOR
                                     collectionORingGrooveObjects.Add(orGroove)
@@ -526,6 +526,10 @@ Partial Public Class CavityByRevolution
 
         End If
 
+        If oCavityStruct Is Nothing Then
+            partDoc.UnLock()
+            Exit Function
+        End If
         If oCavityStruct.IsFootPrint = False Then
             ' The new net name goes to Port1 of a DH or PORT cavity. For a CV cavity it goes only
             ' to ports whose diameter evaluates to 0 while the depth does not. For example,
@@ -969,7 +973,12 @@ Partial Public Class CavityByRevolution
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
                 End Try
-                If BCutCavity Then CopyEngravings(CType(oParentFtr, Feature), oface, collctnEngravings)
+                If BCutCavity Then
+                    Try
+                        CopyEngravings(CType(oParentFtr, Feature), oface, collctnEngravings)
+                    Catch ex As Exception
+                    End Try
+                End If
                 If BCutCavity Then
                     Try
                         CopyOrifice(collCavitiesWithOrifices, CType(oParentFtr, Feature), collectionOrificeObjects, collctnEngravings, True)
@@ -1165,7 +1174,12 @@ Partial Public Class CavityByRevolution
                         RotateFootprintByAngle(swApp, partDoc, oParentFtr, CStr(FootPrintRotation))
                     End If
                 End If
-                If BCutCavity Then CopyEngravings(CType(oParentFtr, Feature), oface, collctnEngravings)
+                If BCutCavity Then
+                    Try
+                        CopyEngravings(CType(oParentFtr, Feature), oface, collctnEngravings)
+                    Catch ex As Exception
+                    End Try
+                End If
                 If BCutCavity Then
                     Try
                         CopyOrifice(collCavitiesWithOrifices, CType(oParentFtr, Feature), collectionOrificeObjects, collctnEngravings, True)
