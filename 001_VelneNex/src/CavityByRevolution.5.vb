@@ -78,7 +78,8 @@ Partial Public Class CavityByRevolution
                 Dim oPoint As SolidWorks.Interop.sldworks.MathPoint
                 ' Sun cavities take their centre on the face; others take it in model coordinates.
                 If Not oCavity.IsSunCavity Then
-                    If oCavity.CavityCenterModelCord(oPoint) Then
+                    If Not oCavity.CavityCenterModelCord(oPoint) Then
+                        Continue For
                     End If
                 Else
                     oPoint = oCavity.getCavityCenterPointOnFace(swApp.GetMathUtility())
