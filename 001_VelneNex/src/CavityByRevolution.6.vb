@@ -492,6 +492,7 @@ Partial Public Class CavityByRevolution
         If dbltaperAngle > 0 Then blnTaperCavity = True
 
         Dim blnIsShroudInsert As Boolean
+        Dim swFeature1 As Object = Nothing
         ' Free6 = "1" marks a shroud insert. Either cavity can set the flag.
         blnIsShroudInsert = IIf(iCavity.Free6 = "1", True, False)
         If iCavity.IsFootPrint Then
@@ -510,6 +511,7 @@ Partial Public Class CavityByRevolution
 
                 End Try
 
+                swFeature1 = oFP
                 oFP = Nothing
             End If
 
@@ -538,7 +540,7 @@ Partial Public Class CavityByRevolution
             If dbltaperAngle > 0 Then blnTaperCavity = True
         End If
 
-        Dim swFeature1 As Object = Nothing, swFeature2 As Object = Nothing
+        Dim swFeature2 As Object = Nothing
 
         If iCavity2.IsFootPrint Then
             oFP = partDoc.FeatureByName(String.Concat(strComponentFootprintID, "-", iCavity2.PortApplicationName))
