@@ -170,7 +170,7 @@ Partial Public Class CavityByRevolution
                             cavstrNewSelected.FPEnvelopeAngle = CStr(selCavityData.GetFootprintRotationAngle)
                         Else
                             'IF selCavityData is footprint cavity
-                            cavstrNewSelected.FPEnvelopeAngle = CStr(currentCavityData.GetFootprintRotationAngle)
+                            If Not currentCavityData Is Nothing Then cavstrNewSelected.FPEnvelopeAngle = CStr(currentCavityData.GetFootprintRotationAngle)
                         End If
                         ' Third From the cavstr and
                         ' cavstrnext get all io data that
@@ -376,11 +376,11 @@ Partial Public Class CavityByRevolution
         ' undo object or disabled setting to restore.
         If selectedFace Is Nothing Then
             MsgBox(resManager.GetString("CouldNotFindFaceObject"), MsgBoxStyle.Critical, "MDTools")
-            Return True '////terminated
+            Return False '////terminated
         End If
         If OrificeCenterPt Is Nothing Then
             MsgBox(resManager.GetString("NoPointSelected"), MsgBoxStyle.Critical, "MDTools")
-            Return True '////terminated
+            Return False '////terminated
         End If
 
         '########### Now cav struct should have had all data,
@@ -638,7 +638,7 @@ Partial Public Class CavityByRevolution
 
                         partDoc.UnLock()
 
-                        Return True
+                        Return False
                     End If 'call this same function so to insert cavity alog with ccavity struture data.
                     If cavStruct.IsFootPrint = True Then
                         'Add code to Rotate Footprint
@@ -661,7 +661,7 @@ Partial Public Class CavityByRevolution
 
                         partDoc.UnLock()
 
-                        Return True
+                        Return False
                     End If 'Call this same function so to insert cavity alog with ccavity struture data.
                 End If ' If insertCavity = True Then
             Else ' else of If bSelectedIsAVCSP = True then
