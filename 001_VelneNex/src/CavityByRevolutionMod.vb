@@ -421,7 +421,7 @@ Partial Public Class CavityByRevolution
         Try
             ' The loop stops on the first face whose closest point to oPt matches oPt within
             ' IsTendsToZero tolerance on all three axes.
-            Do While bFound And i < UBound(vFaceArr)
+            Do While bFound And i <= UBound(vFaceArr)
                 oFace = vFaceArr(i)
                 vPoint = oFace.GetClosestPointOn(oPt.ArrayData(0), oPt.ArrayData(1), oPt.ArrayData(2))
                 ' A point lying on the face is its own closest point, so all three differences
