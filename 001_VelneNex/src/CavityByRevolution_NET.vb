@@ -187,11 +187,13 @@ Partial Public Class CavityByRevolution
 
 
                                                 '' Create transform to convert model x,y,z location to sketch x,y coordinates
+                                                EmbosscavityVars.DiffInXCor = 0
+                                                EmbosscavityVars.DiffInYcor = 0
                                                 If swHorzReference.GetType = 2 Or swHorzReference.GetType = 4 Then
                                                     ' Offsets are computed only when the sketch's
                                                     ' horizontal reference entity is of type 2 or 4.
-                                                    ' Otherwise DiffInXCor and DiffInYcor are not
-                                                    ' assigned for this label.
+                                                    ' Otherwise DiffInXCor and DiffInYcor stay 0
+                                                    ' for this label.
                                                     Dim THISSketchText As SolidWorks.Interop.sldworks.SketchText
                                                     Dim swHKeypointLoc As Object
                                                     THISSketchText = CType(swSketchSegment, SolidWorks.Interop.sldworks.SketchText)
@@ -220,8 +222,8 @@ Partial Public Class CavityByRevolution
                                                     Dim DiffY_vector As Double = FinalPointVector.ArrayData(1)
                                                     Dim DiffZ_vector As Double = FinalPointVector.ArrayData(2)
 
-                                                    Dim DiffX As Double
-                                                    Dim DiffY As Double
+                                                    Dim DiffX As Double = 0
+                                                    Dim DiffY As Double = 0
 
 
                                                     'Convert from the model x,y, z to the cavity x, y, z
@@ -500,6 +502,8 @@ Partial Public Class CavityByRevolution
 
 
                                                 '' Create transform to convert model x,y,z location to sketch x,y coordinates
+                                                EmbosscavityVars.DiffInXCor = 0
+                                                EmbosscavityVars.DiffInYcor = 0
                                                 If swHorzReference.GetType = 2 Or swHorzReference.GetType = 4 Then
                                                     Dim THISSketchText As SolidWorks.Interop.sldworks.SketchText
                                                     Dim swHKeypointLoc As Object
@@ -523,8 +527,8 @@ Partial Public Class CavityByRevolution
                                                     Dim DiffY_vector As Double = FinalPointVector.ArrayData(1)
                                                     Dim DiffZ_vector As Double = FinalPointVector.ArrayData(2)
 
-                                                    Dim DiffX As Double
-                                                    Dim DiffY As Double
+                                                    Dim DiffX As Double = 0
+                                                    Dim DiffY As Double = 0
 
 
                                                     'Convert from the model x,y, z to the cavity x, y, z
