@@ -243,9 +243,9 @@ Partial Public Class CavityByRevolution
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly)
         Finally
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityAddon.CloseConn()
+            If oCavityAddon IsNot Nothing Then oCavityAddon.CloseConn()
             oCavityAddon = Nothing
         End Try
     End Sub
@@ -383,9 +383,9 @@ Partial Public Class CavityByRevolution
             End If
         Catch ex As Exception
         Finally
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityAddon.CloseConn()
+            If oCavityAddon IsNot Nothing Then oCavityAddon.CloseConn()
             oCavityAddon = Nothing
         End Try
     End Sub
