@@ -33,6 +33,7 @@ Partial Public Class CavityByRevolution
         Return False
     End Function
     Private Sub CreateOffsetHole(ByRef oOffsetHoleFormObj As FInsertOffsetHole, ByRef offsetHoleCavity As Cavity, ByRef oface As SolidWorks.Interop.sldworks.Face2, ByRef oPoint As SolidWorks.Interop.sldworks.MathPoint, ByVal netName As String, Optional ByRef dAngleBeta As Double = 0, Optional ByRef dAngleAlpha As Double = 0)
+        Dim bStateFrozen As Boolean = False
         Try
 
             strComponentFootprintID = Trim(oOffsetHoleFormObj.txtComponentID.Text)
@@ -46,6 +47,7 @@ Partial Public Class CavityByRevolution
             ' All creation is wrapped in one undo record, so a single undo removes the whole
             ' offset hole.
             partDoc.Extension.StartRecordingUndoObject()
+            bStateFrozen = True
             oModelView.SuppressWaitCursorDuringRedraw = False
             ' Entities go straight into the database without being displayed, and the tree and
             ' graphics stay frozen until the end.
@@ -126,6 +128,15 @@ Partial Public Class CavityByRevolution
             oCavityData = Nothing
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
+            If bStateFrozen Then
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                oModelView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                oModelView.SuppressWaitCursorDuringRedraw = True
+                partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("InsertOffsetHole"))
+            End If
             Exit Sub
         End Try
     End Sub
