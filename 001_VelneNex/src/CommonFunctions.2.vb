@@ -138,10 +138,15 @@ Partial Public Module CommonFunctions
                     End If
 
                 ElseIf ((Not IsNumeric(oTxtBox.Text & Chr(KeyAscii) & "1") Or KeyAscii = 101 Or KeyAscii = 45) And KeyAscii <> 46) Then
-                    ' Unlike the other numeric handlers, '.' (46) bypasses the IsNumeric test and
-                    ' is always accepted.
+                    ' Unlike the other numeric handlers, '.' (46) bypasses the IsNumeric test. The
+                    ' point count and the nDecimal limit are checked below.
                     KeyAscii = 0
                 Else
+                    Dim sNewText As String = oTxtBox.Text.Remove(oTxtBox.SelectionStart, oTxtBox.SelectionLength).Insert(oTxtBox.SelectionStart, Chr(KeyAscii))
+                    Dim nPoint As Integer = sNewText.IndexOf(".")
+                    If nPoint >= 0 AndAlso (sNewText.IndexOf(".", nPoint + 1) >= 0 OrElse sNewText.Length - nPoint - 1 > nDecimal) Then
+                        KeyAscii = 0
+                    End If
                 End If
 
         End Select
