@@ -448,6 +448,7 @@ Partial Public Module CommonFunctions
                         ' parent.
                         NewCenter = CavityCenterMathPoint.AddVector(cavityAxisUnit.Scale(DeltaSpotfaceDepth))
                         oCavityUC.MoveCavity(NewCenter, False)
+                        MovedAttachedUnderCut = True
                         oCavityUC = Nothing
                     End If
                 End If
@@ -488,8 +489,8 @@ Partial Public Module CommonFunctions
             For i As Short = 1 To ParentCavityData.NumberOfPorts
                 If EvaluateToDoubleT(ParentCavityData.GetPortDiameter(i)) <> 0 Then
                     'First face is top
-                    Dim UCPointA As Double = CDbl(ParentCavityData.GetPortDepth(i)) - EvaluateToDoubleT(CDbl(ParentCavityData.GetPortDiameter(i)) / 2)
-                    Dim UCPointB As Double = CDbl(ParentCavityData.GetPortDepth(i)) + EvaluateToDoubleT(CDbl(ParentCavityData.GetPortDiameter(i)) / 2)
+                    Dim UCPointA As Double = CDouble(ParentCavityData.GetPortDepth(i)) - EvaluateToDoubleT(CDouble(ParentCavityData.GetPortDiameter(i)) / 2)
+                    Dim UCPointB As Double = CDouble(ParentCavityData.GetPortDepth(i)) + EvaluateToDoubleT(CDouble(ParentCavityData.GetPortDiameter(i)) / 2)
                     If UCDepth >= UCPointA And UCDepth <= UCPointB Or _
                        UCDepth + UCHeight >= UCPointA And UCDepth + UCHeight <= UCPointB Then
                         ParentPortIndex = i
@@ -536,8 +537,8 @@ Partial Public Module CommonFunctions
             For i As Short = 1 To ParentCavityData.NumberOfPorts
                 If EvaluateToDoubleT(ParentCavityData.GetPortDiameter(i)) <> 0 Then
                     'First face is top
-                    Dim UCPointA As Double = CDbl(ParentCavityData.GetPortDepth(i)) - EvaluateToDoubleT(CDbl(ParentCavityData.GetPortDiameter(i)) / 2)
-                    Dim UCPointB As Double = CDbl(ParentCavityData.GetPortDepth(i)) + EvaluateToDoubleT(CDbl(ParentCavityData.GetPortDiameter(i)) / 2)
+                    Dim UCPointA As Double = CDouble(ParentCavityData.GetPortDepth(i)) - EvaluateToDoubleT(CDouble(ParentCavityData.GetPortDiameter(i)) / 2)
+                    Dim UCPointB As Double = CDouble(ParentCavityData.GetPortDepth(i)) + EvaluateToDoubleT(CDouble(ParentCavityData.GetPortDiameter(i)) / 2)
                     If UCDepth >= UCPointA And UCDepth <= UCPointB Or _
                        UCDepth + UCHeight >= UCPointA And UCDepth + UCHeight <= UCPointB Then
                         ParentPortIndex = i
