@@ -358,7 +358,7 @@ Partial Public Module CommonFunctions
 							Else
 								'  unit conversion is required
 								Dim cls As New Utility
-								retVal = cls.ConvertPressureValue(NewPressureValue, PartUnit, retUnit) & ";" & PartUnit
+								retVal = cls.ConvertPressureValue(NewPressureValue, PartUnit, retUnit) & ";" & retUnit
 								cls = Nothing
 							End If
 						Else
@@ -388,7 +388,7 @@ Partial Public Module CommonFunctions
 								Else
 									'  unit conversion is required
 									Dim cls As New Utility
-									retVal = cls.ConvertPressureValue(NewPressureValue, PartUnit, retUnit) & ";" & PartUnit
+									retVal = cls.ConvertPressureValue(NewPressureValue, PartUnit, retUnit) & ";" & retUnit
 									cls = Nothing
 								End If
 							Else
@@ -398,6 +398,8 @@ Partial Public Module CommonFunctions
 					Else
 						pvalue = arrValues(0)
 						If IsNumeric(pvalue) = True Then
+							retVal = NewPressureValue
+						Else
 							retVal = NewPressureValue
 						End If
 					End If
