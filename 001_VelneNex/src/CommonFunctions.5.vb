@@ -87,6 +87,7 @@ Partial Public Module CommonFunctions
             End If
         Else
             ' When the record already exists as a feature, stored values are left untouched.
+            oAttDef = SwApp.DefineAttribute(ATTB_SET_VESTMDTOOLSVIRTUALPART)
             oAttribute = oFeat.GetSpecificFeature2
             mainParam = oAttribute.GetParameter(ATTB_VESTVIRTUALCAVITIES)
             If mainParam Is Nothing Then
@@ -282,7 +283,7 @@ Partial Public Module CommonFunctions
                 mainParam = oAttribute.GetParameter(ATTBName)
                 If mainParam Is Nothing Then
                     bRC = oAttribute.Delete(True)
-                    bRC = oAttDef.AddParameter(ATTB_VESTVIRTUALCAVITIES, CInt(swParamType_e.swParamTypeString), 0, 0)
+                    bRC = oAttDef.AddParameter(ATTBName, CInt(swParamType_e.swParamTypeString), 0, 0)
                     bRC = oAttDef.Register()
                     oAttribute = oAttDef.CreateInstance5(oModel, oModel, ATTB_SET_VESTMDTOOLSVIRTUALPART, 1, 1)
                     mainParam = oAttribute.GetParameter(ATTBName)
