@@ -88,7 +88,7 @@ Partial Public Module CommonFunctions
             ' 0.0001. For example, a dimension of 0.125 gives 2 × 0.125 = 0.25, which matches
             ' "0.25", so 0.25 is returned. On any mismatch the dimension's own value is used.
             If Math.Abs(2 * oUtility.GetValueFromInternalUnit(dimValue(0), LengthUnit) - EvaluateToDoubleT(RemValue)) < 0.0001 Then
-                CenterOffset = CDbl(RemValue)
+                CenterOffset = EvaluateToDoubleT(RemValue)
             Else
                 CenterOffset = CStr(oUtility.GetValueFromInternalUnit(dimValue(0), LengthUnit))
             End If
@@ -594,6 +594,7 @@ Partial Public Module CommonFunctions
         Dim oAttributeWasp As Attribute = Nothing
         Dim oAttributeWaspParam As Parameter = Nothing
         Dim oAttributeDef As AttributeDef = Nothing
+        Dim oAttributeDefGroupBH As AttributeDef = Nothing
         Dim strFootPrint As String = ""
         Dim strXml As String
 
@@ -630,6 +631,7 @@ Partial Public Module CommonFunctions
             oRet = oAttributeDef.AddParameter("HoleMachiningID", CInt(swParamType_e.swParamTypeString), 0, 0)
             oRet = oAttributeDef.AddParameter("CavityXDim", CInt(swParamType_e.swParamTypeString), 0, 0)
             oRet = oAttributeDef.AddParameter("CavityYDim", CInt(swParamType_e.swParamTypeString), 0, 0)
+            oAttributeDefGroupBH = oAttributeDef
 
             For Each FaceObj As Object In FacesArr
                 oFace = CType(FaceObj, Face2)
@@ -646,7 +648,7 @@ Partial Public Module CommonFunctions
                 oEntity = oFace
 
                 'here we can get the attribute which is created in MDTools
-                oAttributeWasp = oEntity.FindAttribute(oAttributeDef, 0)
+                oAttributeWasp = oEntity.FindAttribute(oAttributeDefGroupBH, 0)
 
                 'If no attribute,define a attribute
                 If oAttributeWasp Is Nothing Then
