@@ -35,8 +35,10 @@ Partial Public Module CommonFunctions
             swReturn = swAttDef.AddParameter("CavityYDim", 1, 0, 0)
 
 
+            Dim swAttDefOld As SolidWorks.Interop.sldworks.AttributeDef = swAttDef
             For Each oFace In oRefFaces
                 swFace = oFace
+                swAttDef = swAttDefOld
                 Try
                     ' Both names lose their last 9 characters (7 for "BHGroup" plus 2) and the
                     ' rest is compared trimmed and case-insensitively. This keeps only faces whose
@@ -52,8 +54,8 @@ Partial Public Module CommonFunctions
                 swAtt = swEnt.FindAttribute(swAttDef, 0)
                 If swAtt Is Nothing Then
                     ' A face without the older attribute set is searched again under the newer
-                    ' set, which has two more parameters. swAttDef keeps this newer definition for
-                    ' every later face in the loop.
+                    ' set, which has two more parameters. swAttDef goes back to the older
+                    ' definition at the start of the next face.
                     swAttDef = oApplication.DefineAttribute(ATTSET_GROUPBHNew)
                     swReturn = swAttDef.AddParameter("HoleCavityID", 1, 0, 0)
                     swReturn = swAttDef.AddParameter("PortApplicationName", 1, 0, 0)
@@ -141,8 +143,10 @@ Partial Public Module CommonFunctions
             swReturn = swAttDef.AddParameter("CavityYDim", 1, 0, 0)
 
 
+            Dim swAttDefOld As SolidWorks.Interop.sldworks.AttributeDef = swAttDef
             For Each oFace In oRefFaces
                 swFace = oFace
+                swAttDef = swAttDefOld
                 Try
                     If Left(swFace.GetFeature().Name, Len(swFace.GetFeature().Name) - (Len(GROUPBHNAME) + 2)).Trim.ToUpper() <> Left(oCavityFeature.Name, Len(oCavityFeature.Name) - (Len(GROUPBHNAME) + 2)).Trim.ToUpper() Then Continue For
                 Catch ex As Exception
@@ -240,8 +244,10 @@ Partial Public Module CommonFunctions
             swReturn = swAttDef.AddParameter("CavityXDim", 1, 0, 0)
             swReturn = swAttDef.AddParameter("CavityYDim", 1, 0, 0)
 
+            Dim swAttDefOld As SolidWorks.Interop.sldworks.AttributeDef = swAttDef
             For Each oFace In oRefFaces
                 swFace = oFace
+                swAttDef = swAttDefOld
 
                 Try
                     If Left(swFace.GetFeature().Name, Len(swFace.GetFeature().Name) - (Len(GROUPBHNAME) + 2)).Trim.ToUpper() <> Left(oCavityFeature.Name, Len(oCavityFeature.Name) - (Len(GROUPBHNAME) + 2)).Trim.ToUpper() Then Continue For
