@@ -441,7 +441,8 @@ Partial Public Module CommonFunctions
     Public Sub ResetSelectionFilters(ByVal swAppObj As SldWorks)
         If swAppObj IsNot Nothing Then
             swAppObj.SetUserPreferenceToggle(swUserPreferenceToggle_e.swSelEnableFacePointSelectionThruTransparency, bEnableSelectionThruTransparency)
-            swAppObj.SetSelectionFilters(vCurrentSelectionFilter, bCurrentSelectionFilterStatus)
+            swAppObj.SetSelectionFilters(swAppObj.GetSelectionFilters(), False)
+            swAppObj.SetSelectionFilters(vCurrentSelectionFilter, True)
             swAppObj.SetApplySelectionFilter(bCurrentSelectionFilterStatus)
         End If
     End Sub
