@@ -601,7 +601,7 @@ Module DisplayCircleForSuppressedFPCavities
             If SelectedCavityData Is Nothing = False Then
                 If SelectedCavityData.PrepareCavityForRead = True Then
                     If isShowCircle = True And SelectedCavityData.IsActiveCavity = False Then
-                        DrawCircleOnCavity(SelectedCavityData, oSwApp, oPartDoc, False, False)
+                        DrawCircleOnCavity(SelectedCavityData, oSwApp, oPartDoc, CheckBlankNet, False)
                     Else
                         DeleteSuppressedCavityCircle(oSwApp, oPartDoc, SelectedCavityData.swFeature, True)
                     End If
