@@ -195,7 +195,7 @@ Public Module EEFunctions
                     ' 0.003.
                     CavDepth = Math.Abs(dCavityVector.Dot(dV2))
                     ''Now get the offset which is parallel to camera vector and drill vector.
-                    dC2CDist = dV2.Subtract(dCavityVector.Normalise.Scale(CavDepth)).GetLength
+                    dC2CDist = dV2.Subtract(dCavityVector.Normalise.Scale(dCavityVector.Dot(dV2))).GetLength
                     Dim CircleAng1, CircleAng2 As Double
                     Dim CircleDiam1, CircleDiam2 As Double
                     Dim CirclePos1 As Double
