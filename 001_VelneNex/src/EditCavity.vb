@@ -755,10 +755,10 @@ Public Class EditCavity
                     oMoveCavity = Nothing
                 End If
 
-            Else
-                MsgBox(resManager.GetString("PreviousCommandIsStillActivePleaseWait"), MsgBoxStyle.Information, "MDTools")
-                Exit Sub
             End If
+        Else
+            MsgBox(resManager.GetString("PreviousCommandIsStillActivePleaseWait"), MsgBoxStyle.Information, "MDTools")
+            Exit Sub
         End If
     End Sub
 
@@ -879,7 +879,7 @@ Public Class EditCavity
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
         End Try
     End Sub
 
@@ -1034,7 +1034,7 @@ Public Class EditCavity
             oCavityData.GetAllCavitiesOfFootprint(oCav)
             ' Envelope dimensions come from the first BHGroup feature of the footprint whose port
             ' name is BH1, compared without case.
-            If oCav.Count <> 0 AndAlso Not oCav Is Nothing Then
+            If Not oCav Is Nothing AndAlso oCav.Count <> 0 Then
                 For Each cav As SolidWorks.Interop.sldworks.Feature In oCav
                     If cav.Name.Contains("BHGroup") Then
                         obj = New classes.CavityData(swApp, cav, Nothing, swLengthUnit_e.swMETER)
@@ -1084,11 +1084,15 @@ Public Class EditCavity
                 oCavity.CheckAndInsertORingForCavityStructure(oStructure, oSketchFeature, oDefaultCavLibraryDB, oCavityAddOn)
                 oCavity.CheckAndInsertUnderCutForCavity(oStructure, oSketchFeature, oDefaultCavLibraryDB, oCavityAddOn)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
             Finally
-                oDefaultCavLibraryDB.CloseConn()
+                If Not oDefaultCavLibraryDB Is Nothing Then
+                    oDefaultCavLibraryDB.CloseConn()
+                End If
                 oDefaultCavLibraryDB = Nothing
-                oCavityAddOn.CloseConn()
+                If Not oCavityAddOn Is Nothing Then
+                    oCavityAddOn.CloseConn()
+                End If
                 oCavityAddOn = Nothing
             End Try
 
@@ -1150,11 +1154,15 @@ Public Class EditCavity
                 oCavity.CheckAndInsertORingForCavityStructure(oStructure, oSketchFeature, oDefaultCavLibraryDB, oCavityAddOn)
                 oCavity.CheckAndInsertUnderCutForCavity(oStructure, oSketchFeature, oDefaultCavLibraryDB, oCavityAddOn)
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
             Finally
-                oDefaultCavLibraryDB.CloseConn()
+                If Not oDefaultCavLibraryDB Is Nothing Then
+                    oDefaultCavLibraryDB.CloseConn()
+                End If
                 oDefaultCavLibraryDB = Nothing
-                oCavityAddOn.CloseConn()
+                If Not oCavityAddOn Is Nothing Then
+                    oCavityAddOn.CloseConn()
+                End If
                 oCavityAddOn = Nothing
             End Try
 
@@ -1883,6 +1891,7 @@ Public Class EditCavity
                     If Not bErrorWarning Then
                         MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
                     End If
+                    swApp.AllowFailedFeatureCreation(False)
                     CreateParentInclinedCavityFromStructureDataHole = False
                     Exit Function
                 End If
@@ -2133,6 +2142,7 @@ Public Class EditCavity
                         End If
                     End If
                 End If
+                CreateParentInclinedCavityFromStructureDataHole = True
             End If
         End If
     End Function
@@ -2692,6 +2702,7 @@ Public Class EditCavity
                     oFeat1 = oFeatMgr.FeatureRevolveCut(2 * PI, False, 0, 0, 0, True, True)
 
                     If oFeat1 Is Nothing Then
+                        swApp.AllowFailedFeatureCreation(False)
 
                         If Not bErrorWarning Then
                             MsgBox(resManager.GetString("UnableToCreateCavity") & vbCrLf & resManager.GetString("CavityMayBeLyingOutsideManifoldBlock"), MsgBoxStyle.Critical, "MDTools")
@@ -2789,6 +2800,8 @@ Public Class EditCavity
 
                 End If
             Catch ex As Exception
+                swApp.AllowFailedFeatureCreation(False)
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
                 objWorkPlane = Nothing
                 objsegment = Nothing
                 oSketchSeg0 = Nothing
