@@ -157,6 +157,7 @@ Public Class FReplaceCavity
         Try
             ' This form never assigns footPrintCavities anywhere else; OK tests it for Nothing to
             ' decide what to pass on.
+            replacingCavity = Nothing
             replacingCavity = cavityLibrary.GetSelectedCavity(lstLibraryName.SelectedItem.ToString(), lstCavityName.SelectedItem, footPrintCavities)
             If replacingCavity IsNot Nothing Then
                 Dim currentCavity As New CavityData(swApp, selectedFeature, model, lengthUnit)
@@ -209,7 +210,7 @@ Public Class FReplaceCavity
         End If
 
         ' Or evaluates both sides. SelectedItems.Count is always valid, so that is harmless.
-        If lstCavityName.SelectedItems.Count < 1 Or lstLibraryName.SelectedItems.Count < 1 Then
+        If lstCavityName.SelectedItems.Count < 1 Or lstLibraryName.SelectedItems.Count < 1 Or replacingCavity Is Nothing Then
             MsgBox(resManager.GetString("NoCavitySelected") & " " & resManager.GetString("SelectACavityToInsert"), MsgBoxStyle.Information, "MDTools")
             Exit Sub
         End If
