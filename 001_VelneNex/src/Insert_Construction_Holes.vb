@@ -1004,7 +1004,7 @@ Public Class Insert_Construction_Holes
             Dim xPortMinDiaByConn1Type As Double = GetOptimumXPortDia(ConnCavity1PortType, FlowToConsider, objEEOptions, lUnit)
             Dim xPortMinDiaByConn2Type As Double = GetOptimumXPortDia(PortType2, FlowToConsider, objEEOptions, lUnit)
 
-            If xPortMinDiaByConn1Type < xPortMinDiaByConn2Type And xPortMinDiaByConn2Type < GetMaxOptimumXPortDrillDia Then
+            If xPortMinDiaByConn1Type < xPortMinDiaByConn2Type Then
                 GetMaxOptimumXPortDrillDia = xPortMinDiaByConn2Type
             Else
                 GetMaxOptimumXPortDrillDia = xPortMinDiaByConn1Type
@@ -1144,7 +1144,7 @@ Public Class Insert_Construction_Holes
 
             ' Example: a scaled preference of 0.6 with velocity-based diameters 0.45 and 0.5
             ' becomes 0.5. If either velocity-based diameter reaches 0.6, the scaled 0.6 stays.
-            If xPortDiaByConn1Type < GetPreferredXDrillDia And xPortDiaByConn2Type < GetPreferredXDrillDia Then
+            If (xPortDiaByConn1Type > 0 Or xPortDiaByConn2Type > 0) And xPortDiaByConn1Type < GetPreferredXDrillDia And xPortDiaByConn2Type < GetPreferredXDrillDia Then
                 If xPortDiaByConn1Type <= xPortDiaByConn2Type Then
                     GetPreferredXDrillDia = xPortDiaByConn2Type
                 Else
@@ -1232,7 +1232,7 @@ Public Class Insert_Construction_Holes
                     EachCavDia = Math.Round(evaluateCircleDia(item.vmCavity.Circle12Dia), 3)
                 End If
             Else
-                If evaluateCircleDia(item.vmCavity.Circle0Dia) > 0 Then
+                If evaluateCircleDia(item.vmCavity.Circle0Dia) = 0 Then
                     EachCavDia = Math.Round(evaluateCircleDia(item.vmCavity.MaxCircle12Dia), 3)
                 Else
                     EachCavDia = Math.Round(evaluateCircleDia(item.vmCavity.Circle0Dia), 3)
@@ -1479,7 +1479,7 @@ Public Class Insert_Construction_Holes
             oSpecifyCavityLocation.SelectFaceForXDrill("Insert Cavity")
             oSpecifyCavityLocation.showForm(Nothing)
             oSpecifyCavityLocation.UpdateFormForXDrill(ConnCavity1, ConnCavity2, CInt(IIf(cmbPort1.SelectedItem Is Nothing, 1, cmbPort1.SelectedItem)),
-                                                       CInt(IIf(cmbPort2.SelectedItem Is Nothing, 1, cmbPort2.SelectedItem)), CDbl(txtDrillDia.Text),
+                                                       CInt(IIf(cmbPort2.SelectedItem Is Nothing, 1, cmbPort2.SelectedItem)), evaluateCircleDia(txtDrillDia.Text),
                                                        chkEEDiaOpt.Checked)
         Catch ex As Exception
 
@@ -1578,6 +1578,11 @@ Public Class Insert_Construction_Holes
             lUnit = oLVar.getMDToolsUnitOfMeasurement(swApp, swDoc, True)
             objEEOpt = oLVar.GetEnergyEfficiencyOptionsFromPart(swApp, swDoc)
             EEUnitImp = objEEOpt.ImperialUnit
+
+            If Not oCavityLibrary Is Nothing Then
+                oCavityLibrary.CloseConn()
+                oCavityLibrary = Nothing
+            End If
 
             Try
                 oCavityLibrary = New VESTDatabaseutility980.CavityLibrary(oLVar.LibraryPath, IIf(lUnit = swLengthUnit_e.swMM, "MM", "INCH"))
