@@ -1096,6 +1096,7 @@ Module MOrificePlug
                         If nPortCnt1 >= 1 And nPortCnt1 <= 6 Then
                             If selectedCavityData.GetPortDepth(nPortCnt1) <> "" Then
                                 If selectedCavityData.GetPortDiameter(nPortCnt1).Trim = "" Then
+                                    tCurrentDepth = CDbl(selectedCavityData.GetPortDepth(nPortCnt1))
                                     orificePlugCavity.SetPortDia(cnt1, CStr(Math.Round(Depth - tCurrentDepth, 5)))
                                     orificePlugCavity.SetPortDepth(cnt1, CStr(Math.Round((tCurrentDepth + Depth) / 2, 5)))
                                     If selectedCavityData.GetPortConnectingCavity(nPortCnt1) <> "" Then
@@ -1614,6 +1615,7 @@ Module MOrificePlug
                             ' and the cursor does not move.
                             If evaluateCircleDia(selectedCavityData.GetPortDepth(nPortCnt1)) > 0.0# Then
                                 If selectedCavityData.GetPortDiameter(nPortCnt1).Trim = "" Then
+                                    tCurrentDepth = evaluateCircleDia(selectedCavityData.GetPortDepth(nPortCnt1))
                                     orificePlugCavity.SetPortDia(cnt1, CStr(Math.Round(Depth - tCurrentDepth, 5)))
                                     orificePlugCavity.SetPortDepth(cnt1, CStr(Math.Round((tCurrentDepth + Depth) / 2, 5)))
                                     If selectedCavityData.GetPortConnectingCavity(nPortCnt1) <> "" Then
