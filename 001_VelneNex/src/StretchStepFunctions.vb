@@ -19,7 +19,7 @@ Public Class StretchStepFunctions
             CavityObject.SetCircleAngle(i, addModifyFormObj.txtCircleAngle(i).Text)
         Next
 
-        If CavityObject.CavityType.ToLowerInvariant() = "port" Then
+        If CavityObject.CavityType.Trim().ToLowerInvariant() = "port" Then
             CavityObject.InsertionDepth = addModifyFormObj.txtInsertionDepth.Text
         Else
             ' Grid rows 0 to 5 hold ports 1 to 6.
@@ -113,7 +113,7 @@ Public Class StretchStepFunctions
                 ' in. Stretching at or below that step leaves it in place.
                 If StepIndex < oPort.StartStepIndex Then
 
-                    If CavityObject.CavityType.ToLowerInvariant() = "port" Then
+                    If CavityObject.CavityType.Trim().ToLowerInvariant() = "port" Then
 
                         addModifyFormObj.txtInsertionDepth.Text = Math.Round(EvaluateToDouble(addModifyFormObj.txtInsertionDepth.Text) + ChangeInDepth, 4)
                     Else
