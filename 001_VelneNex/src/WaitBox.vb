@@ -17,9 +17,9 @@ Public Class WaitBox
 
 
         ' This call is required by the designer.
+        InitializeComponent()
         ' This method localizes the controls on the form
         resManager.UpdateFromResourceFile(Me.Controls, Me.Text)
-        InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
 
