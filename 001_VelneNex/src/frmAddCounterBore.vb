@@ -72,8 +72,8 @@ Friend Class frmAddCounterBore
             SetDialogPosition(Me, swApp, True, False)
         Catch ex As Exception
         End Try
-        ' Opened with swMETER, not with the lengthUnit used by the other readers in this form.
-        cavityData = New CavityData(swApp, selectedFeature, Nothing, swLengthUnit_e.swMETER)
+        ' Opened with the same lengthUnit used by the other readers in this form.
+        cavityData = New CavityData(swApp, selectedFeature, Nothing, lengthUnit)
         If cavityData.PrepareCavityForRead Then
             ' Counts machining rows 1 to 7 that have any non-blank field. The new counterbore row
             ' is written after them.
@@ -680,7 +680,7 @@ Friend Class frmAddCounterBore
 
                                             swEqnMgr = Nothing
                                         End If
-                                        Exit For
+                                        Exit While
                                     End If
                                 End If
                                 objDispDimension = oUCFeat.GetNextDisplayDimension(objDispDimension)
