@@ -232,6 +232,8 @@ Partial Public Class frmAddDrill
             Else
                 If lastCircle <> 0 Then
                     If drillDia > lastCircleDia Then
+                        MinDrillDepth = 0
+                        MaxDrillDepth = 0
                     Else
 
                         If lastCircleAngle <> 90 Then
