@@ -22,7 +22,7 @@ Partial Public Class frmAddDrill
             ' Case i covers the boxes numbered i + 1. Only depth and diameter boxes whose text is
             ' exactly "$STEP" & lastCircle are renamed; any other text is left alone.
             For i = 0 To 6
-                If i <> iRow Then
+                If i + 1 <> iRow Then
                     Select Case i
                         Case 0
                             If txtMachineDepth1.Text = "$STEP" & lastCircle Then
@@ -332,6 +332,8 @@ Partial Public Class frmAddDrill
                 ' exists. Otherwise it becomes 0 for a wider drill and 12 for a narrower one.
                 If lastCircle <> 0 Then
                     If drillDia > lastCircleDia Then
+                        MinDrillDepth = 0
+                        MaxDrillDepth = 0
                     Else
                         'VSTA-1015
                         If lastCircleAngle <> 90 Then
