@@ -25,12 +25,17 @@
         oCav = oCavityFeature
         LengthUnit = nLengthUnit
         ' The SolidWorks API works in metres, so the multiplier turns a value in the document's
-        ' unit into metres: 0.5 in * 0.0254 = 0.0127 m, and 12 mm * 0.001 = 0.012 m. Any other
-        ' length unit leaves the multiplier at its default of 0.
+        ' unit into metres: 0.5 in * 0.0254 = 0.0127 m, and 12 mm * 0.001 = 0.012 m.
         If LengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES Then
             oUnitMultiplier = 0.0254
         ElseIf LengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swMM Then
             oUnitMultiplier = 0.001
+        ElseIf LengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swCM Then
+            oUnitMultiplier = 0.01
+        ElseIf LengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swMETER Then
+            oUnitMultiplier = 1.0
+        ElseIf LengthUnit = SolidWorks.Interop.swconst.swLengthUnit_e.swFEET Then
+            oUnitMultiplier = 0.3048
         End If
 
 

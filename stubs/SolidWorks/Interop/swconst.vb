@@ -28,8 +28,10 @@ Namespace SolidWorks.Interop.swconst
 
     Public Enum swLengthUnit_e
         swMM = 0
+        swCM = 1
         swMETER = 2
         swINCHES = 3
+        swFEET = 4
     End Enum
 
     Public Enum swParamType_e
