@@ -60,6 +60,7 @@ Partial Public Class frmAddModifyCavity
                 isInitialised = True
             End If
 
+            If isInitialised Then
             Dim sLengthUnit As String
             ' Every unit other than millimetres is handed to the section control as inches.
             If LengthUnit = swLengthUnit_e.swMM Then
@@ -92,6 +93,7 @@ Partial Public Class frmAddModifyCavity
             nDecimalAngle = localVariables.GetCurrentPrecision(swApp, partDoc, VESTReadCavityData980.PrecisionType.Angle)
 
             localVariables = Nothing
+            End If
         End If
 
         'sets the type to have 4 as enne as sinle combobox
