@@ -276,7 +276,7 @@ Partial Public Class frmAddModifyCavity
             frmTool.SetResourceManager(resManager)
             objFrm = New frmTool(swApp, LengthUnit, shToolType)
             Dim MaxToolDia As Double
-            If lblMaxDrillDia.Text.Trim <> "" And CavityDataToEdit.CavityType.ToUpperInvariant <> "BH" And CavityDataToEdit.CavityType.ToUpperInvariant = "LP" Then
+            If lblMaxDrillDia.Text.Trim <> "" And CavityDataToEdit.CavityType.ToUpperInvariant <> "BH" And CavityDataToEdit.CavityType.ToUpperInvariant <> "LP" Then
                 MaxToolDia = oUtility.EvaluateCircleDia(CavityDataToEdit.MaxCircle12Dia)
             Else
                 MaxToolDia = oUtility.EvaluateCircleDia(CavityDataToEdit.Circle12Dia)
