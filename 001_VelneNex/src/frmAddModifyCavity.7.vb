@@ -308,11 +308,11 @@ Partial Public Class frmAddModifyCavity
             ' The allowed LS depth runs from the stored LS depth of the cavity being edited up to
             ' the Circle 0 depth plus the depth of the LS circle. For example, 10 + 25 gives an
             ' upper bound of 35. A blank entry is rejected the same way as an out-of-range one.
-            cavLSDepth = CDbl(cavity.Circle0Depth) + CDbl(cavity.GetCircleDepth(cavity.LSCircleNumber))
+            cavLSDepth = evaluateCircleDia(cavity.Circle0Depth) + evaluateCircleDia(cavity.GetCircleDepth(cavity.LSCircleNumber))
 
             If txtLSDepth.Text.Trim <> "" Then
 
-                If CDbl(CavityDataToEdit.LSDepth) > evaluateCircleDia(txtLSDepth.Text) Then
+                If evaluateCircleDia(CavityDataToEdit.LSDepth) > evaluateCircleDia(txtLSDepth.Text) Then
 
                     MsgBox(resManager.GetString("LsDepthShouldBeInTheRangeOf") & resManager.GetString("K13") & CavityDataToEdit.LSDepth & " " & resManager.GetString("AAs") & " " & cavLSDepth & resManager.GetString("K14") & resManager.GetString("AS4"), MsgBoxStyle.OkOnly, "MDTools")
                     e.Cancel = True
