@@ -99,7 +99,7 @@ Partial Public Class frmAddModifyCavity
             Dim checkXPortRatingAtInsertion As Boolean = oEnergyEfficiencyOptions.CheckXPortRatingAtInsertion
             ' The rating check uses only the net in column 5 of the first row. It runs only when
             ' the part's energy efficiency options ask for it.
-            If cavity.IsConstructionPort And checkXPortRatingAtInsertion And txtMaxPressure.Text.Trim <> "" And dataGridNetInfo.Rows(0).Cells(5).Value.ToString.Trim <> "" Then
+            If cavity.IsConstructionPort AndAlso checkXPortRatingAtInsertion AndAlso txtMaxPressure.Text.Trim <> "" AndAlso dataGridNetInfo.Rows(0).Cells(5).Value.ToString.Trim <> "" Then
 
                 Dim HIManifoldParameters As String = GetStoredManifoldDataHI(partDoc)
                 Dim mnfData As Manifold = Nothing
@@ -165,8 +165,11 @@ Partial Public Class frmAddModifyCavity
 
 
             Dim Cancel As Boolean = False
-            txtAngleAlpha_Validating(txtAngleAlpha, New System.ComponentModel.CancelEventArgs(Cancel))
-            txtAngleBeta_Validating(txtAngleBeta, New System.ComponentModel.CancelEventArgs(Cancel))
+            Dim eAlpha As New System.ComponentModel.CancelEventArgs(Cancel)
+            txtAngleAlpha_Validating(txtAngleAlpha, eAlpha)
+            Dim eBeta As New System.ComponentModel.CancelEventArgs(Cancel)
+            txtAngleBeta_Validating(txtAngleBeta, eBeta)
+            Cancel = eAlpha.Cancel Or eBeta.Cancel
 
             If Cancel = True Then Exit Sub
             If Trim(txtCavityID.Text) = "" Then
@@ -184,7 +187,8 @@ Partial Public Class frmAddModifyCavity
             End If
 
         Catch ex As Exception
-
+            MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
+            Exit Sub
         End Try
 
         'overcome forceful refreshing
@@ -336,9 +340,9 @@ Partial Public Class frmAddModifyCavity
                             dBetaDepth = CavityDataToEdit.GetMinDrillDepth + GetConecompensation(circleNo, 12)
                             If dBetaDepth > evaluateCircleDia(_txtCircleDepth_12.Text) Then
                                 ' Step 12 is raised to cover the minimum drill depth plus cone
-                                ' compensation. Adding 0.0001 after rounding keeps it just past
-                                ' the rounded value: 30.1234 with two decimals becomes 30.1201.
-                                CavityDataToEdit.SetCircleDepth(12, Math.Round(dBetaDepth, nDecimalDepth) + 0.0001)
+                                ' compensation. Adding 0.0001 after rounding up keeps it just past
+                                ' the required value: 30.1234 with two decimals becomes 30.1301.
+                                CavityDataToEdit.SetCircleDepth(12, Math.Ceiling(dBetaDepth * 10 ^ nDecimalDepth) / 10 ^ nDecimalDepth + 0.0001)
                                 _txtCircleDepth_12.Text = CStr(Math.Round(evaluateCircleDia(CavityDataToEdit.GetCircleDepth(12)), nDecimalDepth))
                                 ' As with step 0, the matching Tag stops the loop below from
                                 ' writing the rounded text back.
@@ -423,6 +427,7 @@ Partial Public Class frmAddModifyCavity
                                 ' non-numeric or negative aborts the edit.
                                 If (Not IsNumeric(dgvRow.Cells(3).Value) OrElse dgvRow.Cells(3).Value < 0) And dgvRow.Cells(3).Value.ToString() <> "" Then
                                     MsgBox(resManager.GetString("EnterAPositiveNumericValueForFlow"), MsgBoxStyle.Information, "MDTools")
+                                    RestoreEditState()
                                     Exit Sub
                                 End If
                                 dPortFlow = evaluateCircleDia(dgvRow.Cells(3).Value.ToString)
@@ -446,6 +451,7 @@ Partial Public Class frmAddModifyCavity
                         Else
                             If (Not IsNumeric(dgvRow.Cells(3).Value) OrElse dgvRow.Cells(3).Value < 0) And dgvRow.Cells(3).Value.ToString() <> "" Then
                                 MsgBox(resManager.GetString("EnterAPositiveNumericValueForFlow"), MsgBoxStyle.Information, "MDTools")
+                                RestoreEditState()
                                 Exit Sub
                             End If
                             dPortFlow = evaluateCircleDia(dgvRow.Cells(3).Value.ToString)
@@ -577,7 +583,18 @@ Partial Public Class frmAddModifyCavity
 
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Critical, "MDTools")
+            RestoreEditState()
         End Try
+    End Sub
+
+    Private Sub RestoreEditState()
+        partDoc.FeatureManager.EnableFeatureTree = True
+        partDoc.FeatureManager.EnableFeatureTreeWindow = True
+        partDoc.ActiveView.EnableGraphicsUpdate = True
+        partDoc.SetDisplayWhenAdded(True)
+        partDoc.SetAddToDB(False)
+        partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
+        partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("EditCavity"))
     End Sub
 
 
