@@ -46,7 +46,7 @@ Partial Public Class frmAddModifyCavity
         If NewNet <> String.Empty Then
             ' Only column 5 is written to, the same column that opens the popup in
             ' dataGridNetInfo_CellMouseClick.
-            If dataGridNetInfo.CurrentCell.ColumnIndex = 5 Then
+            If dataGridNetInfo.CurrentCell IsNot Nothing AndAlso dataGridNetInfo.CurrentCell.ColumnIndex = 5 Then
                 dataGridNetInfo.CurrentCell.Value = NewNet
                 dataGridNetInfo.RefreshEdit()
                 dataGridNetInfo.Focus()
