@@ -202,13 +202,13 @@ Partial Public Class frmAddModifyCavity
                         dataGridNetInfo.Focus()
                         Return (False)
                     End If
-                    If evaluateCircleDia(rowItem.Cells(2).Value.ToString.Trim) = 0 And Not (Inc = portIndex) Then
+                    If evaluateCircleDia(rowItem.Cells(1).Value.ToString.Trim) = 0 And Not (rowItem.Index = portIndex) Then
                         MsgBox(resManager.GetString("EnterPositiveNumericValueForPort") & CStr(rowItem.Index + 1) & " " & resManager.GetString("Diameter") & resManager.GetString("AS4"), 64 + 0, "MDTools")
                         rowItem.Cells(1).Selected = True
                         dataGridNetInfo.Focus()
                         Return (False)
                     End If
-                    If evaluateCircleDia(rowItem.Cells(2).Value.ToString.Trim) < 0 Then
+                    If evaluateCircleDia(rowItem.Cells(1).Value.ToString.Trim) < 0 Then
                         MsgBox(resManager.GetString("EnterPositiveNumericValueForPort") & CStr(rowItem.Index + 1) & " " & resManager.GetString("Diameter") & resManager.GetString("AS4"), 64 + 0, "MDTools")
                         rowItem.Cells(1).Selected = True
                         dataGridNetInfo.Focus()
