@@ -504,7 +504,9 @@ Partial Public Class frmAllignCavity
             ElseIf oCavityToData.FaceLocation = oCavDataWith.FaceLocation And (Math.Round(cofMV1, 6) = 0 Or Math.Round(cofMV2, 6) = 0) Then
                 If MsgBox(resManager.GetString("Cavities") & " " & oCavityToData.DisplayName & " & " & oCavDataWith.DisplayName & " " & resManager.GetString("AreAlreadyAlignedOnOneAxis") & Environment.NewLine & resManager.GetString("DoYouWantToPlaceBothTheCavitiesAtTheSameLocation"), MsgBoxStyle.YesNo, "MDTools") = MsgBoxResult.Yes Then
                     oNewCavityCenter = ovtcenterWith
-                Else : Exit Sub
+                Else
+                    cmdOK.Enabled = False
+                    Exit Sub
                 End If
 
             ElseIf oUtil.IsTendsToZero((ovtXaxisProj.ArrayData(0) - ovtCenterTo.ArrayData(0))) And oUtil.IsTendsToZero((ovtXaxisProj.ArrayData(1) - ovtCenterTo.ArrayData(1))) _
@@ -809,6 +811,14 @@ Partial Public Class frmAllignCavity
                         If swSketchPt.SetCoords(swSketchPt.X + TransLenVector.ArrayData(0), swSketchPt.Y + TransLenVector.ArrayData(1), _
                                                     swSketchPt.Z + TransLenVector.ArrayData(2)) Then
                         Else
+                            partDoc.SketchManager.InsertSketch(True)
+                            partDoc.FeatureManager.EnableFeatureTree = True
+                            partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                            partDoc.ActiveView.EnableGraphicsUpdate = True
+                            partDoc.SetDisplayWhenAdded(True)
+                            partDoc.SetAddToDB(False)
+                            partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
+                            partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("AlignCavities"))
                             MsgBox(resManager.GetString("ErrorOccuredInMovingThePointForCavity") & CtoData.ComponentID & resManager.GetString("AS4"), MsgBoxStyle.Critical, "MDTools")
                             Exit Sub
                         End If
