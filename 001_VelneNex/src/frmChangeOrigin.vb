@@ -72,6 +72,7 @@ Friend Class frmChangeOrigin
         LengthUnit = nLengthUnit
         vCurrentSelectionFilters = swApp.GetSelectionFilters()
         bCurrentSelectionFilterStatus = swApp.GetApplySelectionFilter()
+        bEnableSelectionThruTransparency = swApp.GetUserPreferenceToggle(204)
         ' The dialog works on its own CoordinateSystem, so the caller's oCoordSystem object is not
         ' replaced; only its axes and origin are read.
         oCoordinateSystem = New CoordinateSystem(swApp, partDoc)
@@ -109,8 +110,8 @@ Friend Class frmChangeOrigin
         Show(New SolidWorksWindow(CType(swApp.Frame().GetHWnd, Long)))
     End Sub
     Public Sub DisplayForm()
-        Dim oInstance As frmChangeOrigin = GetInstance(swApp, partDoc, oCoordinateSystem, oSelectedFace, LengthUnit)
-        If oInstance Is Nothing Then Exit Sub
+        If myInstance Is Nothing Then myInstance = Me
+        If myInstance IsNot Me Then Exit Sub
         Show(New SolidWorksWindow(CType(swApp.Frame().GetHWnd, Long)))
     End Sub
 
@@ -382,9 +383,9 @@ Friend Class frmChangeOrigin
             ' option handlers changed.
             If swApp IsNot Nothing Then
                 SetForegroundWindow(swApp.Frame.GetHwnd())
-                swApp.SetApplySelectionFilter(False)
+                swApp.SetApplySelectionFilter(bCurrentSelectionFilterStatus)
                 swApp.SetUserPreferenceToggle(204, bEnableSelectionThruTransparency)
-                swApp.SetSelectionFilters(vCurrentSelectionFilters, bCurrentSelectionFilterStatus)
+                swApp.SetSelectionFilters(vCurrentSelectionFilters, True)
             End If
 
             ' Closing the form any other way than OK or Cancel counts as cancel.
@@ -485,11 +486,11 @@ Friend Class frmChangeOrigin
                                 swTransform = Nothing
                                 swSketch = Nothing
                             ElseIf UCaseN(swFeat.GetTypeName) = UCaseN("BaseBody") Then
-                                TxtOrigin.Text = swFeat.Name
                                 Try
                                     Dim oCavityData As New CavityData(swApp, swFeat, Nothing, swLengthUnit_e.swMETER)
                                     If oCavityData.PrepareCavityForRead Then
                                         oCoordinateSystem.Origin = oCavityData.getCavityCenterPointOnFace(swMathUtil)
+                                        TxtOrigin.Text = swFeat.Name
                                     End If
                                     oCavityData = Nothing
                                 Catch ex As Exception
