@@ -107,13 +107,13 @@ Partial Class frmConnectCavities
                             OverlapMaxY = Cav2MaxY
                         End If
                         ' If cavity 1 ends before cavity 2 starts, the span is the gap. Otherwise
-                        ' it runs from cavity 1's minimum to cavity 2's maximum.
+                        ' it runs from cavity 2's maximum to cavity 1's minimum.
                         If Cav1MaxX <= Cav2MinX Then
                             OverlapMinX = Cav1MaxX
                             OverlapMaxX = Cav2MinX
                         Else
-                            OverlapMinX = Cav1MinX
-                            OverlapMaxX = Cav2MaxX
+                            OverlapMinX = Cav2MaxX
+                            OverlapMaxX = Cav1MinX
                         End If
                         OverlapWidth = OverlapMaxX - OverlapMinX
                         OverlapHeight = OverlapMaxY - OverlapMinY
@@ -151,8 +151,8 @@ Partial Class frmConnectCavities
                             OverlapMinY = Cav1MaxY
                             OverlapMaxY = Cav2MinY
                         Else
-                            OverlapMinY = Cav1MinY
-                            OverlapMaxY = Cav2MaxY
+                            OverlapMinY = Cav2MaxY
+                            OverlapMaxY = Cav1MinY
                         End If
                         OverlapWidth = OverlapMaxX - OverlapMinX
                         OverlapHeight = OverlapMaxY - OverlapMinY
