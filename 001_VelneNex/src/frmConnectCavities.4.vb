@@ -71,13 +71,13 @@ Partial Friend Class frmConnectCavities
         End If
 
         ' Check rated pressure value.
-        On Error Resume Next
-        ' From here to the end of the method, errors do not stop execution, which moves on to the
-        ' next statement. This covers the pressure check, the move and the update.
+        On Error GoTo ErrorHandler
+        ' From here to the end of the method, an error stops execution and is reported to the
+        ' user. This covers the pressure check, the move and the update.
         Dim eeOptions As VESTReadCavityData980.EEOptions = oLayoutVariables.GetEnergyEfficiencyOptionsFromPart(swApp, swApp.ActiveDoc)
         ' The rating check runs only when the part option is on, Free6 is 1 and the cavity type is
         ' "Port", compared without regard to case.
-        If (eeOptions.CheckXPortRatingAtInsertion = True) And (oCavDataConnCavity.Free6 = 1) And (oCavDataConnCavity.CavityType.ToUpperInvariant = "Port".ToUpperInvariant()) Then
+        If (eeOptions.CheckXPortRatingAtInsertion = True) And (oCavDataConnCavity.Free6 = "1") And (oCavDataConnCavity.CavityType.ToUpperInvariant = "Port".ToUpperInvariant()) Then
             Dim manifoldDataNew As String = GetStoredManifoldDataHI(swApp.ActiveDoc)
             ' Default values when the length unit is Undefined.
             Dim blIsCustomLengthUnitEnabledManifold As Boolean
@@ -195,6 +195,12 @@ Partial Friend Class frmConnectCavities
         ' The buttons are re-enabled on every path that reaches the update, including after Close.
         cmdOK.Enabled = True
         cmdCancel.Enabled = True
+        Exit Sub
+
+ErrorHandler:
+        cmdOK.Enabled = True
+        cmdCancel.Enabled = True
+        MsgBox(Err.Description, CType(MsgBoxStyle.Critical, MsgBoxStyle), "MDTools")
 
     End Sub
 
