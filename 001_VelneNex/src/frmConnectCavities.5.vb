@@ -310,11 +310,23 @@ Partial Friend Class frmConnectCavities
         If oCavDataConnCavity.IsFootPrint Then
             If oCavDataConnCavity.MoveFootprintUsingChildCavity(oNewCavityCenterPt, oCavDataConnCavity.IsSunCavity) = False Then
                 MsgBox(resManager.GetString("ErrorOccuredInMovingThePoint"), MsgBoxStyle.Critical, "MDTools")
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                partDoc.ActiveView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
                 Exit Sub
             End If
         Else
             If oCavDataConnCavity.MoveCavity(oNewCavityCenterPt, oCavDataConnCavity.IsSunCavity) = False Then
                 MsgBox(resManager.GetString("ErrorOccuredInMovingThePoint"), MsgBoxStyle.Critical, "MDTools")
+                partDoc.FeatureManager.EnableFeatureTree = True
+                partDoc.FeatureManager.EnableFeatureTreeWindow = True
+                partDoc.ActiveView.EnableGraphicsUpdate = True
+                partDoc.SetDisplayWhenAdded(True)
+                partDoc.SetAddToDB(False)
+                partDoc.ActiveView.SuppressWaitCursorDuringRedraw = True
                 Exit Sub
             End If
         End If
