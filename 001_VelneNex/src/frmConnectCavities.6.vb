@@ -208,9 +208,9 @@ Partial Friend Class frmConnectCavities
                         ' port radius less 0.0001, so the hole stays just inside the wall. For
                         ' example, a port diameter of 0.01 gives an offset of 0.0049.
                         If Not FlipDirect Then
-                            oNewTipPt = CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + (TempVect.ArrayData(0) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)), _
-                                                    oNewCavityCenterPt.ArrayData(1) + (TempVect.ArrayData(1) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)), _
-                                                    oNewCavityCenterPt.ArrayData(2) + (TempVect.ArrayData(2) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)))
+                            oNewTipPt = CreatePoint(swMathUtil, oNewTipPt.ArrayData(0) + (TempVect.ArrayData(0) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)), _
+                                                    oNewTipPt.ArrayData(1) + (TempVect.ArrayData(1) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)), _
+                                                    oNewTipPt.ArrayData(2) + (TempVect.ArrayData(2) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)))
                             FlipDirect = True
                         Else
                             oNewTipPt = CreatePoint(swMathUtil, oNewTipPt.ArrayData(0) - (TempVect.ArrayData(0) * ((Cav1CavityDiaAtPort / 2.0) - 0.0001)), _
