@@ -59,11 +59,12 @@ Partial Friend Class frmConnectCavities
                 mdlUCS.CreateVector(swMathUtil, (-oCenterpoint.ArrayData(0) + oNewCavityCenterPt.ArrayData(0)), (-oCenterpoint.ArrayData(1) + oNewCavityCenterPt.ArrayData(1)), (-oCenterpoint.ArrayData(2) + oNewCavityCenterPt.ArrayData(2))), 1))
 
             oGraphics.showGraphics()
-            oCavDataConnCavity.SetDrillDepth(dOldDrillDepth)
-            oCavDataConnCavity.SetDrillDia(dOldDrillDia)
         Catch ex As Exception
 
 
+        Finally
+            oCavDataConnCavity.SetDrillDepth(dOldDrillDepth)
+            oCavDataConnCavity.SetDrillDia(dOldDrillDia)
         End Try
 
     End Sub
