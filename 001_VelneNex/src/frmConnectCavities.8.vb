@@ -363,7 +363,7 @@ Partial Friend Class frmConnectCavities
                     End If
 
                     If IsCC = False Then
-                        oIntersectPt1 = CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity1Depth * oCavityAxis.ArrayData(0), oCenterpoint.ArrayData(1) + dCavity1Depth * oCavityAxis.ArrayData(1), oCenterpoint.ArrayData(2) + dCavity1Depth * oCavityAxis.ArrayData(2))
+                        oIntersectPt1 = CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity2Depth * oCavityAxis.ArrayData(0), oCenterpoint.ArrayData(1) + dCavity2Depth * oCavityAxis.ArrayData(1), oCenterpoint.ArrayData(2) + dCavity2Depth * oCavityAxis.ArrayData(2))
                         oIntersectPt2 = CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2))
                         Call GetIntersectionPoints(swMathUtil, oCenterpoint, oIntersectPt1, oCav2CPt, oIntersectPt2, oPtOnNewAxis, oPtOnCavAxis, dInterSectX, dInterSectY) 'To find the port dia center point at bottom
 
@@ -613,6 +613,8 @@ Partial Friend Class frmConnectCavities
 
                                 'To create Cavities for Tap Display
 
+                                If oBottomPrtCav1 IsNot Nothing Then oBottomPrtCav1.Hide(partDoc)
+                                If oBottomPrtCav2 IsNot Nothing Then oBottomPrtCav2.Hide(partDoc)
                                 oBottomPrtCav1 = CreateBodyForBottomPort(swApp.GetModeler, oPort1CenterPt, dCav1BottomCircleDia, dCavity1Depth, Cav1TipDepth, oCav1Axis)
                                 oBottomPrtCav2 = CreateBodyForBottomPort(swApp.GetModeler, oPort2CenterPt, dCav2BottomCircleDia, dCavity2Depth, Cav2TipDepth, oCav2Axis)
 
@@ -869,7 +871,7 @@ Partial Friend Class frmConnectCavities
         dDrillDepth = oUtil.EvaluateCircleDia(oCavDataConnCavity.GetDrillDepth())
         ' The required depth is the port 1 depth plus the circle 0 depth. The drill depth must
         ' reach it.
-        iCavDrillDepth = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(oCavDataConnCavity.GetPortDepth(1)) + oUtil.EvaluateCircleDia(oCavDataConnCavity.GetCircleDepth(0)), LengthUnit)
+        iCavDrillDepth = oUtil.EvaluateCircleDia(oCavDataConnCavity.GetPortDepth(1)) + oUtil.EvaluateCircleDia(oCavDataConnCavity.GetCircleDepth(0))
         ' Both exits happen before the X and Y boxes or the tool are updated, so those keep their
         ' previous values.
         If dDrillDepth <= 0 Then
