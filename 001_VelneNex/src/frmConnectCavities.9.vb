@@ -306,9 +306,8 @@ Partial Friend Class frmConnectCavities
 
                     If Not IsCC Then
                         ' For a bottom port on cavity 2, the closest points are taken between the
-                        ' axes of cavity 1 and cavity 2, not between the new passage axis and
-                        ' cavity 2.
-                        GetIntersectionPoints(swMathUtil, oCav1CPt, CreatePoint(swMathUtil, oCav1CPt.ArrayData(0) + dCavity1Depth * oCav1Axis.ArrayData(0), oCav1CPt.ArrayData(1) + dCavity1Depth * oCav1Axis.ArrayData(1), oCav1CPt.ArrayData(2) + dCavity1Depth * oCav1Axis.ArrayData(2)), oCav2CPt, CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), a1Pt, b1Pt, Loc1, Loc2)
+                        ' new passage axis and cavity 2's axis.
+                        GetIntersectionPoints(swMathUtil, oCenterpoint, CreatePoint(swMathUtil, oCenterpoint.ArrayData(0) + dCavity2Depth * oCavityAxis.ArrayData(0), oCenterpoint.ArrayData(1) + dCavity2Depth * oCavityAxis.ArrayData(1), oCenterpoint.ArrayData(2) + dCavity2Depth * oCavityAxis.ArrayData(2)), oCav2CPt, CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), a1Pt, b1Pt, Loc1, Loc2)
                         dOriginPortDist = GetDistanceBetweenPoints(oCav2CPt, b1Pt)
                         If GetDistanceBetweenPoints(a1Pt, b1Pt) <= dMaxOffset2 And dOriginPortDist > GetDistanceBetweenPoints(oCav2CPt, oCav2Point1) Then
                             oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oCenterpoint.ArrayData(0), oCenterpoint.ArrayData(1), oCenterpoint.ArrayData(2))
@@ -472,7 +471,7 @@ Partial Friend Class frmConnectCavities
                 End If
             Else
                 'ConnectingCavity2 IsNotNothing And ConnectingCavity1 IsNot Nothing and Combovalue <> ""
-                GetUpdatedCenterPointForConnect(oNewCavityCenterPt, oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(txtDrillDiameter.Text), swLengthUnit_e.swINCHES), oCav1CPt, oCav2CPt, Cav1PortDepth, Cav2PortDepth, oCav1Axis, oCav2Axis, Cav1isBottomPort, Cav2isBottomPort, dCavity1Depth, dCavity2Depth)
+                GetUpdatedCenterPointForConnect(oNewCavityCenterPt, oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(txtDrillDiameter.Text), LengthUnit), oCav1CPt, oCav2CPt, Cav1PortDepth, Cav2PortDepth, oCav1Axis, oCav2Axis, Cav1isBottomPort, Cav2isBottomPort, dCavity1Depth, dCavity2Depth)
                 ' The returned point is moved by oCoordSystem's transformation, the same step used
                 ' after the X/Y fields are filled.
                 oNewCavityCenterPt = oNewCavityCenterPt.MultiplyTransform(oCoordSystem.GetTransformation())
