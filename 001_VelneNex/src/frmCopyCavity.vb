@@ -123,12 +123,13 @@ Public Class frmCopyCavity
     ' SolidWorks 2005 and SolidWorks 2006.
     Public Sub DisplayForm()
         Dim frm As frmCopyCavity
-        frm = GetInstance(swApp, partDoc, LengthUnit)
+        If myInstance Is Nothing Then myInstance = Me
+        frm = myInstance
         If frm Is Nothing Then
             Exit Sub
         End If
 
-        Me.Show(New SolidWorksWindow(swApp.Frame.GetHwnd))
+        frm.Show(New SolidWorksWindow(swApp.Frame.GetHwnd))
     End Sub
     Private Shared myInstance As frmCopyCavity
     Public XLoc As Integer
