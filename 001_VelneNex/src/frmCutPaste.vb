@@ -112,6 +112,10 @@ Partial Public Class frmCutPaste
 
                 End If
             Catch ex As Exception
+                MsgBox(resManager.GetString("ThisCommandDoesNotSupportOringsAndUndercuts"), MsgBoxStyle.Information, "MDTools")
+                oCav = Nothing
+                Me.Close()
+                Return False
 
             End Try
 
@@ -208,8 +212,8 @@ Partial Public Class frmCutPaste
                                         ' attached slot. Otherwise it stays on the picked child.
                                         oCav = oChildFeat
                                     End If
-                                    If oCavData.CavityVersion > "5.0" And oCavData.IsVirtual = False Then
-                                        Call PopulateFPDataNewV3(swApp, partDoc, oCavData, oCavityStructColl, LengthUnit, False, False, oSupprresedFeatColl)
+                                    If oChildCavData.CavityVersion > "5.0" And oChildCavData.IsVirtual = False Then
+                                        Call PopulateFPDataNewV3(swApp, partDoc, oChildCavData, oCavityStructColl, LengthUnit, False, False, oSupprresedFeatColl)
                                     Else
                                         Call PopulateFPDataNew(swApp, partDoc, oChildCavData, oCavityStructColl, LengthUnit, False, False)
                                     End If
