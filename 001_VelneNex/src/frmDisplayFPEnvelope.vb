@@ -43,6 +43,7 @@ Friend Class frmDisplayFPEnvelope
 	End Sub
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
+        Dim undoStarted As Boolean = False
         Try
             Label1.Text = resManager.GetString("PleaseWait")
             ' Blocks a second click while the model is being changed.
@@ -50,6 +51,7 @@ Friend Class frmDisplayFPEnvelope
             ' Everything up to FinishRecordingUndoObject becomes one undo step, named by the
             ' ShowHideEnvelope resource string.
             partDoc.Extension.StartRecordingUndoObject()
+            undoStarted = True
             ' In virtual mode the envelopes are features listed in a part attribute and are
             ' suppressed or unsuppressed; otherwise sketches are blanked or unblanked per cavity.
             If VESTReadCavityData980.Extensions.classes.LayoutVariables.IsVirtualMode(swApp, partDoc, False) Then
@@ -58,9 +60,16 @@ Friend Class frmDisplayFPEnvelope
                 If chkFootprintEnv.CheckState = System.Windows.Forms.CheckState.Checked Then ShowHideFootprintEnvelope()
                 If chkAssyEnv.CheckState = System.Windows.Forms.CheckState.Checked Then ShowHideAssyEnvelope()
             End If
+            undoStarted = False
             partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ShowHideEnvelope"))
             Me.Enabled = True
         Catch ex As Exception
+            If undoStarted Then
+                Try
+                    partDoc.Extension.FinishRecordingUndoObject(resManager.GetString("ShowHideEnvelope"))
+                Catch
+                End Try
+            End If
             MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
             Me.Enabled = True
         End Try
@@ -280,9 +289,9 @@ Friend Class frmDisplayFPEnvelope
             If oEnvSketch IsNot Nothing Then
                 oEnvSketch.Select2(False, 0)
                 If ShowEnevelope Then
-                    partDoc.UnblankSketch()
+                    ObjModelDoc.UnblankSketch()
                 Else
-                    partDoc.BlankSketch()
+                    ObjModelDoc.BlankSketch()
                 End If
             End If
         Next ' oCavity
@@ -305,9 +314,9 @@ Friend Class frmDisplayFPEnvelope
                     If oEnvSketch IsNot Nothing Then
                         oEnvSketch.Select2(False, 0)
                         If ShowEnevelope Then
-                            partDoc.UnblankSketch()
+                            ObjModelDoc.UnblankSketch()
                         Else
-                            partDoc.BlankSketch()
+                            ObjModelDoc.BlankSketch()
                         End If
                     End If
 
