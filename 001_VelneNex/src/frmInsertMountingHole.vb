@@ -174,7 +174,9 @@ Public Class frmInsertMountingHole
                 lstLibraryName.Items.Clear()
                 Exit Sub
             Else
+                If Not cavityLibrary Is Nothing Then cavityLibrary.CloseConn()
                 cavityLibrary = New CavityLibrary(txtLibraryPath.Text, LibUnit)
+                lstLibraryName.Items.Clear()
                 cavityLibrary.PopulateLibraryName(libNameList)
                 If Not libNameList Is Nothing Then
                     For library_Index = 0 To UBound(libNameList)
@@ -227,6 +229,7 @@ Public Class frmInsertMountingHole
                 Exit Sub
             End If
         Catch ex As Exception
+            Me.boltHoleCavity = Nothing
         End Try
 
     End Sub
