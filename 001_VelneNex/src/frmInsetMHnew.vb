@@ -191,6 +191,7 @@ Public Class frmInsetMHnew
                 Else
                     Try
                         cmbLibrary.SelectedItem = My.Settings.MHLastLibrary
+                        If cmbLibrary.SelectedIndex = -1 Then cmbLibrary.SelectedItem = MLibrary
                         cmbCavity.SelectedItem = My.Settings.MHLastCavity
                     Catch ex As Exception
                         cmbLibrary.SelectedItem = MLibrary
@@ -675,7 +676,10 @@ Public Class frmInsetMHnew
             ' Positions are computed here only if none exist yet; otherwise the last computed
             ' points are reused.
             If HolePositions Is Nothing Then
-                If CalculateHolePositions(btnFlipMH.Tag, True) = False Then Exit Sub
+                If CalculateHolePositions(btnFlipMH.Tag, True) = False Then
+                    oPartDoc.ActiveView.EnableGraphicsUpdate = True
+                    Exit Sub
+                End If
             End If
 
             If Not oGraphics Is Nothing Then
