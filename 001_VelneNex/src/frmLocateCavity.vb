@@ -247,7 +247,8 @@ Public Class frmLocateCavity
 
     Private Sub GridCavName_CellMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles GridCavName.CellMouseClick
         Try
-            Dim MDTools As frmLocateCavity.MDToolsCavity = GridCavName.CurrentRow.Tag
+            If e.RowIndex < 0 Then Exit Sub
+            Dim MDTools As frmLocateCavity.MDToolsCavity = GridCavName.Rows(e.RowIndex).Tag
             If Not MDTools Is Nothing Then
                 ' Features named with "BHGroup" are highlighted as a group from the full cavity
                 ' data; all others are highlighted by their feature alone.
