@@ -526,6 +526,7 @@ Partial Public Class frmMove
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
         End Try
     End Sub
 
