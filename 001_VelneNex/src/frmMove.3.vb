@@ -101,13 +101,14 @@ Partial Public Class frmMove
                 ' and a parent at (20,20) goes to (24,20).
                 oDistToBeMovedByFootPrint = oNewCavityCenter.Subtract(oFootPrintCavCenterPoint)
 
-                ' Fills oCav with the footprint's parent. On failure the dialog stays open and
+                ' Fills oCav with the footprint's parent. On failure the dialog closes and
                 ' MoveCavityV2 is never reached.
                 If oCavData.GetFootPrintParentCavity(oCav) = True Then
                 Else
                     oCavData = Nothing
                     MsgBox(resManager.GetString("InvalidFootprintCavity"), MsgBoxStyle.Critical, "MDTools")
                     bInvalidFootprint = True
+                    Me.Close()
                     Exit Sub
                 End If
 
