@@ -125,8 +125,8 @@ Partial Public Class frmMove
             If swDispDim.GetDimension.Name.ToString.ToUpperInvariant = Dim1Name.ToUpperInvariant Or swDispDim.GetDimension.Name.ToString.ToUpperInvariant = Dim2Name.ToUpperInvariant Then
 
 
-                ' The selection name has the form annotation@sketch@document.
-                bRet = partDoc.Extension.SelectByID2(swAnn.GetName & "@" & SlotSketch.Name & "@Part2.SLDPRT", "DIMENSION", 0, 0, 0, False, 0, Nothing, 0)
+                ' The dimension is selected by its selection name.
+                bRet = partDoc.Extension.SelectByID2(swDispDim.GetNameForSelection(), "DIMENSION", 0, 0, 0, False, 0, Nothing, 0)
                 partDoc.EditDelete()
             End If
             swDispDim = SlotSketch.GetNextDisplayDimension(swDispDim)
@@ -140,7 +140,7 @@ Partial Public Class frmMove
             If swDispDim.GetDimension.Name.ToString.ToUpperInvariant = Dim1Name.ToUpperInvariant Or swDispDim.GetDimension.Name.ToString.ToUpperInvariant = Dim2Name.ToUpperInvariant Then
 
 
-                bRet = partDoc.Extension.SelectByID2(swAnn.GetName & "@" & SlotSketch.Name & "@Part2.SLDPRT", "DIMENSION", 0, 0, 0, False, 0, Nothing, 0)
+                bRet = partDoc.Extension.SelectByID2(swDispDim.GetNameForSelection(), "DIMENSION", 0, 0, 0, False, 0, Nothing, 0)
                 partDoc.EditDelete()
             End If
             swDispDim = SlotSketch.GetNextDisplayDimension(swDispDim)
