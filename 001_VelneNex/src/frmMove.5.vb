@@ -106,6 +106,9 @@ Partial Public Class frmMove
 
             End If
         Else
+            CopyActivate = False
+            bMoveformUnloaded = True
+            Me.Close()
             Exit Function
         End If
 
