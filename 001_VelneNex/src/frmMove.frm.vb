@@ -108,7 +108,7 @@ Partial Public Class frmMove
 
         ' The first call only sets fX and skips the update; later ones move the cavity.
         If fX Then
-            If IsNumeric(txtIncDistX.Text) Or Trim(txtDistX.Text) = "" Then
+            If IsNumeric(txtIncDistX.Text) Or Trim(txtIncDistX.Text) = "" Then
                 If changeCavityLocation(True, False, True, True) = True Then
                 Else
                 End If
@@ -135,7 +135,7 @@ Partial Public Class frmMove
         End If
 
         If bFlag Then
-            If IsNumeric(txtIncDistX.Text) Or Trim(txtDistX.Text) = "" Then
+            If IsNumeric(txtIncDistX.Text) Or Trim(txtIncDistX.Text) = "" Then
                 If changeCavityLocation(True, False, True, True) = True Then
                 Else
                     txtIncDistX.Focus()
@@ -152,7 +152,7 @@ Partial Public Class frmMove
 
         ' Same pattern as for X, using fY.
         If fY Then
-            If IsNumeric(txtIncDistY.Text) Or Trim(txtDistY.Text) = "" Then
+            If IsNumeric(txtIncDistY.Text) Or Trim(txtIncDistY.Text) = "" Then
                 If changeCavityLocation(True, True, False, True) = True Then
                 Else
                 End If
