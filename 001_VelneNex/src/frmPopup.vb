@@ -192,7 +192,6 @@ Partial Public Class frmPopup
         If sCompressedMani <> String.Empty Then
             Try
                 ToolTip1.SetToolTip(chkAllNets, resManager.GetString("ShownetsdefinedintheHydrawSchematic"))
-                ToolTip1.SetToolTip(chkAllNets, "Show nets defined in the Hydraw Schematic.")
 
                 Dim oManifold As New VestManifold980.Manifold
                 Dim oNC As New VestNetColor980.CNetColor
@@ -288,7 +287,8 @@ Partial Public Class frmPopup
         '======================================================================================================='
         If m.Msg = Integer.Parse("84", System.Globalization.NumberStyles.HexNumber) Then
             'Get the screen coordinates of the message and convert to client coordinates with PointToClient.
-            Dim pos As New Point(m.LParam.ToInt32 And Integer.Parse("ffff", System.Globalization.NumberStyles.HexNumber), m.LParam.ToInt32 >> 16)
+            Dim lp As Long = m.LParam.ToInt64
+            Dim pos As New Point(CInt(((lp And &HFFFFL) Xor &H8000L) - &H8000L), CInt((((lp >> 16) And &HFFFFL) Xor &H8000L) - &H8000L))
             ' LParam holds the screen x in the low 16 bits and y in the high 16 bits. The test
             ' below needs client coordinates.
             pos = Me.PointToClient(pos)
@@ -369,11 +369,16 @@ Partial Public Class frmPopup
                     Dim gBMP As Graphics = Graphics.FromImage(bmpBrowserBMP)
                     Dim myColor As Color = ColorTranslator.FromOle(ExistingNetColl.Values.Item(intIndex1))
 
-                    gBMP.FillRectangle(New SolidBrush(myColor), _
+                    Using brFill As New SolidBrush(myColor)
+                        gBMP.FillRectangle(brFill, _
                                    0, 0, 16, 16)
+                    End Using
 
                     ' The TransBox1 overlay is drawn on top of the 16 x 16 colour fill.
-                    gBMP.DrawImage(My.Resources.TransBox1.ToBitmap(), 0, 0)
+                    Using bmpBox As Bitmap = My.Resources.TransBox1.ToBitmap()
+                        gBMP.DrawImage(bmpBox, 0, 0)
+                    End Using
+                    gBMP.Dispose()
 
                     myColor = New Color()
 
@@ -414,10 +419,15 @@ Partial Public Class frmPopup
                     Dim gBMP As Graphics = Graphics.FromImage(bmpBrowserBMP)
                     Dim myColor As Color = ColorTranslator.FromOle(DefaultNetColl.Values.Item(intIndex1))
 
-                    gBMP.FillRectangle(New SolidBrush(myColor), _
+                    Using brFill As New SolidBrush(myColor)
+                        gBMP.FillRectangle(brFill, _
                                    0, 0, 16, 16)
+                    End Using
 
-                    gBMP.DrawImage(My.Resources.TransBox1.ToBitmap(), 0, 0)
+                    Using bmpBox As Bitmap = My.Resources.TransBox1.ToBitmap()
+                        gBMP.DrawImage(bmpBox, 0, 0)
+                    End Using
+                    gBMP.Dispose()
 
                     myColor = New Color()
 
