@@ -121,8 +121,9 @@ Public Class frmSelectCavity
         FPCavityStructures = Nothing
         FPCavityStructures = New CCavityStructs
 
-        ' In this branch prvFPRotationAngle is not assigned and keeps its current value.
+        ' In this branch the cavity has no footprint rotation, so prvFPRotationAngle is set to 0.
         If oCavity.IsFootPrint = False Then
+            prvFPRotationAngle = 0.0
             CopyDataInStructureFromCavity(oCavity, ParentCavitystructure, False, True)
             oCavity.CavityCenterModelCord(ParentCavityCenter)
             oCavity.GetCavityFace(ParentCavityFace)
@@ -703,6 +704,7 @@ Public Class frmSelectCavity
                 Else
                     selectedFeature = oCavityObjectCollection(oCavityObjectCollection.Count)
                 End If
+                ToggleInputDimnValueOnCreate = swApp.GetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate)
                 swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, False)
                 swApp.AllowFailedFeatureCreation(True)
                 If Not selectedFeature Is Nothing Then
@@ -735,6 +737,7 @@ Public Class frmSelectCavity
                 End If
 
                 If Not selectedFeature Is Nothing Then
+                    ToggleInputDimnValueOnCreate = swApp.GetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate)
                     swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, False)
                     swApp.AllowFailedFeatureCreation(True)
                     FInsertOrificePlugOnCavity.SetResourceManager(resManager)
@@ -742,6 +745,7 @@ Public Class frmSelectCavity
                     oOrificePlugInstance.ShowForm()
                     oOrificePlugInstance = Nothing
                     partDoc.ClearSelection2(True)
+                    swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, ToggleInputDimnValueOnCreate)
                     swApp.AllowFailedFeatureCreation(False)
                 End If
             Else
@@ -828,6 +832,7 @@ Public Class frmSelectCavity
                 End If
 
                 If Not oTempCav Is Nothing Then
+                    ToggleInputDimnValueOnCreate = swApp.GetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate)
                     swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, False)
                     swApp.AllowFailedFeatureCreation(True)
                     frmAddDrill.SetResourceManager(resManager)
@@ -839,6 +844,7 @@ Public Class frmSelectCavity
                         AddDrillForm.Close()
                     End If
                     partDoc.ClearSelection2(True)
+                    swApp.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, ToggleInputDimnValueOnCreate)
                     swApp.AllowFailedFeatureCreation(False)
                 End If
             Else
