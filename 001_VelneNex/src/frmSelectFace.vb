@@ -154,7 +154,8 @@ Friend Class frmSelectFace
     Private Sub CancelFaceSelection()
         Try
             If Not swApp Is Nothing Then
-                swApp.SetSelectionFilters(currentSelectionFilters, currentSelectionFilterStatus)
+                swApp.SetSelectionFilters(currentSelectionFilters, True)
+                swApp.SetApplySelectionFilter(currentSelectionFilterStatus)
             End If
             ' Clearing swApp here makes FormClosed skip the foreground and filter reset on the
             ' cancel path, so the restored filters stay in place.
@@ -174,7 +175,7 @@ Friend Class frmSelectFace
 
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         IsOnOKClicked = True
-        If commandName = "Insert Mounting Hole" Then
+        If commandName = "Insert Mounting Hole" OrElse commandName = resManager.GetString("InsertMountingHole") Then
             mountingHoleForm.InsertMountingHole()
         End If
         Me.Close()
@@ -187,7 +188,7 @@ Friend Class frmSelectFace
             ' is closed as well.
             If Not IsOnOKClicked Then
                 Call CancelFaceSelection()
-                If commandName = resManager.GetString("InsertMountingHole") Then
+                If commandName = "Insert Mounting Hole" OrElse commandName = resManager.GetString("InsertMountingHole") Then
                     mountingHoleForm.Close()
                 End If
             End If
@@ -217,6 +218,7 @@ Friend Class frmSelectFace
             GC.Collect()
 
         Catch ex As Exception
+            myInstance = Nothing
             GC.Collect()
         End Try
         
