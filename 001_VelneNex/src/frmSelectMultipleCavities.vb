@@ -288,7 +288,7 @@ Public Class frmSelectMultipleCavities
 
                                 End Try
                                 ' This passes unless both IsBulitInUC and IsBulitInOR are set.
-                                If Not cavitydata.IsBulitInUC Or Not cavitydata.IsBulitInOR Then
+                                If cavitydata IsNot Nothing AndAlso (Not cavitydata.IsBulitInUC Or Not cavitydata.IsBulitInOR) Then
                                     layoutVars.HighLightCavity(swApp, swFeature, True)
 
                                     ' Group cavities are listed by display name, and the
@@ -364,7 +364,7 @@ Public Class frmSelectMultipleCavities
                                 Catch ex As Exception
 
                                 End Try
-                                If Not cavitydata.IsBulitInUC Or Not cavitydata.IsBulitInOR Then
+                                If cavitydata IsNot Nothing AndAlso (Not cavitydata.IsBulitInUC Or Not cavitydata.IsBulitInOR) Then
                                     If (layoutVars.HighLightCavity(swApp, swFeature, True)) Then
 
                                     End If
@@ -429,7 +429,7 @@ Public Class frmSelectMultipleCavities
                                 Catch ex As Exception
 
                                 End Try
-                                If Not cavitydata.IsBulitInOR Then
+                                If cavitydata IsNot Nothing AndAlso Not cavitydata.IsBulitInOR Then
                                     layoutVars.HighLightCavity(swApp, swFeature, True)
                                     ListCavity.Items.Add(swFeature.Name)
                                     swFeature = Nothing
@@ -893,7 +893,7 @@ Public Class frmSelectMultipleCavities
             ' The shared resource manager is dropped here. The constructor creates a new one when
             ' it is Nothing.
             resourceManager = Nothing
-            myInstance.Dispose()
+            If myInstance Is Me Then myInstance.Dispose()
             MyBase.Dispose()
             ' Clearing the shared instance lets GetInstance build a new dialog next time.
             myInstance = Nothing
