@@ -355,7 +355,6 @@ Public Class frmSelectOrificeCavity
         ' correct the input and press OK again.
         If (orificePlugCavity.IsFootPrint = True) Then
             MsgBox(resManager.GetString("CannotInsertAFootprintAsOrificePlug"), MsgBoxStyle.Information, "MDTools")
-            orificePlugCavity = Nothing
             Exit Sub
         End If
 
@@ -426,6 +425,7 @@ Public Class frmSelectOrificeCavity
 
         ' Any Exit Sub inside this Try still runs Finally, so cancelling a net-name prompt also
         ' closes the dialog.
+        Dim keepOpen As Boolean = False
         Try
 
             Dim BottomPortNetname As String = GetBottomPortNetName(selectedCavityData)
@@ -528,6 +528,7 @@ Public Class frmSelectOrificeCavity
                     End Try
                 Else
                     Me.Visible = True
+                    keepOpen = True
                 End If
 
             Catch ex As Exception
@@ -535,10 +536,13 @@ Public Class frmSelectOrificeCavity
             End Try
 
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "MDTools")
             Exit Sub
         Finally
-            Me.Close()
+            If Not keepOpen Then
+                Me.Close()
+            End If
         End Try
 
     End Sub
@@ -783,19 +787,19 @@ Public Class frmSelectOrificeCavity
         End If
 
         If Not (vestCavity.ThreadCircle2 Is Nothing) Then
-            OrificePlugCavity.ThreadCircle1 = vestCavity.ThreadCircle2
+            OrificePlugCavity.ThreadCircle2 = vestCavity.ThreadCircle2
         End If
 
         If Not (vestCavity.ThreadSize2 Is Nothing) Then
-            OrificePlugCavity.ThreadSize1 = vestCavity.ThreadSize2
+            OrificePlugCavity.ThreadSize2 = vestCavity.ThreadSize2
         End If
 
         If Not (vestCavity.ThreadPitch2 Is Nothing) Then
-            OrificePlugCavity.ThreadPitch1 = vestCavity.ThreadPitch2
+            OrificePlugCavity.ThreadPitch2 = vestCavity.ThreadPitch2
         End If
 
         If Not (vestCavity.ThreadClass2 Is Nothing) Then
-            OrificePlugCavity.ThreadClass1 = vestCavity.ThreadClass2
+            OrificePlugCavity.ThreadClass2 = vestCavity.ThreadClass2
         End If
 
         'connecting ports
