@@ -147,7 +147,8 @@ Partial Public Class frmSpecifyLocation
 
             'Reduce the depth for sun cavities
             If oCavity.IsSunCavity Then
-                'For S.Cavities Portdepth will be full sketch dia, so reduce this to half of dia above
+                'For S.Cavities the port depth includes the offset distance, so reduce it by that
+                dToolDepthForDia = CDbl(oCavity.OffsetDistance) * CV_UnivCavOttoVal
                 PortDepthFormSurface = PortDepthFormSurface - dToolDepthForDia
             End If
 
