@@ -251,8 +251,8 @@ Partial Public Class frmSpecifyLocation
         If Not (oGraphics Is Nothing) Then
             oGraphics.CleanUP()
             oGraphics = Nothing
-            oGraphics = New VESTCavityGraphics980.CreateGraphics(swApp, partDoc, LengthUnit)
         End If
+        oGraphics = New VESTCavityGraphics980.CreateGraphics(swApp, partDoc, LengthUnit)
         oGraphics.CreateGraphicsFromData(Nothing, oCavityStruct, oCavityStructColl, oPointToInsert, oFaceToInsert)
         ' The translation is by insert point minus new centre, then inverted, so the preview moves
         ' from oPointToInsert to oNewCavityCenterPt. Example: insert (0,0,0) and centre
