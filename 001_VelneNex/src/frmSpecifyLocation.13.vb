@@ -40,7 +40,7 @@ Partial Public Class frmSpecifyLocation
                     ElseIf FPEntity.ToUpperInvariant = "CV".ToUpperInvariant Then
                         MsgBox(resManager.GetString("CartridgeValvesOfTheFootprintAreOusideTheManifold") & " " & resManager.GetString("RelocateTheFootprintSuchThatItIntersectsTheManifold"), MsgBoxStyle.Critical, "MDTools")
                     ElseIf FPEntity.ToUpperInvariant = "Port".ToUpperInvariant Then
-                        MsgBox(resManager.GetString("CartridgeValvesOfTheFootprintAreOusideTheManifold") & " " & resManager.GetString("RelocateTheFootprintSuchThatItIntersectsTheManifold"), MsgBoxStyle.Critical, "MDTools")
+                        MsgBox(resManager.GetString("The") & " " & FPEntity & " " & resManager.GetString("OfFootprint") & " " & resManager.GetString("DoesNotIntersectTheManifold") & " " & resManager.GetString("RelocateTheFootprintSuchThatItIntersectsTheManifold"), MsgBoxStyle.Critical, "MDTools")
                     End If
                 End If
             Else
@@ -439,10 +439,9 @@ Partial Public Class frmSpecifyLocation
 
                 '-- Update the color of the rotated holes
                 Try
-                    ' If ConnectingCavity1 is Nothing, GetTypeName raises inside this Try and
-                    ' colouring is skipped, so only the second Nothing check can actually take
-                    ' effect.
-                    If Not (IsVirtualCavity) And (ConnectingCavity1.GetTypeName.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant) Then
+                    ' If ConnectingCavity1 is Nothing, its type is not tested and only the second
+                    ' connecting cavity is coloured.
+                    If Not (IsVirtualCavity) And (ConnectingCavity1 Is Nothing OrElse ConnectingCavity1.GetTypeName.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant) Then
                         Dim objColoring As New Coloring(swApp, partDoc, LengthUnit)
                         If Not (ConnectingCavity1 Is Nothing) Then
                             objColoring.ColorCavityWithCavityObject(ConnectingCavity1, "", Nothing, Nothing, True)
@@ -492,6 +491,12 @@ Partial Public Class frmSpecifyLocation
             Catch ex As Exception
                 ' Any failure in the edit shows its message and re-enables the buttons, leaving
                 ' the dialog open.
+                Try
+                    If (strCommandName <> "Insert Cavity") Then
+                        partDoc.Extension.FinishRecordingUndoObject(strCommandName)
+                    End If
+                Catch ex2 As Exception
+                End Try
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
                 Try
                     cmdOK.Enabled = True
