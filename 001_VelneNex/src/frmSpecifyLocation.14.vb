@@ -130,20 +130,25 @@ Partial Public Class frmSpecifyLocation
                     For l_Cnt = 1 To oSuppressedColl.Count
                         strCavity = ""
                         strCavity = oSuppressedColl(l_Cnt)
-                        oFeature = partDoc.FeatureByName(strCavity)
+                        Try
+                            oFeature = partDoc.FeatureByName(strCavity)
 
-                        ' Names that no longer match a feature are skipped.
-                        If Not oFeature Is Nothing Then
+                            ' Names that no longer match a feature are skipped.
+                            If Not oFeature Is Nothing Then
 
-                            ' IsSuppressed2 returns one entry per configuration name passed; only
-                            ' the last entry decides.
-                            nSuppressstate = oFeature.IsSuppressed2(1, swApp.ActiveDoc.GetConfigurationNames)
+                                ' IsSuppressed2 returns one entry per configuration name passed; only
+                                ' the last entry decides.
+                                nSuppressstate = oFeature.IsSuppressed2(1, swApp.ActiveDoc.GetConfigurationNames)
 
-                            If Not nSuppressstate(UBound(nSuppressstate)) = True Then
-                                aSelect = oFeature.Select2(False, 0)
-                                partDoc.EditSuppress2()
+                                If Not nSuppressstate(UBound(nSuppressstate)) = True Then
+                                    aSelect = oFeature.Select2(False, 0)
+                                    partDoc.EditSuppress2()
+                                End If
                             End If
-                        End If
+                        Catch exFeature As Exception
+                            ' A feature that cannot be suppressed does not stop the remaining ones.
+                            System.Diagnostics.Debug.WriteLine(strCavity & ": " & exFeature.Message)
+                        End Try
                         oFeature = Nothing
                     Next
                     oSuppressedColl = Nothing
