@@ -162,13 +162,13 @@ Partial Public Class frmSpecifyLocation
                             P2Y = Cav2P2Y
                         End If
                         ' When Cav1 lies wholly below Cav2 in X, the gap between them is spanned.
-                        ' Otherwise the span runs from Cav1's start to Cav2's end.
+                        ' Otherwise the span runs from Cav2's end to Cav1's start.
                         If Cav1P2X <= Cav2P1X Then
                             P1X = Cav1P2X
                             P2X = Cav2P1X
                         Else
-                            P1X = Cav1P1X
-                            P2X = Cav2P2X
+                            P1X = Cav2P2X
+                            P2X = Cav1P1X
                         End If
                         CavLength = P2X - P1X
                         CavHeight = P2Y - P1Y
@@ -207,8 +207,8 @@ Partial Public Class frmSpecifyLocation
                             P1Y = Cav1P2Y
                             P2Y = Cav2P1Y
                         Else
-                            P1Y = Cav1P1Y
-                            P2Y = Cav2P2Y
+                            P1Y = Cav2P2Y
+                            P2Y = Cav1P1Y
                         End If
                         CavLength = P2X - P1X
                         CavHeight = P2Y - P1Y
