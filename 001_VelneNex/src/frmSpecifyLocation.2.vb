@@ -125,9 +125,9 @@ Partial Public Class frmSpecifyLocation
             If chkQdFlip.CheckState = CheckState.Checked Then
                 If ConnectingCavity1 IsNot Nothing Then
                     Dim oAxis1CrossProduct As MathVector
-                    ' The shift is along the cross product, without normalising. Its length is
-                    ' (Cav1CavityDiaAtPort/2 − 0.0001) times the cross product's length, which is
-                    ' 1 only for perpendicular unit axes. For example, diameter 0.01 gives 0.0049.
+                    ' The shift is along the cross product, normalised below. Its length is
+                    ' (Cav1CavityDiaAtPort/2 − 0.0001) whatever the angle between the axes.
+                    ' For example, diameter 0.01 gives 0.0049.
                     oAxis1CrossProduct = oCavityAxis.Cross(oCav1Axis)
 
                     Dim oPT1, oPT2 As MathPoint
@@ -140,6 +140,8 @@ Partial Public Class frmSpecifyLocation
                         mdlUCS.CreatePoint(swMathUtil, oCav1CPt.ArrayData(0) + dCavity1Depth * oCav1Axis.ArrayData(0), _
                         oCav1CPt.ArrayData(1) + dCavity1Depth * oCav1Axis.ArrayData(1), oCav1CPt.ArrayData(2) + dCavity1Depth * oCav1Axis.ArrayData(2)), oPT1, oPT2, dParam1, dParam2)
 
+                    If oPT2 IsNot Nothing Then
+                    oAxis1CrossProduct = oAxis1CrossProduct.Normalise()
                     ' Each click starts again from the intersection point snapped to the face, not
                     ' from the last shifted point. So with FlipDirect toggling, clicks alternate
                     ' between the two sides of the connecting cavity.
@@ -165,6 +167,7 @@ Partial Public Class frmSpecifyLocation
                     txtXVal.Text = Math.Round(oNewCavPtEx.ArrayData(0) / UnitConverter, nDecimalLocation)
                     txtYVal.Text = Math.Round(oNewCavPtEx.ArrayData(1) / UnitConverter, nDecimalLocation)
                     IsUserModified = True
+                    End If
                     oAxis1CrossProduct = Nothing
                     oNewCavPtEx = Nothing
                     oPT1 = Nothing
