@@ -408,7 +408,7 @@ Partial Public Class frmSpecifyLocation
                 Label3.Enabled = True
                 Label9.Enabled = True
 
-                frmWallThicknesswith.Enabled = True
+                frmWallThicknesswith.Enabled = Not (oCavityStruct.AngleBeta > 0)
 
                 cmdOK.Enabled = True
 
@@ -530,6 +530,10 @@ Partial Public Class frmSpecifyLocation
                 Exit Sub
             End If
 
+            If swSelMgr.GetSelectedObjectCount() = 0 Then
+                Exit Sub
+            End If
+
             If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount()) = swSelectType_e.swSelFACES Then
                 swFace = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount())
                 WallThickCavityFace = swFace
@@ -539,7 +543,7 @@ Partial Public Class frmSpecifyLocation
             End If
 
             If Not WallThickCavity Is Nothing Then
-                If WallThickCavity.GetTypeName() = "RevCut" Or WallThickCavity.GetTypeName() = "BaseBody" Or WallThickCavity.GetTypeName().ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
+                If WallThickCavity.GetTypeName() = "RevCut" Or WallThickCavity.GetTypeName() = "BaseBody" Or WallThickCavity.GetTypeName2().ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
                     ' On refusal, the reference is cleared and the box stays checked. An accepted
                     ' cavity unchecks the box.
                     If CheckWallThkForParallelCavities() Then
