@@ -432,7 +432,7 @@ Partial Public Class frmSpecifyLocation
             ' Virtual cavities and AdvHoleWzd features are not recoloured, and the type name is
             ' compared case-insensitively. Any colouring error is swallowed, so the connection
             ' already made stands.
-            If Not IsVirtualCavity And ConnectingCavity1.GetTypeName().ToUpperInvariant <> "AdvHoleWzd".ToUpperInvariant Then
+            If Not IsVirtualCavity AndAlso (ConnectingCavity1 Is Nothing OrElse ConnectingCavity1.GetTypeName().ToUpperInvariant <> "AdvHoleWzd".ToUpperInvariant) Then
                 Dim oColorCavity As New VESTColorCavity980.Coloring(swApp, partDoc, LengthUnit)
                 If ConnectingCavity1 IsNot Nothing Then
                     oColorCavity.ColorCavityWithCavityObject(ConnectingCavity1, "", Nothing, Nothing, True)
