@@ -163,13 +163,13 @@ Partial Public Class frmSpecifyLocation
         Dim nXVal As Double
         Dim nYVal As Double
 
-        If txtXVal.Text Is Nothing = True OrElse txtXVal.Text = "" OrElse CDbl(txtXVal.Text) = 0 Then
+        If txtXVal.Text Is Nothing = True OrElse txtXVal.Text = "" OrElse Not IsNumeric(txtXVal.Text) OrElse CDbl(txtXVal.Text) = 0 Then
             nXVal = 0
         Else
             nXVal = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(txtXVal.Text), LengthUnit)
         End If
 
-        If txtYVal.Text Is Nothing = True OrElse txtYVal.Text = "" OrElse CDbl(txtYVal.Text) = 0 Then
+        If txtYVal.Text Is Nothing = True OrElse txtYVal.Text = "" OrElse Not IsNumeric(txtYVal.Text) OrElse CDbl(txtYVal.Text) = 0 Then
             nYVal = 0
         Else
             nYVal = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(txtYVal.Text), LengthUnit)
