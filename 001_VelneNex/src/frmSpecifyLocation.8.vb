@@ -223,11 +223,11 @@ Partial Public Class frmSpecifyLocation
                     oSelectedFaceOrigin = CType(oSelectedFaceOrigin2d.MultiplyTransform(oCoordinateSystem.GetTransformation), MathPoint)
 
                     oConstEnt = CType(oNewCavityCenterPt.MultiplyTransform(oCoordinateSystem.GetTransformation.Inverse), MathPoint)
-                    ' Z comes from the new cavity center here, while the Reference 1 and edge
-                    ' branches take it from the origin.
-                    oXEndPoint = mdlUCS.CreatePoint(swMathUtil, oConstEnt.ArrayData(0) + 0.0001, oSelectedFaceOrigin2d.ArrayData(1), oConstEnt.ArrayData(2))
+                    ' Z comes from the origin here, as in the Reference 1 and edge
+                    ' branches.
+                    oXEndPoint = mdlUCS.CreatePoint(swMathUtil, oConstEnt.ArrayData(0) + 0.0001, oSelectedFaceOrigin2d.ArrayData(1), oSelectedFaceOrigin2d.ArrayData(2))
                     oXEndPoint = oXEndPoint.MultiplyTransform(oCoordinateSystem.GetTransformation)
-                    oYEndPoint = mdlUCS.CreatePoint(swMathUtil, oSelectedFaceOrigin2d.ArrayData(0), oConstEnt.ArrayData(1) + 0.0001, oConstEnt.ArrayData(2))
+                    oYEndPoint = mdlUCS.CreatePoint(swMathUtil, oSelectedFaceOrigin2d.ArrayData(0), oConstEnt.ArrayData(1) + 0.0001, oSelectedFaceOrigin2d.ArrayData(2))
                     oYEndPoint = oYEndPoint.MultiplyTransform(oCoordinateSystem.GetTransformation)
                     'Set the origin and the X and Y axes vectors for the coordinate system
                     oCoordinateSystem.Origin = oSelectedFaceOrigin
