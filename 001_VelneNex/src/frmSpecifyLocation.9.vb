@@ -352,10 +352,9 @@ Partial Public Class frmSpecifyLocation
                         pCav2PortPt = CreatePoint(swMathUtil, pCav2Cen.ArrayData(0) + (dCav2BottomCenter) * pCav2Axis.ArrayData(0), pCav2Cen.ArrayData(1) + (dCav2BottomCenter) * pCav2Axis.ArrayData(1), pCav2Cen.ArrayData(2) + (dCav2BottomCenter) * pCav2Axis.ArrayData(2))
                     End If
                     If IsCC <> True Then
-                        ' This bottom-port case pairs cavity 1's axis with cavity 2's axis. It
-                        ' reads oCav1CPt, oCav1Axis and dCavity1Depth as the cavity 1 block
-                        ' left them, while the face point still comes from the current center.
-                        GetIntersectionPoints(swMathUtil, oCav1CPt, CreatePoint(swMathUtil, oCav1CPt.ArrayData(0) + dCavity1Depth * oCav1Axis.ArrayData(0), oCav1CPt.ArrayData(1) + dCavity1Depth * oCav1Axis.ArrayData(1), oCav1CPt.ArrayData(2) + dCavity1Depth * oCav1Axis.ArrayData(2)), oCav2CPt, CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), pInterSect1, pInterSect2, dMua, dMub)
+                        ' This bottom-port case pairs the new hole's axis through the current
+                        ' center with cavity 2's axis, as the cavity 1 block does.
+                        GetIntersectionPoints(swMathUtil, oNewCavityCenterPt, CreatePoint(swMathUtil, oNewCavityCenterPt.ArrayData(0) + dCavity2Depth * oCavityAxis.ArrayData(0), oNewCavityCenterPt.ArrayData(1) + dCavity2Depth * oCavityAxis.ArrayData(1), oNewCavityCenterPt.ArrayData(2) + dCavity2Depth * oCavityAxis.ArrayData(2)), oCav2CPt, CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + dCavity2Depth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + dCavity2Depth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + dCavity2Depth * oCav2Axis.ArrayData(2)), pInterSect1, pInterSect2, dMua, dMub)
                         'MDT-3931
                         Dim dPortToCenter As Double
                         dPortToCenter = GetDistanceBetweenPoints(oCav2CPt, pInterSect2)
@@ -563,7 +562,7 @@ Partial Public Class frmSpecifyLocation
                 ' For non-parallel cavities the helper places the center from both axes and
                 ' port depths. The two depths passed to it are compared afterwards to choose
                 ' the final depth.
-                GetUpdatedCenterPointForConnect(oNewCavityCenterPt, oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(txtDrillDiameter.Text), SolidWorks.Interop.swconst.swLengthUnit_e.swINCHES), oCav1CPt, oCav2CPt, Cav1PortDepth, Cav2PortDepth, oCav1Axis, oCav2Axis, Cav1isBottomPort, Cav2isBottomPort, dCavity1Depth, dCavity2Depth)
+                GetUpdatedCenterPointForConnect(oNewCavityCenterPt, oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(txtDrillDiameter.Text), LengthUnit), oCav1CPt, oCav2CPt, Cav1PortDepth, Cav2PortDepth, oCav1Axis, oCav2Axis, Cav1isBottomPort, Cav2isBottomPort, dCavity1Depth, dCavity2Depth)
                 ' The result is mapped through the coordinate system transform, the same
                 ' mapping that is re-applied after the X/Y boxes are filled from the inverse.
                 oNewCavityCenterPt = oNewCavityCenterPt.MultiplyTransform(oCoordinateSystem.GetTransformation())
