@@ -327,6 +327,8 @@ Partial Public Class frmSpecifyLocation
 						PopulatePortNumberList(swFace, True)
 						chkConnectingCavity1.CheckState = CheckState.Unchecked
 						swFace = Nothing
+					Else
+						ConnectingCavity1 = Nothing
 					End If
 				Else
 					If ConnectingCavity1.GetTypeName = "RevCut" Or ConnectingCavity1.GetTypeName = "Cut" Or ConnectingCavity1.GetTypeName2.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
@@ -373,9 +375,11 @@ Partial Public Class frmSpecifyLocation
 						chkConnectingCavity2.CheckState = CheckState.Unchecked
 						PopulatePortNumberList(swFace, True)
 						swFace = Nothing
+					Else
+						ConnectingCavity2 = Nothing
 					End If
 				Else
-					If ConnectingCavity2.GetTypeName = "RevCut" Or ConnectingCavity2.GetTypeName2.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
+					If ConnectingCavity2.GetTypeName = "RevCut" Or ConnectingCavity2.GetTypeName = "Cut" Or ConnectingCavity2.GetTypeName2.ToUpperInvariant = "AdvHoleWzd".ToUpperInvariant Then
 						PopulatePortNumberList(swFace, True)
 						chkConnectingCavity2.CheckState = CheckState.Unchecked
 						swFace = Nothing
