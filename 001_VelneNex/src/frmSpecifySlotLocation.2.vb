@@ -36,7 +36,7 @@ Partial Public Class frmSpecifySlotLocation
 
 #Region "Methods"
 
-    Public Shared Function GetInstance(ByVal Value As SldWorks, ByVal oDocument As ModelDoc2, ByVal nLengthUnit As swLengthUnit_e, ByRef oCavStrct As CCavityStructure, ByRef oFPCollection As CCavityStructs, Optional ByVal oCpyFormObj As frmCopyCavity = Nothing, Optional ByVal oCtFormObj As frmCutPaste = Nothing, Optional ByVal oInsertFormObj As Object = Nothing) As frmSpecifyLocation
+    Public Shared Function GetInstance(ByVal Value As SldWorks, ByVal oDocument As ModelDoc2, ByVal nLengthUnit As swLengthUnit_e, ByRef oCavStrct As CCavityStructure, ByRef oFPCollection As CCavityStructs, Optional ByVal oCpyFormObj As frmCopyCavity = Nothing, Optional ByVal oCtFormObj As frmCutPaste = Nothing, Optional ByVal oInsertFormObj As Object = Nothing) As frmSpecifySlotLocation
 
         ' Only one dialog may exist at a time. A second call returns Nothing instead of a form, so
         ' callers must check the result before using it.
@@ -48,7 +48,7 @@ Partial Public Class frmSpecifySlotLocation
         resManager = New VestLocalization.ResManager
 
 
-        myInstance = New frmSpecifyLocation(Value, oDocument, nLengthUnit, oCavStrct, oFPCollection, oCpyFormObj, oCtFormObj, oInsertFormObj)
+        myInstance = New frmSpecifySlotLocation(Value, oDocument, nLengthUnit, oCavStrct, oFPCollection, oCpyFormObj, oCtFormObj, oInsertFormObj)
         GetInstance = myInstance
     End Function
 

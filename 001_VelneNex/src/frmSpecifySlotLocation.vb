@@ -217,7 +217,7 @@ Partial Public Class frmSpecifySlotLocation
     ''' Shared, so a single value is held for every instance of this form rather than one per
     ''' dialog.
     ''' </summary>
-    Private Shared myInstance As frmSpecifyLocation
+    Private Shared myInstance As frmSpecifySlotLocation
 
     Private swManip As SolidWorks.Interop.sldworks.Manipulator
     Private swTriad As SolidWorks.Interop.sldworks.TriadManipulator
