@@ -212,6 +212,9 @@ Partial Public Class frmSpecifySlotLocation
         If oGraphics IsNot Nothing Then
             oGraphics.CleanUP()
         End If
+        If oSlotGraphics IsNot Nothing Then
+            oSlotGraphics.CleanUP()
+        End If
         oGraphics = Nothing
         oSlotGraphics = Nothing
         ' These flags are set before Close so no later selection changes entries.
@@ -237,6 +240,14 @@ Partial Public Class frmSpecifySlotLocation
         ElseIf Not IsNumeric(TxtSlwidth.Text) Then
             MsgBox(resManager.GetString("EnterANumericValue"), MsgBoxStyle.Information, "MDTools")
             TxtSlwidth.Focus()
+            Exit Sub
+        ElseIf Not IsNumeric(txtXVal.Text) Then
+            MsgBox(resManager.GetString("EnterANumericValue"), MsgBoxStyle.Information, "MDTools")
+            txtXVal.Focus()
+            Exit Sub
+        ElseIf Not IsNumeric(txtYVal.Text) Then
+            MsgBox(resManager.GetString("EnterANumericValue"), MsgBoxStyle.Information, "MDTools")
+            txtYVal.Focus()
             Exit Sub
         End If
 
