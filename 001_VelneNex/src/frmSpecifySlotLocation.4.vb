@@ -76,9 +76,9 @@ Partial Public Class frmSpecifySlotLocation
                 ' Focus returns to the SOLIDWORKS main window so the user can go on working in the
                 ' model.
                 Call SetForegroundWindow(swApp.Frame.GetHwnd)
-                ' Filters are reset only when face picking was switched on, since only that mode
-                ' changes them here.
-                If chkSlectface.Checked Then
+                ' Filters are reset when face picking or the link to a cavity was switched on,
+                ' since those modes change them here.
+                If chkSlectface.Checked OrElse chkConnectSlotTo.Checked Then
                     ResetSelectionFilters(swApp)
                 End If
             End If
@@ -699,8 +699,8 @@ Partial Public Class frmSpecifySlotLocation
         If Me.ActiveControl Is cmdCancel Then Exit Sub
 
 
-        If EvaluateToDouble(TxtSlDia.Text) <= 0 Then
-            MsgBox(resManager.GetString("DiameterShouldBeNumericValueGreaterThanZero"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "MDTools")
+        If EvaluateToDouble(TxtSlDepth.Text) <= 0 Then
+            MsgBox(resManager.GetString("DepthShouldBeGreaterThanZero"), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "MDTools")
             eventArgs.Cancel = True
             TxtSlDepth.Focus()
         Else
