@@ -126,6 +126,7 @@ Partial Public Class frmSpecifySlotLocation
                         ComboConnectingCavity1Port.SelectedIndex = -1
                         ComboConnectingCavity1Port.DroppedDown = True
                         ComboConnectingCavity1Port.Focus()
+                        Exit Sub
                     End If
 
                 End If
@@ -137,6 +138,8 @@ Partial Public Class frmSpecifySlotLocation
             Else
                 OffsetPlaneDistToConnectedCav = 0
             End If
+
+            If oPortPoint Is Nothing Then Exit Sub
 
             ' Calculate slot depth
             Dim SlotDepth As Double
@@ -529,6 +532,7 @@ Partial Public Class frmSpecifySlotLocation
 
         If (System.Math.Round(EvaluateToDouble(oCavityData.GetCircleAngle(12)), 1) <> 90) Then
 
+            ConeBaseDia = EvaluateToDouble(oCavityData.GetCircleDia(12))
             RefDepth = EvaluateToDouble(oCavityData.GetCircleDepth(12)) + _
                 (ConeBaseDia / 2 / Math.Tan(EvaluateToDouble(oCavityData.GetCircleAngle(12)) * Math.PI / 180))
 
@@ -591,10 +595,6 @@ Partial Public Class frmSpecifySlotLocation
                         Dim NextStepDia As Double = GetNextStepDia(i, oCavityData)
                         RefDepth = StepDepth + _
                           (ConeBaseDia - NextStepDia) / 2 / Math.Tan(EvaluateToDouble(oCavityData.GetCircleAngle(CShort(i))) * Math.PI / 180)
-
-                        If oCavityData.IsSunCavity Then
-                            RefDepth = RefDepth - EvaluateToDouble(oCavityData.OffsetDistance)
-                        End If
 
                         If Depth <= RefDepth Then
 
