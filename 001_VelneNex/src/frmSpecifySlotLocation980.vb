@@ -43,9 +43,8 @@ Partial Public Class frmSpecifySlotLocation
             End If
 
         Else
-            ' Only zero-diameter ports are candidates, and only the first one whose name differs
-            ' is renamed. A zero-diameter port that already carries the name is skipped and the
-            ' search goes on.
+            ' Only zero-diameter ports are candidates, and only the first one is considered. It is
+            ' renamed if its name differs; if it already carries the name, nothing changes.
             For i As Short = 1 To 6
                 If EvaluateToDouble(oCavityStruct.GetPortDiameter(i)) = 0 Then
                     If oCavityStruct.GetPortNetName(i).Trim.ToUpperInvariant <> SlotNetName.ToUpperInvariant Then
@@ -56,8 +55,8 @@ Partial Public Class frmSpecifySlotLocation
                             BottomPortFlowForChangeFace = oConCavReadData.GetPortFlow(nConCavSelectedPort)
                             BottomPortTypeForChangeface = oConCavReadData.GetPortType(nConCavSelectedPort)
                         End If
-                        Exit For
                     End If
+                    Exit For
                 End If
             Next
         End If
@@ -377,22 +376,22 @@ oNewCavityCenterPt.ArrayData(1), -oPointToInsert.ArrayData(2) + oNewCavityCenter
         Dim blnRestrictXDir As Boolean
         Dim blnRestrictYDir As Boolean
 
-        ' Unlike GetRotationAngle, these components are not rounded, so a tiny nonzero value still
-        ' counts. If no branch matches, both directions stay enabled.
-        If oParentCavAxis.ArrayData(2) <> 0 Then
-            If oConCavAxis.ArrayData(0) <> 0 Then
+        ' As in GetRotationAngle, these components are rounded to 4 decimals before testing.
+        ' If no branch matches, both directions stay enabled.
+        If Math.Round(oParentCavAxis.ArrayData(2), 4) <> 0 Then
+            If Math.Round(oConCavAxis.ArrayData(0), 4) <> 0 Then
                 blnRestrictXDir = True
             Else
                 blnRestrictYDir = True
             End If
-        ElseIf oParentCavAxis.ArrayData(0) <> 0 Then
-            If oConCavAxis.ArrayData(1) <> 0 Then
+        ElseIf Math.Round(oParentCavAxis.ArrayData(0), 4) <> 0 Then
+            If Math.Round(oConCavAxis.ArrayData(1), 4) <> 0 Then
                 blnRestrictYDir = True
             Else
                 blnRestrictXDir = True
             End If
-        ElseIf oParentCavAxis.ArrayData(1) <> 0 Then
-            If oConCavAxis.ArrayData(2) <> 0 Then
+        ElseIf Math.Round(oParentCavAxis.ArrayData(1), 4) <> 0 Then
+            If Math.Round(oConCavAxis.ArrayData(2), 4) <> 0 Then
                 blnRestrictYDir = True
             Else
                 blnRestrictXDir = True
