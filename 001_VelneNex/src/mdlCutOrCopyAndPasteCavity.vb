@@ -192,9 +192,9 @@ Module mdlCutOrCopyAndPasteCavity
         Catch ex As Exception
         Finally
             ' Both library connections are closed here on every path out of the Try.
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityLibAddOns.Closeconn()
+            If oCavityLibAddOns IsNot Nothing Then oCavityLibAddOns.Closeconn()
             oCavityLibAddOns = Nothing
         End Try
 
@@ -368,9 +368,9 @@ Module mdlCutOrCopyAndPasteCavity
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            oCavityLibrary.CloseConn()
+            If oCavityLibrary IsNot Nothing Then oCavityLibrary.CloseConn()
             oCavityLibrary = Nothing
-            oCavityLibAddOns.CloseConn()
+            If oCavityLibAddOns IsNot Nothing Then oCavityLibAddOns.CloseConn()
             oCavityLibAddOns = Nothing
         End Try
 
