@@ -277,12 +277,16 @@ Public Class swTriadManipHdlrMoveCavity
         swMathUtil = swApp.GetMathUtility
         oCavityCenterPoint = oCenterPt
         LengthUnit = nLengthUnit
-        ' Factor from dialog units to metres. Only inches and millimetres set it, and any other
-        ' unit leaves it 0.
+        ' Factor from dialog units to metres. Inches, millimetres, centimetres and metres set it,
+        ' and any other unit leaves it 0.
         If LengthUnit = swLengthUnit_e.swINCHES Then
             oUnitMultiplier = 0.0254
         ElseIf LengthUnit = swLengthUnit_e.swMM Then
             oUnitMultiplier = 0.001
+        ElseIf LengthUnit = swLengthUnit_e.swCM Then
+            oUnitMultiplier = 0.01
+        ElseIf LengthUnit = swLengthUnit_e.swMETER Then
+            oUnitMultiplier = 1.0
         End If
     End Sub
 End Class
