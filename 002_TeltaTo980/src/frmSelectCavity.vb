@@ -171,8 +171,8 @@ Friend Class frmSelectCavity
             If Not oApp Is Nothing Then
                 SetForegroundWindow(oApp.Frame.GetHwnd())
                 oApp.SetUserPreferenceToggle(204, bEnableSelectionThruTransparency)
-                oApp.SetSelectionFilters(vCurrentSelectionFilter, bCurrentSelectionFilterStatus)
-                oApp.SetApplySelectionFilter(False)
+                oApp.SetSelectionFilters(vCurrentSelectionFilter, True)
+                oApp.SetApplySelectionFilter(bCurrentSelectionFilterStatus)
             End If
 
 
