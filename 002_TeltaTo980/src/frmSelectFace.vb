@@ -49,8 +49,11 @@ Friend Class frmSelectFace
                     ' GetSelectedObjectCount doubles as the 1-based index of the most recent
                     ' selection, so only the last picked item is checked.
                     If swSelMgr.GetSelectedObjectType2(swSelMgr.GetSelectedObjectCount) = SolidWorks.Interop.swconst.swSelectType_e.swSelFACES Then
-                        MGeneralFunctions.oSelFace = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
-                        MGeneralFunctions.oSelPt = swMathUtil.CreatePoint(swSelMgr.GetSelectionPoint(swSelMgr.GetSelectedObjectCount))
+                        Dim oPickedFace As Object = swSelMgr.GetSelectedObject5(swSelMgr.GetSelectedObjectCount)
+                        If oPickedFace.GetSurface().IsPlane Then
+                            MGeneralFunctions.oSelFace = oPickedFace
+                            MGeneralFunctions.oSelPt = swMathUtil.CreatePoint(swSelMgr.GetSelectionPoint(swSelMgr.GetSelectedObjectCount))
+                        End If
 
                     End If
 
@@ -120,8 +123,10 @@ Friend Class frmSelectFace
     End Sub
 
     Private Sub frmSelectFace_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
+        If Not IsLoaded Then
+            cmdOK.Enabled = False
+        End If
         IsLoaded = True
-        cmdOK.Enabled = False
         ' This clears a cancel left from an earlier run so that picking can start again.
         IsCancel = False
     End Sub
@@ -162,7 +167,8 @@ Friend Class frmSelectFace
                 oApp.SetUserPreferenceToggle(204, bEnableSelectionThruTransparency)
                 ' These are the filters captured in the constructor, so the user's selection
                 ' settings survive the dialog.
-                oApp.SetSelectionFilters(MGeneralFunctions.vCurrentSelectionFilter, MGeneralFunctions.bCurrentSelectionFilterStatus)
+                oApp.SetSelectionFilters(MGeneralFunctions.vCurrentSelectionFilter, True)
+                oApp.SetApplySelectionFilter(MGeneralFunctions.bCurrentSelectionFilterStatus)
             End If
 
 
