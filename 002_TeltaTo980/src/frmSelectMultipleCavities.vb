@@ -67,7 +67,7 @@ Partial Friend Class frmSelectMultipleCavities
     'Cavity checkbox is to choose between selecting Cavity or Slot
     '------------------------------------
     Private Sub chkCavity_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkCavity.CheckStateChanged
-        On Error Resume Next
+        On Error GoTo ClearSelection
 
         If chkCavity.CheckState = System.Windows.Forms.CheckState.Checked Then
             Dim nCount As Short
@@ -151,6 +151,7 @@ Partial Friend Class frmSelectMultipleCavities
                                 oLayoutVariables.HighLightCavity(oApp, aFeature, False)
                                 ListCavity.Items.RemoveAt(nCount)
                                 bSelected = True
+                                Exit For
                             End If
 
                         Next nCount
@@ -209,6 +210,8 @@ ClearSelection:
                     ' Every pass ends with an empty selection, so the inner loop blocks again
                     ' until the next pick.
                     Model.ClearSelection2(True)
+                    On Error GoTo -1
+                    On Error GoTo ClearSelection
 
                 End If
             End While
@@ -296,7 +299,9 @@ ClearSelection:
                 e.Cancel = True
                 cmdCancel_Click(sender, Nothing)
             End If
-            MyBase.Dispose()
+            If Not e.Cancel Then
+                MyBase.Dispose()
+            End If
         Catch ex As Exception
             Exit Sub
         End Try
@@ -328,7 +333,8 @@ ClearSelection:
 
                 oApp.SetUserPreferenceToggle(204, bEnableSelectionThruTransparency)
 
-                oApp.SetSelectionFilters(vCurrentSelectionFilter, bCurrentSelectionFilterStatus)
+                oApp.SetSelectionFilters(vCurrentSelectionFilter, True)
+                oApp.SetApplySelectionFilter(bCurrentSelectionFilterStatus)
 
                 'Reset the Cavity colors
                 Dim aFeature As Feature
