@@ -291,9 +291,9 @@ Partial Public Class CavityByRevolution
             If Not oDisplayDimension Is Nothing Then
                 oAnnotation = oDisplayDimension.GetAnnotation()
                 ' Changes the last text format of the annotation to 10 pt characters.
-                oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount)
+                oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount - 1)
                 oTextFormat.CharHeightInPts = 10
-                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount, False, oTextFormat)
+                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount - 1, False, oTextFormat)
                 CreateRadialDimension = oDisplayDimension
             End If
             boolstatus = oArc.DeSelect()
@@ -337,9 +337,9 @@ Partial Public Class CavityByRevolution
             Application.DoEvents() : Application.DoEvents()
             If Not oDisplayDimension Is Nothing Then
                 oAnnotation = oDisplayDimension.GetAnnotation()
-                oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount)
+                oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount - 1)
                 oTextFormat.CharHeightInPts = 10
-                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount(), False, oTextFormat)
+                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount() - 1, False, oTextFormat)
                 CreateDimensionNew = oDisplayDimension
             End If
             oObj1.DeSelect()
@@ -376,9 +376,9 @@ Partial Public Class CavityByRevolution
 
             If Not oDisplayDimension Is Nothing Then
                 oAnnotation = oDisplayDimension.GetAnnotation()
-                oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount)
+                oTextFormat = oAnnotation.GetTextFormat(oAnnotation.GetTextFormatCount - 1)
                 oTextFormat.CharHeightInPts = 10
-                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount(), False, oTextFormat)
+                boolstatus = oAnnotation.SetTextFormat(oAnnotation.GetTextFormatCount() - 1, False, oTextFormat)
                 CreateDimensionNew = oDisplayDimension
             End If
 

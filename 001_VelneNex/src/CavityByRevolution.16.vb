@@ -50,9 +50,9 @@ Partial Public Class CavityByRevolution
                 swAnnotation = swDisplayDim.GetAnnotation
                 ' The same index, GetTextFormatCount, is used to read and to write, so the format
                 ' that is changed is the one read back.
-                swTextFormat = swAnnotation.GetTextFormat(swAnnotation.GetTextFormatCount)
+                swTextFormat = swAnnotation.GetTextFormat(swAnnotation.GetTextFormatCount - 1)
                 swTextFormat.CharHeightInPts = 10
-                status = swAnnotation.SetTextFormat(swAnnotation.GetTextFormatCount, False, swTextFormat)
+                status = swAnnotation.SetTextFormat(swAnnotation.GetTextFormatCount - 1, False, swTextFormat)
                 CreateDimensionNew = swDisplayDim
             End If
             ' Clears both entities so later selections made elsewhere do not pick them up.
@@ -104,9 +104,9 @@ Partial Public Class CavityByRevolution
 
             If (swDisplayDim Is Nothing) = False Then
                 swAnnotation = swDisplayDim.GetAnnotation
-                swTextFormat = swAnnotation.GetTextFormat(swAnnotation.GetTextFormatCount)
+                swTextFormat = swAnnotation.GetTextFormat(swAnnotation.GetTextFormatCount - 1)
                 swTextFormat.CharHeightInPts = 10
-                status = swAnnotation.SetTextFormat(swAnnotation.GetTextFormatCount, False, swTextFormat)
+                status = swAnnotation.SetTextFormat(swAnnotation.GetTextFormatCount - 1, False, swTextFormat)
                 CreateDimensionNew = swDisplayDim
             End If
             oObj1.DeSelect()
@@ -154,12 +154,12 @@ Partial Public Class CavityByRevolution
 
 
             swAnnotation = swDisplayDim.GetAnnotation
-            swTextFormat = swAnnotation.GetTextFormat(swAnnotation.GetTextFormatCount)
+            swTextFormat = swAnnotation.GetTextFormat(swAnnotation.GetTextFormatCount - 1)
 
             ' 14 pt bold, against 10 pt in CreateDimensionNew.
             swTextFormat.CharHeightInPts = 14
             swTextFormat.Bold = True
-            status = swAnnotation.SetTextFormat(swAnnotation.GetTextFormatCount, False, swTextFormat)
+            status = swAnnotation.SetTextFormat(swAnnotation.GetTextFormatCount - 1, False, swTextFormat)
             CreateDimensionBold = swDisplayDim
             oObj1.DeSelect()
             oObj2.DeSelect()

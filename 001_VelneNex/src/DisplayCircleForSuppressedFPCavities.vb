@@ -558,9 +558,9 @@ Module DisplayCircleForSuppressedFPCavities
 
             'Modify text format of the dimension text
             swAnno = swDisplayDimension.GetAnnotation()
-            swTextFormat = swAnno.GetTextFormat(swAnno.GetTextFormatCount)
+            swTextFormat = swAnno.GetTextFormat(swAnno.GetTextFormatCount - 1)
             swTextFormat.CharHeightInPts = 10
-            nRet = swAnno.SetTextFormat(swAnno.GetTextFormatCount, False, swTextFormat)
+            nRet = swAnno.SetTextFormat(swAnno.GetTextFormatCount - 1, False, swTextFormat)
             CreateDiameterDimension = swDisplayDimension
         End If
         'Releasing the handles
