@@ -189,6 +189,7 @@ Partial Friend Class frmConnectCavities
             End If
 
             If oCavity.IsSunCavity Then
+                OffSetDistance = CDbl(oCavity.OffsetDistance) * tempUnit
                 PortDepthFormSurface = PortDepthFormSurface - OffSetDistance
             End If
 
