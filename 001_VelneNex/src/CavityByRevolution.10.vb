@@ -102,7 +102,7 @@ Partial Public Class CavityByRevolution
 
         ' This keeps the plug's original height before circle 0 may be deepened. The difference is
         ' passed to UpdateLastStepDepth later.
-        dOrificeHeight = orificePlugCavity.Circle0Depth
+        dOrificeHeight = MOrificePlug.evaluateCircleDia(orificePlugCavity.Circle0Depth)
         dMaxOpeningDiaOrificePlugCav = 0
         ' The first step from 1 to 12 whose diameter evaluates to nonzero is taken as the opening.
         ' If none does, the value stays 0.
@@ -256,7 +256,7 @@ Partial Public Class CavityByRevolution
             nBottomStep = nIndexArrayFilled
             ' The difference is how much circle 0 was deepened above (0 if it was not).
             ' dOrificeHeight is then re-read as the plug's new height.
-            MOrificePlug.UpdateLastStepDepth(orificePlugCavity, orificePlugCavity.Circle0Depth - dOrificeHeight)
+            MOrificePlug.UpdateLastStepDepth(orificePlugCavity, MOrificePlug.evaluateCircleDia(orificePlugCavity.Circle0Depth) - dOrificeHeight)
             dOrificeHeight = MOrificePlug.evaluateCircleDia(orificePlugCavity.Circle0Depth)
 
             ' dCopyDepth is the depth at which the plug's top sits in the merged cavity. If the
