@@ -415,6 +415,23 @@ Public Class InsertJobsTests
         Assert.Equal(CType(point.ArrayData, Double()), Centres(swApp, part)("U1"))
     End Sub
 
+    ' On a virtual design the footprint is drawn turned by the rotation handed on: a member 21.5 mm along X and 25.9 mm along Y, turned by 90 degrees, lies 25.9 mm back along X and 21.5 mm along Y.
+    <Fact>
+    Public Sub VirtualUpgradeTurnsTheFootprintByTheRotationGiven()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim point As MathPoint = Nothing
+        Dim face As Face2 = FaceAndPoint(swApp, part, "Face B", point)
+        Dim subs As New CCavityStructs
+        Dim s As CCavityStructure = LibraryStructure(swApp, "Footprints", "D03", subs)
+        Dim cbr As New VelneNex.CavityByRevolution(swApp, part, swLengthUnit_e.swMM)
+        Assert.True(cbr.UpgradePrvCavity("V1", face, point, s, subs, Nothing, 90, True))
+        Dim parent As SketchPoint = CType(CType(part.FeatureByName("V1-FP"), Feature).GetSpecificFeature2, Sketch).GetSketchPoints2(0)
+        Dim member As SketchPoint = CType(CType(part.FeatureByName("V1-P"), Feature).GetSpecificFeature2, Sketch).GetSketchPoints2(0)
+        Assert.Equal(-0.0259, member.X - parent.X, 6)
+        Assert.Equal(0.0215, member.Y - parent.Y, 6)
+    End Sub
+
     <Fact>
     Public Sub ConvertedCavityIsMadeAsAHoleOfThisVersion()
         Dim part As PartDoc = Nothing
@@ -601,6 +618,34 @@ Public Class InsertJobsTests
         Assert.Equal(1, plug.NumberOfPorts)
         Assert.Equal("P", plug.GetPortNetName(1))
         Assert.Equal("P", Read(swApp, part, "C1-CV").GetPortNetName(1))
+    End Sub
+
+    ''' <summary>
+    ''' An orifice plug handed over with its own data and a blank depth for circle 0 (read as 0) is
+    ''' placed like any other.
+    ''' </summary>
+    <Fact>
+    Public Sub SchematicOrificePlugWithABlankCircle0DepthIsPlaced()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Assert.NotNull(InsertLibraryCavity(swApp, part, "Cartridge Valves", "CV08-2", "C1", "Face A", "40", "30", "T"))
+        Dim orifice As VESTManifold980.Cavity = SchematicCavity("ORIFICE-M6", "OP1", "PORT", "P")
+        orifice.IsOrifice = True
+        orifice.NumberOfSteps = 3
+        orifice.SetCircleDia(0, "9") : orifice.SetCircleDepth(0, "") : orifice.SetCircleAngle(0, "90")
+        orifice.SetCircleDia(1, "6") : orifice.SetCircleDepth(1, "6") : orifice.SetCircleAngle(1, "90")
+        orifice.SetCircleDia(12, "4") : orifice.SetCircleDepth(12, "10") : orifice.SetCircleAngle(12, "59")
+        orifice.SetPortDepth(1, "10")
+        Dim success As Boolean
+        WhileOpen(Sub() Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).InsertCavityfromSchematic({orifice}, success, False),
+                  Sub() part.Pick("C1-CV face", False),
+                  Sub()
+                      Find(Of CheckBox)("frmSelectOrificeCavity", "optMergeCavities").Checked = False
+                      Find(Of Button)("frmSelectOrificeCavity", "cmdOK").PerformClick()
+                  End Sub,
+                  Sub() AnswerMessageBox())
+        Assert.True(success)
+        Assert.Equal("4", Read(swApp, part, "OP1-PORT").GetCircleDia(12))
     End Sub
 
 End Class

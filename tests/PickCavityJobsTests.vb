@@ -225,12 +225,16 @@ Public Class PickCavityJobsTests
         Dim cav As Feature = InsertCavity(app, part)
         Dim centre As MathPoint = Nothing
         Read(app, part, cav).CavityCenterModelCord(centre)
+        app.SetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate, True)
 
         PickCavity(app, part, SelectCavityCalloutID.InsertOffsetHole, cav,
                    Choose("FInsertOffsetHole", "Ports and Plugs", "ORIFICE-M6"),
                    Type("FInsertOffsetHole", "txtComponentID", "O1"),
                    Type("FInsertOffsetHole", "txtXVal", "3"),
                    Click("FInsertOffsetHole", "cmdOK"))
+
+        ' The user's setting to enter dimension values on creation is given back.
+        Assert.True(app.GetUserPreferenceToggle(swUserPreferenceToggle_e.swInputDimValOnCreate))
 
         Dim hole As CavityData = Read(app, part, part.FeatureByName("O1-PORT"))
         Assert.Equal("ORIFICE-M6", hole.CavityName)

@@ -173,6 +173,43 @@ Public Class PlacementJobsTests
         Assert.Contains(texts.Cast(Of Object), Function(t) t.StampName = "T1" AndAlso Math.Abs(t.DiffInXCor - 0.02) < 0.000001 AndAlso Math.Abs(t.DiffInYcor) < 0.000001)
     End Sub
 
+    ''' <summary>A footprint swapped with a drill gets its assembly envelope (from its structures) again at its new place.</summary>
+    <Fact>
+    Public Sub SwapMakesTheEnvelopeOfAFootprintAgain()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim sm As SelectionMgr = part.SelectionManager
+        Dim mu As MathUtility = CType(swApp.GetMathUtility, MathUtility)
+        ' A footprint F1 on face B: its parent FP and the drills P and T, each carrying the envelope 46 x 46 x 60.
+        part.Pick("Face B", False)
+        Dim face As Face2 = CType(sm.GetSelectedObject6(1, -1), Face2)
+        Dim point As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(1, -1)), MathPoint)
+        part.ClearSelection2(True)
+        Dim parent As CCavityStructure = Nothing
+        Dim members As New CCavityStructs
+        For Each m As String() In {New String() {"FP-0", "FP", "0", "CV"}, New String() {"FP-1", "P", "0", "DH"}, New String() {"FP-2", "T", "20", "DH"}}
+            Dim s As New CCavityStructure
+            s.CavityID = m(0) : s.PortApplicationName = m(1) : s.CavityXDim = m(2) : s.CavityYDim = "0"
+            s.CavityType = m(3) : s.IsFootPrint = True : s.FootPrintID = "FP-0" : s.Free9 = "46;46;60"
+            s.SetCircleDia(0, "8") : s.SetCircleDepth(0, "20") : s.SetCircleAngle(0, "59")
+            If parent Is Nothing Then parent = s Else members.Add(s)
+        Next
+        Assert.True(New VelneNex.CavityByRevolution(swApp, part, swLengthUnit_e.swMM).ReCreateCavity(face, point, parent, "F1", members))
+        InsertDrill(swApp, part, "C2", "Face A")
+        For Each name As String In {"F1-FP", "Face A", "C2-DH", "Face B"}
+            part.Pick(name)
+        Next
+        Dim pointA As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(2, -1)), MathPoint)
+        Dim pointB As MathPoint = CType(mu.CreatePoint(sm.GetSelectionPoint2(4, -1)), MathPoint)
+
+        Call New VelneNex.EditCavity(swApp, part, NoLicenceCheck).CutAndPasteForSwapCavities(
+            CType(sm.GetSelectedObject6(1, -1), Feature), pointA, CType(sm.GetSelectedObject6(2, -1), Face2),
+            CType(sm.GetSelectedObject6(3, -1), Feature), pointB, CType(sm.GetSelectedObject6(4, -1), Face2))
+
+        Assert.Equal("A", Read(swApp, part, "F1-FP").FaceLocation)
+        Assert.NotNull(part.FeatureByName("ENVELOPESKETCHID-F1"))
+    End Sub
+
     ' ---- job 9: align cavities ----
 
     ''' <summary>
@@ -285,6 +322,32 @@ Public Class PlacementJobsTests
 
         Assert.Equal({"Enter a valid component ID.", "The component ID has already been used.", "no location"}, said)
         Assert.Equal(1, New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part).Count)
+    End Sub
+
+    ''' <summary>
+    ''' The move increments take one decimal point and no more decimals than the precision (3 in
+    ''' mm): a second point, or a fourth decimal, typed into the box is swallowed.
+    ''' </summary>
+    <Fact>
+    Public Sub MoveIncrementTakesOneDecimalPointAndThePrecision()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        Dim swallowed As New List(Of Boolean)
+
+        WhileMoveOpen(swApp, part, cavity,
+                      Sub()
+                          Dim box As TextBox = Find(Of TextBox)("frmMove", "txtIncDistX")
+                          For Each typed As String In {"12.5|.", "12.5|6", "12.125|6"}
+                              box.Text = typed.Split("|"c)(0)
+                              box.SelectionStart = box.TextLength
+                              Dim e As New KeyPressEventArgs(typed.Split("|"c)(1)(0))
+                              GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {e})
+                              swallowed.Add(e.Handled)
+                          Next
+                      End Sub)
+
+        Assert.Equal({True, False, True}, swallowed)
     End Sub
 
     ''' <summary>A non-numeric increment, and a move past the block face, are refused; the cavity stays.</summary>

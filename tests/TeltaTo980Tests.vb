@@ -111,6 +111,24 @@ Public Class TeltaTo980Tests
         Assert.False(swApp.GetUserPreferenceToggle(204))
     End Sub
 
+    ' A cavity's face picked after a planar face is not taken: OK hands back the planar face.
+    <Fact>
+    Public Sub SelectFaceKeepsThePlanarFaceWhenACavityFaceIsPicked()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertInclinedDrill(swApp, part, "B1")
+        Dim pt As MathPoint = Nothing
+        Dim chosen As Collection = Nothing
+
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Face, 0, pt),
+                  Sub() Find(Of CheckBox)("frmSelectFace", "chkFace").CheckState = CheckState.Checked,
+                  Sub() part.Pick("Face A"),
+                  Sub() part.Pick("B1-DH face"),
+                  Sub() Find(Of Button)("frmSelectFace", "cmdOK").PerformClick())
+
+        Assert.Equal("Face A", CType(chosen(1), Face2).Name)
+    End Sub
+
     <Fact>
     Public Sub SelectCavityEndsWithTheFirstCavityPicked()
         Dim part As PartDoc = Nothing
@@ -133,6 +151,8 @@ Public Class TeltaTo980Tests
         InsertInclinedDrill(swApp, part, "B1")
         InsertInclinedDrill(swApp, part, "B2")
         Dim chosen As Collection = Nothing
+        ' The user has an edge filter set but not applied.
+        swApp.SetSelectionFilter(swSelectType_e.swSelEDGES, True)
 
         WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 3, Nothing),
                   Sub() part.Pick("B1-DH"),
@@ -140,6 +160,9 @@ Public Class TeltaTo980Tests
                   Sub() Find(Of Button)("frmSelectMultipleCavities", "cmdOK").PerformClick())
 
         Assert.Equal(New String() {"B1-DH", "B2-DH"}, Names(chosen))
+        ' Closing gives the user's filter back, still not applied.
+        Assert.Contains(CInt(swSelectType_e.swSelEDGES), CType(swApp.GetSelectionFilters(), Integer()))
+        Assert.False(swApp.GetApplySelectionFilter())
     End Sub
 
     ' A feature that is no cavity is not listed; picking a listed cavity again takes it off.
