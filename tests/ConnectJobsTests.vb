@@ -4,8 +4,8 @@ Imports VESTCavityStructure980
 Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
-''' Connecting cavities: the connect dialog (job 1), the cross-drill plug (job 4), the angular
-''' connection hole (job 18) and the recommended connection depth (job 30).
+''' Connecting cavities: the connect dialog, the cross-drill plug, the angular connection hole
+''' and the recommended connection depth.
 ''' </summary>
 Public Class ConnectJobsTests
 
@@ -36,7 +36,7 @@ Public Class ConnectJobsTests
         Return New CavityData(app, f, part, swLengthUnit_e.swMM)
     End Function
 
-    ' ---- job 30: recommended connection depth ----
+    ' ---- recommended connection depth ----
 
     ''' <summary>
     ''' A 10 mm drill on face B, 30 deep, meets a 10 mm drill from face A whose axis it crosses
@@ -72,7 +72,7 @@ Public Class ConnectJobsTests
         Assert.True(parallel)
     End Sub
 
-    ' ---- job 18: angular connection hole ----
+    ' ---- angular connection hole ----
 
     <Fact>
     Public Sub AngularConnectionHoleIsMadeAndReadBack()
@@ -118,7 +118,7 @@ Public Class ConnectJobsTests
         Assert.False(cd.PrepareCavityForRead)
     End Sub
 
-    ' ---- job 1: connect cavities ----
+    ' ---- connect cavities ----
 
     ''' <summary>
     ''' A 10 mm drill on face B, 30 deep, is connected to a 10 mm drill from face A, 100 deep, whose
@@ -208,7 +208,7 @@ Public Class ConnectJobsTests
         Assert.Equal(0, ports)
     End Sub
 
-    ' ---- job 4: cross-drill (construction port) plug ----
+    ' ---- cross-drill (construction port) plug ----
 
     ''' <summary>The construction port cavities chosen in the options: the sample library's plug (drills up to 8.5).</summary>
     Private Shared Sub ChoosePlugInOptions()

@@ -5,8 +5,8 @@ Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
 ''' The display and housekeeping commands of EditCavity on cavities made by VelneNex's own
-''' CavityByRevolution: locate (job 3), cavity IDs (10), envelopes (11), centres (12), delete (13),
-''' suppress (14) and re-creating a footprint member as an inclined revolve (19).
+''' CavityByRevolution: locate, cavity IDs, envelopes, centres, delete, suppress and re-creating a
+''' footprint member as an inclined revolve.
 ''' </summary>
 Public Class DisplayJobsTests
 
@@ -79,7 +79,7 @@ Public Class DisplayJobsTests
         Return c
     End Function
 
-    ' ---- job 3: locate cavities ----
+    ' ---- locate cavities ----
 
     <Fact>
     Public Sub LocateListsTheCavitiesAndTakesAClickOnARow()
@@ -106,7 +106,7 @@ Public Class DisplayJobsTests
         Assert.Null(Application.OpenForms("frmLocateCavity"))
     End Sub
 
-    ' ---- job 10: show and hide cavity ID labels ----
+    ' ---- show and hide cavity ID labels ----
 
     <Fact>
     Public Sub ShowIDLabelsEveryCavityOnTheCheckedFacesAndHideTakesThemOff()
@@ -158,7 +158,7 @@ Public Class DisplayJobsTests
         Assert.Empty(Labels(part))
     End Sub
 
-    ' ---- job 11: show and hide envelopes ----
+    ' ---- show and hide envelopes ----
 
     ''' <summary>The sketch of the footprint's envelope and that of the cavity's assembly envelope.</summary>
     Private Shared Function Envelopes(ByVal app As SldWorks, ByVal part As PartDoc, ByVal member As String, ByVal cavity As String) As String()
@@ -222,7 +222,7 @@ Public Class DisplayJobsTests
         Assert.EndsWith("hidden", TreeLine(part, envelope))
     End Sub
 
-    ' ---- job 12: show and hide cavity centres ----
+    ' ---- show and hide cavity centres ----
 
     <Fact>
     Public Sub HideCentresBlanksEachCentreSketchAndShowBringsThemBack()
@@ -241,7 +241,7 @@ Public Class DisplayJobsTests
         Assert.DoesNotContain("hidden", TreeLine(part, sketch))
     End Sub
 
-    ' ---- job 13: delete cavities ----
+    ' ---- delete cavities ----
 
     <Fact>
     Public Sub DeleteAskedAndAnsweredYesTakesTheCavityAndItsSketches()
@@ -308,7 +308,7 @@ Public Class DisplayJobsTests
         Assert.Null(part.FeatureByName("C3-DH"))
     End Sub
 
-    ' ---- job 14: suppress and unsuppress ----
+    ' ---- suppress and unsuppress ----
 
     <Fact>
     Public Sub SuppressCommandTogglesThePickedCavity()
@@ -352,7 +352,7 @@ Public Class DisplayJobsTests
         Next
     End Sub
 
-    ' ---- job 19: a footprint member re-created as an inclined revolve ----
+    ' ---- a footprint member re-created as an inclined revolve ----
 
     <Fact>
     Public Sub FootprintMemberIsReCreatedAsARevolveAtItsCentre()

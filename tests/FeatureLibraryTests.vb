@@ -9,7 +9,7 @@ Imports VESTReadCavityData980.Extensions.classes
 ''' </summary>
 Public Class FeatureLibraryTests
 
-    ' Job 7: CV08-2's mandatory undercut (diameter 17.5, 3 high, its middle 26 deep) is cut with it.
+    ' CV08-2's mandatory undercut (diameter 17.5, 3 high, its middle 26 deep) is cut with it.
     <Fact>
     Public Sub InsertingCV082CutsItsUndercut()
         Dim part As PartDoc = Nothing
@@ -48,7 +48,7 @@ Public Class FeatureLibraryTests
         Assert.Equal("B", groove.FaceLocation)
     End Sub
 
-    ' Job 8: a cavity handed over from the schematic with a text gets the text stamped beside it,
+    ' A cavity handed over from the schematic with a text gets the text stamped beside it,
     ' linked to the cavity as the readers of stampings look for it.
     <Fact>
     Public Sub SchematicCavityGetsItsTextStamped()
@@ -75,7 +75,7 @@ Public Class FeatureLibraryTests
         Assert.Equal({3.0, 0.00001}, {texts(1).TextHeight, texts(1).DepthOfCut})
     End Sub
 
-    ' Job 2: a copy of CV08-2 gets a copy of its undercut, read back from the original's data.
+    ' A copy of CV08-2 gets a copy of its undercut, read back from the original's data.
     <Fact>
     Public Sub CopyingACavityCopiesItsUndercut()
         Dim part As PartDoc = Nothing
@@ -96,7 +96,7 @@ Public Class FeatureLibraryTests
         Assert.Equal("B", New CavityData(swApp, uc.swFeature, part).FaceLocation)
     End Sub
 
-    ' Job 8 on a part in virtual mode: CV08-2 becomes a virtual cavity (nothing cut) with its
+    ' On a part in virtual mode, CV08-2 becomes a virtual cavity (nothing cut) with its
     ' undercut as a virtual undercut, both read back as virtual.
     <Fact>
     Public Sub VirtualPartGetsVirtualCavityAndUndercut()
@@ -125,7 +125,7 @@ Public Class FeatureLibraryTests
         Assert.Equal(0, cd.swFeature.GetFaceCount())
     End Sub
 
-    ' Job 2: a copy of an SAE-6 with its groove gets the groove too, with the same sizes.
+    ' A copy of an SAE-6 with its groove gets the groove too, with the same sizes.
     <Fact>
     Public Sub CopyingACavityCopiesItsGroove()
         Dim part As PartDoc = Nothing

@@ -4,13 +4,13 @@ Imports VESTCavityStructure980
 Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
-''' The insert jobs: a library cavity or footprint through frmInsertCavity and frmSpecifyLocation
-''' (7), cavities handed over from the schematic (8), mounting holes (16, 27), upgrading cavities of
-''' older versions (28), and cavities from structure data (29).
+''' The insert jobs: a library cavity or footprint through frmInsertCavity and frmSpecifyLocation,
+''' cavities handed over from the schematic, mounting holes, upgrading cavities of older versions,
+''' and cavities from structure data.
 ''' </summary>
 Public Class InsertJobsTests
 
-    ' ---- job 7: insert a library cavity ----
+    ' ---- insert a library cavity ----
 
     ''' <summary>
     ''' Inserts a library cavity as a user does through Insert Cavity: chooses the library and the
@@ -138,7 +138,7 @@ Public Class InsertJobsTests
         Assert.NotNull(part.FeatureByName("ENVELOPESKETCHID-C1"))
     End Sub
 
-    ' ---- job 8: insert cavities handed over from the schematic ----
+    ' ---- insert cavities handed over from the schematic ----
 
     ''' <summary>A cavity as the schematic hands it over: its name, ID, type and first net.</summary>
     Private Shared Function SchematicCavity(ByVal name As String, ByVal id As String, ByVal type As String, ByVal net As String) As VESTManifold980.Cavity
@@ -223,7 +223,7 @@ Public Class InsertJobsTests
         Assert.Contains("ORIFICE-M6", cd.AddedOrificeData)
     End Sub
 
-    ' ---- job 16: mounting holes ----
+    ' ---- mounting holes ----
 
     ''' <summary>The centre of each cavity on the part, by its ID (the first cavity of an ID).</summary>
     Private Shared Function Centres(ByVal swApp As SldWorks, ByVal part As PartDoc) As Dictionary(Of String, Double())
@@ -311,7 +311,7 @@ Public Class InsertJobsTests
         Assert.Empty(Centres(swApp, part))
     End Sub
 
-    ' ---- job 27: mounting holes, older dialog ----
+    ' ---- mounting holes, older dialog ----
 
     <Fact>
     Public Sub LibraryMountingHolesGoOnThePickedFaceAtTheEdgeDistance()
@@ -367,7 +367,7 @@ Public Class InsertJobsTests
         Assert.Empty(Centres(swApp, part))
     End Sub
 
-    ' ---- job 28: upgrade or convert cavities of older versions ----
+    ' ---- upgrade or convert cavities of older versions ----
 
     ''' <summary>A library cavity as a structure, the way the insert dialogs copy it.</summary>
     Private Shared Function LibraryStructure(ByVal swApp As SldWorks, ByVal library As String, ByVal cavity As String, ByVal subs As CCavityStructs) As CCavityStructure
@@ -471,7 +471,7 @@ Public Class InsertJobsTests
         Next
     End Sub
 
-    ' ---- job 29: insert or re-create a cavity from structure data ----
+    ' ---- insert or re-create a cavity from structure data ----
 
     <Fact>
     Public Sub InsertCavityNewMakesTheStructureAtTheChosenPointWithTheNewDrill()

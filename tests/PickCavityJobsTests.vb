@@ -5,9 +5,9 @@ Imports VESTReadCavityData980.Extensions.classes
 Imports VelneNex
 
 ''' <summary>
-''' Jobs 20-25: the commands started by picking a cavity in frmSelectCavity (add a drill step, add a
+''' The commands started by picking a cavity in frmSelectCavity (add a drill step, add a
 ''' counterbore, offset hole, orifice plug, replace one or all similar cavities), opened as the
-''' add-in opens them but behind the licence check; and of job 26 what runs without the edit
+''' add-in opens them but behind the licence check; and of the cavity edit what runs without the edit
 ''' dialog's WPF preview: the tool library (frmTool, here from Add Drill) and the net picker.
 ''' </summary>
 Public Class PickCavityJobsTests
@@ -71,7 +71,7 @@ Public Class PickCavityJobsTests
         Return Sub() Find(Of TextBox)(form, box).Text = text
     End Function
 
-    ' ---- job 20: add a drill step ----
+    ' ---- add a drill step ----
 
     <Fact>
     Public Sub AddDrillPutsTheToolLibrarysDrillBelowTheCavity()
@@ -156,7 +156,7 @@ Public Class PickCavityJobsTests
         Assert.False(drillOpened)
     End Sub
 
-    ' ---- job 21: add a counterbore ----
+    ' ---- add a counterbore ----
 
     <Fact>
     Public Sub AddCounterBoreMakesANewWiderFirstStep()
@@ -216,7 +216,7 @@ Public Class PickCavityJobsTests
         Assert.Equal("27", Read(app, part, "V1_UC_1").Circle0Depth)
     End Sub
 
-    ' ---- job 22: insert an offset hole ----
+    ' ---- insert an offset hole ----
 
     <Fact>
     Public Sub InsertOffsetHolePutsALibraryHoleBesideTheCavity()
@@ -264,7 +264,7 @@ Public Class PickCavityJobsTests
         Assert.Equal(1, Cavities(app, part).Count)
     End Sub
 
-    ' ---- job 23: insert an orifice plug into a cavity ----
+    ' ---- insert an orifice plug into a cavity ----
 
     <Fact>
     Public Sub InsertOrificePlugMergesThePlugIntoTheCavity()
@@ -312,7 +312,7 @@ Public Class PickCavityJobsTests
         Assert.Equal(1, Cavities(app, part).Count)
     End Sub
 
-    ' ---- job 24: replace a cavity ----
+    ' ---- replace a cavity ----
 
     <Fact>
     Public Sub ReplaceCavityPutsTheLibraryCavityInItsPlace()
@@ -360,7 +360,7 @@ Public Class PickCavityJobsTests
         Assert.Equal("CV10", Read(app, part, cav).CavityName)
     End Sub
 
-    ' ---- job 25: replace all similar cavities ----
+    ' ---- replace all similar cavities ----
 
     <Fact>
     Public Sub ReplaceAllCavityReplacesEveryCavityOfTheSameName()
@@ -381,7 +381,7 @@ Public Class PickCavityJobsTests
         Next
     End Sub
 
-    ' ---- job 26: what the edit dialog uses that runs without its WPF preview ----
+    ' ---- what the edit dialog uses that runs without its WPF preview ----
 
     ''' <summary>
     ''' The net picker the edit dialog opens from a port's net cell: it lists the nets the part
@@ -429,7 +429,7 @@ Public Class PickCavityJobsTests
         Assert.Null(Application.OpenForms("frmSelectCavity"))
     End Sub
 
-    ' ---- the ID and the built-in undercut as the code writes them (jobs 23, 24) ----
+    ' ---- the ID and the built-in undercut as the code writes them ----
 
     ''' <summary>Replaced with a new ID, the cavity (its hole edited in place) reads back the ID typed.</summary>
     <Fact>

@@ -4,8 +4,8 @@ Imports VESTCavityStructure980
 Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
-''' The jobs that place a cavity again: copy (2), cut and paste (5), swap (6), align (9) and move
-''' (17), started through EditCavity behind the licence check as the add-in joins them.
+''' The jobs that place a cavity again: copy, cut and paste, swap, align and move, started through
+''' EditCavity behind the licence check as the add-in joins them.
 ''' </summary>
 Public Class PlacementJobsTests
 
@@ -39,7 +39,7 @@ Public Class PlacementJobsTests
         Return CType(c.ArrayData, Double())
     End Function
 
-    ' ---- job 2: copy a cavity ----
+    ' ---- copy a cavity ----
 
     <Fact>
     Public Sub CopyPutsANewCavityWithTheNewIDOnThePickedFace()
@@ -108,7 +108,7 @@ Public Class PlacementJobsTests
         Assert.Equal("FP-1", Read(swApp, part, "F1-P1").FootPrintID)
     End Sub
 
-    ' ---- job 5: cut and paste a cavity to another face ----
+    ' ---- cut and paste a cavity to another face ----
 
     <Fact>
     Public Sub CutAndPasteMovesTheCavityToThePickedFace()
@@ -131,7 +131,7 @@ Public Class PlacementJobsTests
         Assert.Equal(1, New LayoutVariables(swApp, part).GetAllCavityDataCollection(swApp, part).Count)
     End Sub
 
-    ' ---- job 6: swap two cavities ----
+    ' ---- swap two cavities ----
 
     ''' <summary>
     ''' Picked as the add-in's Swap command takes them: cavity 1, the face (and point) it goes to,
@@ -210,7 +210,7 @@ Public Class PlacementJobsTests
         Assert.NotNull(part.FeatureByName("ENVELOPESKETCHID-F1"))
     End Sub
 
-    ' ---- job 9: align cavities ----
+    ' ---- align cavities ----
 
     ''' <summary>
     ''' C1 is nearly in line with C2 along X: aligning C1 with C2 takes the shorter shift, so C1
@@ -235,7 +235,7 @@ Public Class PlacementJobsTests
         Assert.Equal(New Double() {0.15, 0, -0.05}, Centre(Read(swApp, part, "C2-DH")))
     End Sub
 
-    ' ---- job 17: move a cavity ----
+    ' ---- move a cavity ----
 
     ''' <summary>On face A the move's X is the model's +X and its Y the model's -Z.</summary>
     <Fact>

@@ -4,13 +4,13 @@ Imports VESTCavityStructure980
 Imports VESTReadCavityData980.Extensions.classes
 
 ''' <summary>
-''' TeltaTo980's selection dialogs, opened through Utility.SelectObject (job 31) and by Rotate
-''' Footprint (job 15), used as a user would: picks in the host, typing in the fields, clicking
+''' TeltaTo980's selection dialogs, opened through Utility.SelectObject and by Rotate
+''' Footprint, used as a user would: picks in the host, typing in the fields, clicking
 ''' the buttons.
 ''' </summary>
 Public Class TeltaTo980Tests
 
-    ' ---- job 15: rotate a footprint by the angle typed ----
+    ' ---- rotate a footprint by the angle typed ----
 
     <Fact>
     Public Sub RotateFootprintTurnsThePickedFootprintByTheTypedAngle()
@@ -85,7 +85,7 @@ Public Class TeltaTo980Tests
         Next
     End Sub
 
-    ' ---- job 31: select a face, a cavity, several cavities ----
+    ' ---- select a face, a cavity, several cavities ----
 
     <Fact>
     Public Sub SelectFaceHandsBackThePickedFaceAndPoint()
