@@ -756,19 +756,19 @@ Public Class frmCopyCavity
                 oCavityStruct.PreferredFaces = 63
                 'end of populating footprint structure
                 'end of slot populating
-                Dim frmSpecifySlotLocationquiz As frmSpecifySlotLocation
+                Dim SpecifySlotLocationForm As frmSpecifySlotLocation
                 ' The slot path calls SelectFace before showForm, while the plain path shows its
                 ' form first and then calls SelectFace.
                 If chkIncludeSlot.CheckState = CheckState.Checked Then
                     oSlot.ComponentID = Trim(txtSlotID.Text)
-                    frmSpecifySlotLocationquiz = New frmSpecifySlotLocation(swApp, partDoc, LengthUnit, oCavityStruct, oCavityStructColl, Me, Nothing, Nothing)
-                    frmSpecifySlotLocationquiz.strID = txtComponentID.Text
-                    frmSpecifySlotLocationquiz.cavityobj = oCav
-                    frmSpecifySlotLocationquiz.oSlotStruct = oSlot
-                    frmSpecifySlotLocationquiz.oSlotStructColl = oSlotColl
-                    frmSpecifySlotLocationquiz.oSuppresedColl = oSupprresedFeatColl
-                    frmSpecifySlotLocationquiz.SelectFace("Copy Cavity")
-                    frmSpecifySlotLocationquiz.showForm(Nothing)
+                    SpecifySlotLocationForm = New frmSpecifySlotLocation(swApp, partDoc, LengthUnit, oCavityStruct, oCavityStructColl, Me, Nothing, Nothing)
+                    SpecifySlotLocationForm.strID = txtComponentID.Text
+                    SpecifySlotLocationForm.cavityobj = oCav
+                    SpecifySlotLocationForm.oSlotStruct = oSlot
+                    SpecifySlotLocationForm.oSlotStructColl = oSlotColl
+                    SpecifySlotLocationForm.oSuppresedColl = oSupprresedFeatColl
+                    SpecifySlotLocationForm.SelectFace("Copy Cavity")
+                    SpecifySlotLocationForm.showForm(Nothing)
                 Else
                     frmSpecifyLocation.SetResourceManager(resManager)
 
