@@ -40,9 +40,9 @@ Partial Friend Class frmConnectCavities
         Dim iCircleNo1 As Short
         Dim dTempCavDiaAtPort As Double
         Dim dOriginPortDist As Double
-        ' dblUOZAdapAssy is the connecting cavity's offset distance in internal units, added to
+        ' dOffsetDistance is the connecting cavity's offset distance in internal units, added to
         ' every distance to the center.
-        Dim dblUOZAdapAssy As Double = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(oCavDataConnCavity.OffsetDistance), LengthUnit)
+        Dim dOffsetDistance As Double = oUtil.ChangeValueInInternalUnit(oUtil.EvaluateCircleDia(oCavDataConnCavity.OffsetDistance), LengthUnit)
         Dim Cav1PortPt, Cav2PortPt As MathPoint
         If ConnectingCavity1 IsNot Nothing And Trim(ComboConnectingCavity1Port.Text) <> "" Then
             tmpCavData = New Extensions.classes.CavityData(swApp, ConnectingCavity1, partDoc, LengthUnit)
@@ -166,20 +166,20 @@ Partial Friend Class frmConnectCavities
                         If GetDistanceBetweenPoints(a1Pt, b1Pt) <= dMaxOffset1 And dOriginPortDist > GetDistanceBetweenPoints(oCav1CPt, oCav1Point1) Then
                             oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oCenterpoint.ArrayData(0), oCenterpoint.ArrayData(1), oCenterpoint.ArrayData(2))
                             oPortPtWRTCav1 = b1Pt
-                            ' Distances to center always include dblUOZAdapAssy on top of the
+                            ' Distances to center always include dOffsetDistance on top of the
                             ' measured length.
-                            Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, a1Pt) + dblUOZAdapAssy
+                            Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, a1Pt) + dOffsetDistance
                         Else
                             oPortPtWRTCav1 = oPortPt
                             oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                            Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dblUOZAdapAssy
+                            Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dOffsetDistance
                         End If
                     Else
                         ' With IsCC the intersection test is skipped and the port point is always
                         ' used.
                         oPortPtWRTCav1 = oPortPt
                         oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                        Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dblUOZAdapAssy
+                        Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dOffsetDistance
                     End If
                 Else
                     oPortPt = CreatePoint(swMathUtil, oCav1CPt.ArrayData(0) + Cav1PortDepth * oCav1Axis.ArrayData(0), oCav1CPt.ArrayData(1) + Cav1PortDepth * oCav1Axis.ArrayData(1), oCav1CPt.ArrayData(2) + Cav1PortDepth * oCav1Axis.ArrayData(2))
@@ -195,21 +195,21 @@ Partial Friend Class frmConnectCavities
                             If ((dOriginPortDist > GetDistanceBetweenPoints(oCav1CPt, oCav1Point1) + dDrillDia1 / 2) Or oUtil.IsTendsToZero(dOriginPortDist - GetDistanceBetweenPoints(oCav1CPt, oCav1Point1) - dDrillDia1 / 2)) And ((dOriginPortDist < GetDistanceBetweenPoints(oCav1CPt, oCav1Point2) - dDrillDia1 / 2) Or oUtil.IsTendsToZero(dOriginPortDist - GetDistanceBetweenPoints(oCav1CPt, oCav1Point2) + dDrillDia1 / 2)) Then
                                 oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oCenterpoint.ArrayData(0), oCenterpoint.ArrayData(1), oCenterpoint.ArrayData(2))
                                 oPortPtWRTCav1 = b1Pt
-                                Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, a1Pt) + dblUOZAdapAssy
+                                Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, a1Pt) + dOffsetDistance
                             Else
                                 oPortPtWRTCav1 = oPortPt
                                 oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                                Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dblUOZAdapAssy
+                                Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dOffsetDistance
                             End If
                         Else
                             oPortPtWRTCav1 = oPortPt
                             oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                            Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dblUOZAdapAssy
+                            Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dOffsetDistance
                         End If
                     Else
                         oPortPtWRTCav1 = oPortPt
                         oCavPtWRTCav1 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                        Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dblUOZAdapAssy
+                        Cav1DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav1, oPortPtWRTCav1) + dOffsetDistance
                     End If
                 End If
             End If
@@ -312,16 +312,16 @@ Partial Friend Class frmConnectCavities
                         If GetDistanceBetweenPoints(a1Pt, b1Pt) <= dMaxOffset2 And dOriginPortDist > GetDistanceBetweenPoints(oCav2CPt, oCav2Point1) Then
                             oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oCenterpoint.ArrayData(0), oCenterpoint.ArrayData(1), oCenterpoint.ArrayData(2))
                             oPortPtWRTCav2 = b1Pt
-                            Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, a1Pt) + dblUOZAdapAssy
+                            Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, a1Pt) + dOffsetDistance
                         Else
                             oPortPtWRTCav2 = oPortPt
                             oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                            Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dblUOZAdapAssy
+                            Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dOffsetDistance
                         End If
                     Else
                         oPortPtWRTCav2 = oPortPt
                         oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                        Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dblUOZAdapAssy
+                        Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dOffsetDistance
                     End If
                 Else
                     oPortPt = CreatePoint(swMathUtil, oCav2CPt.ArrayData(0) + Cav2PortDepth * oCav2Axis.ArrayData(0), oCav2CPt.ArrayData(1) + Cav2PortDepth * oCav2Axis.ArrayData(1), oCav2CPt.ArrayData(2) + Cav2PortDepth * oCav2Axis.ArrayData(2))
@@ -333,21 +333,21 @@ Partial Friend Class frmConnectCavities
                             If ((dOriginPortDist > GetDistanceBetweenPoints(oCav2CPt, oCav2Point1) + dDrillDia2 / 2) Or oUtil.IsTendsToZero(dOriginPortDist - GetDistanceBetweenPoints(oCav2CPt, oCav2Point1) - dDrillDia2 / 2)) And ((dOriginPortDist < GetDistanceBetweenPoints(oCav2CPt, oCav2Point2) - dDrillDia2 / 2) Or oUtil.IsTendsToZero(dOriginPortDist - GetDistanceBetweenPoints(oCav2CPt, oCav2Point2) + dDrillDia2 / 2)) Then
                                 oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oCenterpoint.ArrayData(0), oCenterpoint.ArrayData(1), oCenterpoint.ArrayData(2))
                                 oPortPtWRTCav2 = b1Pt
-                                Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, a1Pt) + dblUOZAdapAssy
+                                Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, a1Pt) + dOffsetDistance
                             Else
                                 oPortPtWRTCav2 = oPortPt
                                 oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                                Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dblUOZAdapAssy
+                                Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dOffsetDistance
                             End If
                         Else
                             oPortPtWRTCav2 = oPortPt
                             oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                            Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dblUOZAdapAssy
+                            Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dOffsetDistance
                         End If
                     Else
                         oPortPtWRTCav2 = oPortPt
                         oCavPtWRTCav2 = GetNearestPointOnFace(swMathUtil, oFaceForCavity, oPortPt.ArrayData(0), oPortPt.ArrayData(1), oPortPt.ArrayData(2))
-                        Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dblUOZAdapAssy
+                        Cav2DistanceToCenter = GetDistanceBetweenPoints(oCavPtWRTCav2, oPortPtWRTCav2) + dOffsetDistance
                     End If
                 End If
             End If
@@ -476,14 +476,14 @@ Partial Friend Class frmConnectCavities
                 ' after the X/Y fields are filled.
                 oNewCavityCenterPt = oNewCavityCenterPt.MultiplyTransform(oCoordSystem.GetTransformation())
                 ' The center has moved, so the distances to the cavities are taken from it again.
-                Cav1DistanceToCenter = dCavity1Depth + dblUOZAdapAssy : Cav2DistanceToCenter = dCavity2Depth + dblUOZAdapAssy
+                Cav1DistanceToCenter = dCavity1Depth + dOffsetDistance : Cav2DistanceToCenter = dCavity2Depth + dOffsetDistance
                 'Assign the Insertion Depth as per the port with more length.
                 If dCavity1Depth > dCavity2Depth Then
                     CalculateDepthWRT1 = True
-                    dFinalDepth = dCavity1Depth + dblUOZAdapAssy
+                    dFinalDepth = dCavity1Depth + dOffsetDistance
                 ElseIf ConnectingCavity2 IsNot Nothing And Trim(ComboConnectingCavity2Port.Text) <> "" Then
                     CalculateDepthWRT1 = False
-                    dFinalDepth = dCavity2Depth + dblUOZAdapAssy
+                    dFinalDepth = dCavity2Depth + dOffsetDistance
                 End If
             End If
         ElseIf ConnectingCavity1 IsNot Nothing And Trim(ComboConnectingCavity1Port.Text) <> "" Then
