@@ -695,7 +695,7 @@ Friend Class frmAddCounterBore
             End If
             If Not oCavityData.IsVirtual Then
                 Dim foodPrint As Boolean = oCavityData.IsFootPrint
-                Dim isFromNorthFace As Boolean = CBool(IIf(oCavityData.Free6 = "1", True, False))
+                Dim isConstructionPort As Boolean = CBool(IIf(oCavityData.Free6 = "1", True, False))
                 Dim bolIsCavityUCsInOutSpotFaceChanged As Boolean
                 Dim bolIsCavityUCsInOutSpotFaceChangedForCV As Boolean
                 Dim bolIsCMUCsSwitchedToCV As Boolean
@@ -736,7 +736,7 @@ Friend Class frmAddCounterBore
                     End If
                 Catch ex As Exception
                 End Try
-                DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, DrawingAnnotations.eChangeInPart.CircleAddedOrRemoved, foodPrint, isFromNorthFace, bolIsCavityUCsInOutSpotFaceChanged, False, bolIsCavityUCsInOutSpotFaceChangedForCV, bolIsCMUCsSwitchedToCV, bolIsCavityUCsInOutSpotFaceChangedForCV, False)
+                DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, DrawingAnnotations.eChangeInPart.CircleAddedOrRemoved, foodPrint, isConstructionPort, bolIsCavityUCsInOutSpotFaceChanged, False, bolIsCavityUCsInOutSpotFaceChangedForCV, bolIsCMUCsSwitchedToCV, bolIsCavityUCsInOutSpotFaceChangedForCV, False)
             End If
             If oCavityData.IsVirtual Then
                 partDoc.EditRebuild3()
