@@ -878,8 +878,8 @@ Public Class frmSelectCavity
                     End If
                     If selectedCavityData.PrepareCavityForRead Then
                         FReplaceCavity.SetResourceManager(resManager)
-                        Dim frmGetCollectionInstance As New FReplaceCavity(swApp, partDoc, LengthUnit)
-                        frmGetCollectionInstance.ShowForm(False)
+                        Dim frmReplaceInstance As New FReplaceCavity(swApp, partDoc, LengthUnit)
+                        frmReplaceInstance.ShowForm(False)
                     End If
                 End If
             Else
@@ -907,8 +907,8 @@ Public Class frmSelectCavity
                     selectedCavityData = New CavityData(swApp, selectedFeature, Nothing, swLengthUnit_e.swMETER)
                     If selectedCavityData.PrepareCavityForRead Then
                         FReplaceCavity.SetResourceManager(resManager)
-                        Dim frmGetCollectionInstance As New FReplaceCavity(swApp, partDoc, LengthUnit)
-                        frmGetCollectionInstance.ShowForm(True)
+                        Dim frmReplaceInstance As New FReplaceCavity(swApp, partDoc, LengthUnit)
+                        frmReplaceInstance.ShowForm(True)
                     End If
                 End If
             Else
