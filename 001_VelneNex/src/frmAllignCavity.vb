@@ -665,7 +665,7 @@ Partial Public Class frmAllignCavity
         Dim SkPtArr As Object
         Dim sGraph As CreateGraphics
         Dim ChangesMade As Boolean = False
-        Dim TenerProblem As Boolean = False
+        Dim IsAngleBeta As Boolean = False
         Dim BOM As Boolean = False
         Dim LableChanges As Boolean = False
         Dim oSketchIns As Sketch
@@ -876,9 +876,9 @@ Partial Public Class frmAllignCavity
             If Not BOM Then BOM = CtoData.IsFootPrint
             If Not LableChanges Then LableChanges = IIf(CtoData.Free6 = "1", True, False)
 
-            If Not TenerProblem Then
+            If Not IsAngleBeta Then
                 Dim dAngleB As Double = EvaluateToDoubleT(CtoData.AngleBeta)
-                If dAngleB > 0 Then TenerProblem = True
+                If dAngleB > 0 Then IsAngleBeta = True
             End If
 
             If Not IsMakeBom Then
@@ -911,7 +911,7 @@ Partial Public Class frmAllignCavity
 
             End Try
 
-            DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, DrawingAnnotations.eChangeInPart.ALL, BOM, LableChanges, TenerProblem, False, IsStampingAttached, IsMakeBom, IsStampingAttached, False)
+            DrawingAnnotations.StoreChangeIdentifier(swApp, partDoc, DrawingAnnotations.eChangeInPart.ALL, BOM, LableChanges, IsAngleBeta, False, IsStampingAttached, IsMakeBom, IsStampingAttached, False)
         End If
 
         swMthXf = Nothing
