@@ -85,7 +85,7 @@ Partial Public Class CavityByRevolution
             Dim oStartPoint As SolidWorks.Interop.sldworks.SketchPoint
             Dim oEndPoint As SolidWorks.Interop.sldworks.SketchPoint
             Dim douStartPt(2) As Double
-            Dim sweauoEndPoint As MathPoint
+            Dim swTextPoint As MathPoint
             Dim boolstatus As Boolean
             ' The text is placed midway between the end of ol1 and the start of ol2, in sketch
             ' space.
@@ -96,11 +96,11 @@ Partial Public Class CavityByRevolution
             douStartPt(0) = (oStartPoint.X + oEndPoint.X) / 2
             douStartPt(1) = (oStartPoint.Y + oEndPoint.Y) / 2
             douStartPt(2) = 0
-            sweauoEndPoint = swMathUtil.CreatePoint(douStartPt)
+            swTextPoint = swMathUtil.CreatePoint(douStartPt)
             ' AddDimension2 takes model coordinates, so the sketch midpoint is mapped through the
             ' sketch-to-model transform.
-            sweauoEndPoint = sweauoEndPoint.MultiplyTransform(osketchToModelTransform)
-            swDisplayDimension = swApp.ActiveDoc.AddDimension2(sweauoEndPoint.ArrayData(0), sweauoEndPoint.ArrayData(1), sweauoEndPoint.ArrayData(2))
+            swTextPoint = swTextPoint.MultiplyTransform(osketchToModelTransform)
+            swDisplayDimension = swApp.ActiveDoc.AddDimension2(swTextPoint.ArrayData(0), swTextPoint.ArrayData(1), swTextPoint.ArrayData(2))
             Dim oAnnotation As Annotation
             Dim oTextFormat As TextFormat
             oAnnotation = swDisplayDimension.GetAnnotation
@@ -114,7 +114,7 @@ Partial Public Class CavityByRevolution
             ol2.DeSelect()
             oTextFormat = Nothing
             oStartPoint = Nothing
-            sweauoEndPoint = Nothing
+            swTextPoint = Nothing
             oEndPoint = Nothing
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "CreateAngularDimension")
