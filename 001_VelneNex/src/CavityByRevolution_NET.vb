@@ -284,14 +284,14 @@ Partial Public Class CavityByRevolution
                                                         ' the call fails and the label is not added. Unlike
                                                         ' the text height, no unit conversion is applied to
                                                         ' this value.
-                                                        Dim JJWORD As String = firstchild.GetDefinition.Thickness
-                                                        EmbosscavityVars.DepthOfCut = (JJWORD)
+                                                        Dim strThickness As String = firstchild.GetDefinition.Thickness
+                                                        EmbosscavityVars.DepthOfCut = (strThickness)
                                                     End If
 
                                                 End If
 
                                                 Dim swTextFormat As SolidWorks.Interop.sldworks.TextFormat
-                                                Dim Checkee As String
+                                                Dim strTextHeight As String
 
                                                 swTextFormat = swSketchSegment.GetTextFormat()
 
@@ -308,11 +308,11 @@ Partial Public Class CavityByRevolution
                                                 EmbosscavityVars.FontColor = swSketchSegment.Color
 
                                                 'Font height
-                                                Checkee = CStr(swTextFormat.CharHeight)
+                                                strTextHeight = CStr(swTextFormat.CharHeight)
                                                 ' The height is converted to a string and back so it
                                                 ' can pass through the unit helper.
-                                                Checkee = swUtil.GetValueFromInternalUnit(Checkee, LengthUnit)
-                                                EmbosscavityVars.TextHeight = CDbl(Checkee)
+                                                strTextHeight = swUtil.GetValueFromInternalUnit(strTextHeight, LengthUnit)
+                                                EmbosscavityVars.TextHeight = CDbl(strTextHeight)
 
                                                 StringParameter = swAttribute.GetParameter("VESTPARAM_3")
                                                 ' Val reads only the leading number. For example,
@@ -574,14 +574,14 @@ Partial Public Class CavityByRevolution
                                                         ' The late-bound Thickness is stored without unit
                                                         ' conversion. A definition without it makes the
                                                         ' label drop out.
-                                                        Dim JJWORD As String = firstchild.GetDefinition.Thickness
-                                                        EmbosscavityVars.DepthOfCut = (JJWORD)
+                                                        Dim strThickness As String = firstchild.GetDefinition.Thickness
+                                                        EmbosscavityVars.DepthOfCut = (strThickness)
                                                     End If
 
                                                 End If
 
                                                 Dim swTextFormat As SolidWorks.Interop.sldworks.TextFormat
-                                                Dim Checkee As String
+                                                Dim strTextHeight As String
 
                                                 swTextFormat = swSketchSegment.GetTextFormat()
 
@@ -598,9 +598,9 @@ Partial Public Class CavityByRevolution
                                                 EmbosscavityVars.FontColor = swSketchSegment.Color
 
                                                 'Font height
-                                                Checkee = CStr(swTextFormat.CharHeight)
-                                                Checkee = swUtil.GetValueFromInternalUnit(Checkee, LengthUnit)
-                                                EmbosscavityVars.TextHeight = CDbl(Checkee)
+                                                strTextHeight = CStr(swTextFormat.CharHeight)
+                                                strTextHeight = swUtil.GetValueFromInternalUnit(strTextHeight, LengthUnit)
+                                                EmbosscavityVars.TextHeight = CDbl(strTextHeight)
 
                                                 StringParameter = swAttribute.GetParameter("VESTPARAM_3")
                                                 ' Not checked for Nothing. A missing VESTPARAM_3 is
