@@ -912,10 +912,10 @@ Public Class EditCavity
         Dim oSelectionPoint As SolidWorks.Interop.sldworks.MathPoint = Nothing
         Dim objBlankColl As New Collection
         Dim oORingGroovecoll As New Collection
-        Dim oUnderCutsColl As New Collection
+        Dim oSlotSketchColl As New Collection
         Dim ParentCavColl As New Collection
         Dim EmbossTextColl As New Collection
-        Dim objBlankBHColl As New Collection
+        Dim oUnderCutObjColl As New Collection
         Dim Collactual As New Collection
         Dim NewFeatureColl As New Collection
         Dim orificeCoil As New Collection
@@ -959,7 +959,7 @@ Public Class EditCavity
         ' feature.
         objBlankColl = oCavityData.GetAllUnderCutsAttachedToCavity
         oORingGroovecoll = oCavityData.GetAllORingGroovesAttachedToCavity
-        oUnderCutsColl = oCavityData.GetAllSlotSketchesAttachedToCavity
+        oSlotSketchColl = oCavityData.GetAllSlotSketchesAttachedToCavity
         oCavity.ReadEmbossText(swApp, EmbossTextColl, oCavityData, oPartDoc)
         oCavityData.GetCavityFace2(oSelectionFace)
         oCavityData.CavityCenterModelCord(oSelectionPoint)
@@ -979,7 +979,7 @@ Public Class EditCavity
             If oData.IsActiveCavity Then
                 oUnderCutFeature.Free9 = oData.CavityID
                 oUnderCutFeature.Rotation = oData.AngleAlpha
-                objBlankBHColl.Add(oUnderCutFeature)
+                oUnderCutObjColl.Add(oUnderCutFeature)
             End If
         Next
 
@@ -992,7 +992,7 @@ Public Class EditCavity
 
         Dim oSlotFeature As VESTManifold980.CSlot
 
-        For Each oSlotSketch As SolidWorks.Interop.sldworks.Feature In oUnderCutsColl
+        For Each oSlotSketch As SolidWorks.Interop.sldworks.Feature In oSlotSketchColl
             oSlotData = New classes.CavityData(swApp, oSlotSketch, oPartDoc, LengthUnit)
             oSlotFeature = New VESTManifold980.CSlot
             oSlotData.PopulateCavityObject(oSlotFeature)
@@ -1114,7 +1114,7 @@ Public Class EditCavity
                 Try
                     ' Errors while copying add-ons are shown and do not stop the orifice-plug copy
                     ' that follows.
-                    oCavity.CopyUCOringIfExistsForCavity(oCavityData2.CavityID, oCavityData2, objBlankBHColl, Collactual, False, True)
+                    oCavity.CopyUCOringIfExistsForCavity(oCavityData2.CavityID, oCavityData2, oUnderCutObjColl, Collactual, False, True)
                     oCavity.CopySlotIfExistsForCavity(oCavityData2.CavityID, oCavityData2, NewFeatureColl, True, oSelectionPoint)
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
@@ -1180,7 +1180,7 @@ Public Class EditCavity
             End If
             If Not oCavityData2 Is Nothing AndAlso oCavityData2.PrepareCavityForRead Then
                 Try
-                    oCavity.CopyUCOringIfExistsForCavity(oCavityData2.CavityID, oCavityData2, objBlankBHColl, Collactual, False, True)
+                    oCavity.CopyUCOringIfExistsForCavity(oCavityData2.CavityID, oCavityData2, oUnderCutObjColl, Collactual, False, True)
                     oCavity.CopySlotIfExistsForCavity(oCavityData2.CavityID, oCavityData2, NewFeatureColl, True, oSelectionPoint)
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Critical, "MDTools")
