@@ -245,10 +245,10 @@ Partial Public Class CavityByRevolution
                 ' Rebuild first, so that strErrMsg, which holds the failing feature's name, can be
                 ' found and deleted. The value 3 deletes absorbed features and children too.
                 partDoc.EditRebuild3()
-                Dim FeatTimmer As Feature = partDoc.FeatureByName(strErrMsg)
-                If FeatTimmer Is Nothing Then
+                Dim oFailedFeature As Feature = partDoc.FeatureByName(strErrMsg)
+                If oFailedFeature Is Nothing Then
                 Else
-                    Dim IsFeatTimm As Boolean = FeatTimmer.Select2(False, 0)
+                    Dim bFailedFeatSelected As Boolean = oFailedFeature.Select2(False, 0)
                     partDoc.Extension.DeleteSelection2(3)
                 End If
                 SkipColoringOnInsert = False
