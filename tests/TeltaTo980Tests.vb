@@ -20,7 +20,7 @@ Public Class TeltaTo980Tests
         ' The user picks the footprint; the add-in hands the picked objects over.
         part.Pick("F1-P", False)
         Dim picked As New Collection
-        picked.Add(CType(part.SelectionManager, SelectionMgr).GetSelectedObject6(1, -1))
+        picked.Add(part.SelectionManager.GetSelectedObject6(1, -1))
         Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
 
         WhileOpen(Sub() ec.RotateFootprint(picked),
@@ -67,7 +67,7 @@ Public Class TeltaTo980Tests
         InsertFootprint(swApp, part)
         part.Pick("F1-P", False)
         Dim picked As New Collection
-        picked.Add(CType(part.SelectionManager, SelectionMgr).GetSelectedObject6(1, -1))
+        picked.Add(part.SelectionManager.GetSelectedObject6(1, -1))
         Dim ec As New VelneNex.EditCavity(swApp, part, NoLicenceCheck)
         ec.RotateFootprint(picked, "30")
         Dim shown As Boolean

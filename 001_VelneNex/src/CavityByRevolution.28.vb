@@ -54,7 +54,7 @@ Partial Public Class CavityByRevolution
         End Try
     End Sub
     Private Sub CreateSlotForCavity(attachedToCavityID As String, oSlotIndexInColl As Short, oCavityStruct As VESTCavityStructure980.CCavityStructure, CutAndPaste As Boolean, ByRef oSlotCavityColl As Collection, oFace As Face2, Optional CP As MathPoint = Nothing)
-        Dim nSlotNoForCavity As Short = CShort(oSlotIndexInColl - 1)
+        Dim nSlotNoForCavity As Short = oSlotIndexInColl - 1
         Try
             Dim SlotCompID As String
             Dim SlotCavityID As String

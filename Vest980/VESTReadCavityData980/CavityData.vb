@@ -853,8 +853,7 @@ Namespace VESTReadCavityData980.Extensions.classes
             End If
             Dim o As Sketch = Nothing
             If GetCavitySelectionSketch(o) AndAlso MathUtil() IsNot Nothing Then
-                Dim sk As Sketch = o
-                Dim t As MathTransform = CType(sk.ModelToSketchTransform.Inverse, MathTransform)
+                Dim t As MathTransform = CType(o.ModelToSketchTransform.Inverse, MathTransform)
                 Dim v As MathVector = CType(MathUtil.CreateVector(New Double() {0, 0, 1}), MathVector)
                 v = CType(v.MultiplyTransform(t), MathVector)
                 Dim a() As Double = CType(v.ArrayData, Double())
