@@ -55,10 +55,10 @@ Namespace VESTAssyEnvelope980
             model.InsertSketch2(True)
 
             Dim def As AttributeDef = CType(swApp.DefineAttribute("VestMDTools"), AttributeDef)
-            def.AddParameter("REFFEATUREID", swParamType_e.swParamTypeString, 0, 0)
+            def.AddParameter(CavityData.RefIDParameter, swParamType_e.swParamTypeString, 0, 0)
             def.Register()
             Dim att As SolidWorks.Interop.sldworks.Attribute = CType(def.CreateInstance5(model, sk, "ENVELOPESKETCHID-" & cd.ComponentID, 0, swInConfigurationOpts_e.swAllConfiguration), SolidWorks.Interop.sldworks.Attribute)
-            If att IsNot Nothing Then CType(att.GetParameter("REFFEATUREID"), Parameter).SetStringValue2(cd.CavityID, swInConfigurationOpts_e.swAllConfiguration, "")
+            If att IsNot Nothing Then CType(att.GetParameter(CavityData.RefIDParameter), Parameter).SetStringValue2(cd.CavityID, swInConfigurationOpts_e.swAllConfiguration, "")
         End Sub
     End Class
 

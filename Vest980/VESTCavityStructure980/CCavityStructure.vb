@@ -486,8 +486,8 @@ Namespace VESTCavityStructure980
         ''' circles 0 to 11 that has one; -1 for a cavity with no circle.
         ''' </summary>
         Public Function GetDrillIndex() As Short
-            If Trim(CStr(GetCircleDia(12))) <> "" Then Return 12
-            For i As Short = 11 To 0 Step -1
+            If Trim(CStr(GetCircleDia(enumCavityFeatureTypes.enumCavTipConeBot))) <> "" Then Return enumCavityFeatureTypes.enumCavTipConeBot
+            For i As Short = enumCavityFeatureTypes.enumCavTipConeTop To 0 Step -1
                 If Trim(CStr(GetCircleDia(i))) <> "" Then Return i
             Next
             Return -1
