@@ -5,8 +5,8 @@ Imports VelneNex
 
 ''' <summary>
 ''' The add-in the CAD host loads. ConnectToSW keeps the application and registers one command per
-''' job with the host's command manager; each command's callback takes the active part and starts
-''' the job's entry in VelneNex. The host hands the add-in no access code, so every command that
+''' entry point with the host's command manager; each command's callback takes the active part and
+''' starts its entry point in VelneNex. The host hands the add-in no access code, so every command that
 ''' checks the licence goes through that check.
 ''' </summary>
 Public Class SwAddin
