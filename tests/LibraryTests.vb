@@ -215,7 +215,7 @@ Public Class LibraryTests
         Next
         Dim sRoot As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(LibraryTests).Assembly.Location), ".."))
         Dim sMissing As New List(Of String)
-        For Each sPart As String In {"001_VelneNex/src", "002_TeltaTo980/src"}
+        For Each sPart As String In {"VelneNex", "TeltaTo980"}
             For Each sFile As String In IO.Directory.GetFiles(IO.Path.Combine(sRoot, sPart), "*.vb")
                 For Each oMatch As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(sFile), "GetString\(\s*""([^""]+)""\s*\)")
                     Dim sKey As String = oMatch.Groups(1).Value
