@@ -293,6 +293,8 @@ Partial Public Class CavityByRevolution
         ' switch below. Only the locations are exchanged.
         strComponentFootprintID = strComponentID
         Dim oFP As Object
+        ' Set when cavity 1 could not be built at its new place and both are put back instead.
+        Dim blnPutBack As Boolean
         ' strComponentFootprintID is switched to cavity 2's ID before cavity 2 is inserted.
         ' strfornow keeps cavity 1's ID for the feature lookups that follow.
         Dim strfornow As String = strComponentFootprintID
@@ -361,6 +363,7 @@ Partial Public Class CavityByRevolution
             End Try
 
         Else
+RebuildCavity1:
             CreateAxisPlanes()
             Dim strFeatureName As String = "Att" & strComponentFootprintID & "-" & iCavity.PortApplicationName
             Dim blnCreateFeature As Boolean = False
@@ -397,6 +400,15 @@ Partial Public Class CavityByRevolution
             ' Restore every setting changed at the lock and unlock before leaving, so the document
             ' is not left frozen. The function then returns False.
             If Not blnCreateFeature Then
+                ' Both originals are deleted by now. Rather than lose them, the targets are
+                ' exchanged once, so that each cavity is built again where it stood (the other's
+                ' target) with what was attached to it, and the function returns False.
+                If Not blnPutBack Then
+                    blnPutBack = True
+                    Dim oFace As Face2 = FaceObj1 : FaceObj1 = FaceObj2 : FaceObj2 = oFace
+                    Dim oPoint As MathPoint = FacePoint1 : FacePoint1 = FacePoint2 : FacePoint2 = oPoint
+                    GoTo RebuildCavity1
+                End If
                 swFeatMgr.EnableFeatureTree = True
                 swFeatMgr.EnableFeatureTreeWindow = True
                 oModelView.EnableGraphicsUpdate = True
@@ -653,8 +665,9 @@ Partial Public Class CavityByRevolution
         Else
             StoreChangeIdentifier(swApp, partDoc, eChangeInPart.eModelChanged, bIsFootprint, blnIsShroudInsert, blnTaperCavity, False, blnOrCutTypeConsult, blnUnderCutExist, blnUnderFaceConsult, False)
         End If
-        ' This is the only place True is set. Every earlier Exit Function returns False.
-        SwapTwoCavities = True
+        ' This is the only place True is set, and not when the cavities were put back. Every
+        ' earlier Exit Function returns False.
+        SwapTwoCavities = Not blnPutBack
 
         CavityData1 = Nothing
         CavityData2 = Nothing
