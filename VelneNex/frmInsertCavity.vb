@@ -756,7 +756,7 @@ Public Class frmInsertCavity
         ' If TA or TB is present anywhere, the substring fallback for sub-structures below is
         ' turned off.
         For i As Integer = 0 To UBound(objCavity)
-            If objCavity(i).PortApplicationName.ToUpperInvariant = ("TA").ToUpperInvariant Or objCavity(i).PortApplicationName.ToUpperInvariant = ("TB").ToUpperInvariant Then
+            If UCaseN(objCavity(i).PortApplicationName) = ("TA").ToUpperInvariant Or UCaseN(objCavity(i).PortApplicationName) = ("TB").ToUpperInvariant Then
                 foundTypeT = True
                 Exit For
             End If
@@ -764,7 +764,7 @@ Public Class frmInsertCavity
         ' If A, B or C is present, unmatched schematic cavities are kept as chamber entries for
         ' the single-CV mapping below.
         For i As Integer = 0 To UBound(objCavity)
-            If objCavity(i).PortApplicationName.ToUpperInvariant = ("A").ToUpperInvariant Or objCavity(i).PortApplicationName.ToUpperInvariant = ("B").ToUpperInvariant Or objCavity(i).PortApplicationName.ToUpperInvariant = ("C").ToUpperInvariant Then
+            If UCaseN(objCavity(i).PortApplicationName) = ("A").ToUpperInvariant Or UCaseN(objCavity(i).PortApplicationName) = ("B").ToUpperInvariant Or UCaseN(objCavity(i).PortApplicationName) = ("C").ToUpperInvariant Then
                 foundTypeAOrBOrC = True
                 Exit For
             End If
@@ -885,7 +885,7 @@ Public Class frmInsertCavity
                 If Not foundSamePortAppName Then
                     For j As Integer = 1 To cavityStructures.Count
                         ' A schematic "T" port is given to the library sub-structure named "TA".
-                        If objCavity(i).PortApplicationName.ToUpperInvariant = ("T").ToUpperInvariant And cavityStructures(j).PortApplicationName.ToUpperInvariant = ("TA").ToUpperInvariant Then
+                        If UCaseN(objCavity(i).PortApplicationName) = ("T").ToUpperInvariant And cavityStructures(j).PortApplicationName.ToUpperInvariant = ("TA").ToUpperInvariant Then
                             foundSamePortAppName = True
                             cavityStructures(j).Port1NetName = objCavity(i).Port1NetName
                             cavityStructures(j).Port2NetName = objCavity(i).Port2NetName
@@ -939,11 +939,11 @@ Public Class frmInsertCavity
 
                 If colChamber.Count > 0 Then
                     For Each index As Short In colChamber
-                        If objCavity(index).PortApplicationName.ToUpperInvariant = ("A").ToUpperInvariant Then
+                        If UCaseN(objCavity(index).PortApplicationName) = ("A").ToUpperInvariant Then
                             cavityStruct.Port1NetName = objCavity(index).Port1NetName
-                        ElseIf objCavity(index).PortApplicationName.ToUpperInvariant = ("B").ToUpperInvariant Then
+                        ElseIf UCaseN(objCavity(index).PortApplicationName) = ("B").ToUpperInvariant Then
                             cavityStruct.Port2NetName = objCavity(index).Port1NetName
-                        ElseIf objCavity(index).PortApplicationName.ToUpperInvariant = ("C").ToUpperInvariant Then
+                        ElseIf UCaseN(objCavity(index).PortApplicationName) = ("C").ToUpperInvariant Then
                             cavityStruct.Port3NetName = objCavity(index).Port1NetName
                         End If
                     Next
@@ -1247,6 +1247,8 @@ Public Class frmInsertCavity
             End If
             oImportCavity = Nothing
         Catch eFE As Exception
+            MsgBox(eFE.Message, MsgBoxStyle.Critical, "MDTools")
+            Me.Close()
         End Try
 
     End Sub
