@@ -292,7 +292,8 @@ Partial Public Class frmShowID
                 Dim oringID As String = cavityData.Free1
                 Dim oringData As classes.CavityData
                 oringData = GetParentCavityData(oringID)
-                If (oringData.ApparentFaceLocation.ToUpperInvariant() = faceName) Then
+                ' An o-ring whose parent is not found has no face to be placed by, and is left out.
+                If oringData IsNot Nothing AndAlso (oringData.ApparentFaceLocation.ToUpperInvariant() = faceName) Then
                     selectedCavities.Add(cavities(index))
                 End If
 
