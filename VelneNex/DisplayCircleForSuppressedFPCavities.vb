@@ -306,10 +306,9 @@ Module DisplayCircleForSuppressedFPCavities
             LengthUnit = swLengthUnit_e.swINCHES
         End If
 
-        CreateSuppressCavityCircle(oSwApp, SelectedCavityData, LengthUnit)
+        If Not CreateSuppressCavityCircle(oSwApp, SelectedCavityData, LengthUnit) Then Exit Function
         Try
-            ' The flag is written as 1 even if drawing failed, since
-            ' CreateSuppressCavityCircle reports no failure.
+            ' The flag is written as 1 once the circle's sketch is made on the cavity face.
             SetSuppressedCavityCircleInfo(oSwApp, SelectedCavityData.CavityID, oPartDoc, 1)
         Catch ex As Exception
         End Try
@@ -385,9 +384,11 @@ Module DisplayCircleForSuppressedFPCavities
     End Sub
 
 
-    Public Sub CreateSuppressCavityCircle(oApp As SldWorks, ParentCavity As CavityData, LengthUnit As swLengthUnit_e)
+    Public Function CreateSuppressCavityCircle(oApp As SldWorks, ParentCavity As CavityData, LengthUnit As swLengthUnit_e) As Boolean
         ' A failing step is skipped and the rest still runs, so the preference is restored and
-        ' the undo record finished even when drawing fails.
+        ' the undo record finished even when drawing fails. When the cavity face cannot be
+        ' selected or no sketch is made on it, it stops there and returns False: nothing is drawn
+        ' or renamed.
         On Error Resume Next
 
         Dim oPartDoc As ModelDoc2
@@ -431,8 +432,12 @@ Module DisplayCircleForSuppressedFPCavities
         oCircleCenter = oPartDoc.CreatePoint2(0.0#, 0.0#, 0.0#)
         '=================================================================================
         Dim newSketch As Sketch
-        oPartDoc.SketchManager.InsertSketch(True)
+        If status Then oPartDoc.SketchManager.InsertSketch(True)
         newSketch = CType(oPartDoc.GetActiveSketch2(), Sketch)
+        If newSketch Is Nothing Then
+            oPartDoc.Extension.FinishRecordingUndoObject2("ShowSuppressedCircle", True)
+            Exit Function
+        End If
 
         Dim skMathTransf As MathTransform
         skMathTransf = newSketch.ModelToSketchTransform
@@ -512,7 +517,8 @@ Module DisplayCircleForSuppressedFPCavities
         End If
 
         oPartDoc.Extension.FinishRecordingUndoObject2("ShowSuppressedCircle", True)
-    End Sub
+        CreateSuppressCavityCircle = True
+    End Function
     Private Function AddRelationByType(ByRef swrelationtype As SolidWorks.Interop.swconst.swConstraintType_e, ByRef oObject1 As SolidWorks.Interop.sldworks.SketchPoint, ByRef oObject2 As SolidWorks.Interop.sldworks.SketchPoint) As SolidWorks.Interop.sldworks.SketchRelation
 
         Dim oSelectedObject() As SketchPoint
@@ -674,7 +680,7 @@ Module DisplayCircleForSuppressedFPCavities
             LengthUnit = swLengthUnit_e.swINCHES
         End If
 
-        CreateSuppressCavityCircle(oSwApp, SelectedCavityData, LengthUnit)
+        If Not CreateSuppressCavityCircle(oSwApp, SelectedCavityData, LengthUnit) Then Exit Function
         Dim ex As Exception
         Try
             SetSuppressedCavityCircleInfo(oSwApp, SelectedCavityData.CavityID, oPartDoc, 1)
