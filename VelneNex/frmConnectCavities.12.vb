@@ -235,10 +235,14 @@ Partial Friend Class frmConnectCavities
         If WallThickCavity Is Nothing = False Then
             Dim IsWTActive As Boolean
             Dim dWallThick As Double
-            ' Blank text means no wall thickness. Non-numeric text makes CDbl throw.
+            ' Blank text means no wall thickness. Non-numeric text is refused with a message and
+            ' nothing moves.
             IsWTActive = (txtWallThickness.Text = "")
             If IsWTActive Then
                 dWallThick = 0
+            ElseIf Not IsNumeric(txtWallThickness.Text) Then
+                MsgBox(resManager.GetString("PleaseEnterANumericValue"), MsgBoxStyle.Information, "MDTools")
+                GoTo ExitFunction
             Else
                 dWallThick = CDbl(txtWallThickness.Text) * UnitConverter
             End If

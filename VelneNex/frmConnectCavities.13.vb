@@ -19,10 +19,14 @@ Partial Class frmConnectCavities
         If Not WallThickCavity Is Nothing Then
             Dim dWallThickness As Double
             Dim oCurrentCav As CavityData
-            ' An empty box counts as a wall thickness of zero. Any other text is converted and
-            ' multiplied by UnitConverter into model units.
+            ' An empty box counts as a wall thickness of zero. Text that is no number is refused
+            ' with a message; any other text is converted and multiplied by UnitConverter into
+            ' model units.
             If txtWallThickness.Text = "" Then
                 dWallThickness = 0
+            ElseIf Not IsNumeric(txtWallThickness.Text) Then
+                MsgBox(resManager.GetString("PleaseEnterANumericValue"), MsgBoxStyle.Information, "MDTools")
+                Exit Sub
             Else
                 dWallThickness = CDbl(txtWallThickness.Text) * UnitConverter
             End If

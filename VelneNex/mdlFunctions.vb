@@ -480,7 +480,7 @@ Module mdlFunctions
                         ' turns Depth 22 with Diameter 25 into 30.
                         If (MOrificePlug.evaluateCircleDia(oUcData.Depth) < Depth And MOrificePlug.evaluateCircleDia(oUcData.Depth) + MOrificePlug.evaluateCircleDia(oUcData.Height) >= Depth) Then
                             If Diameter < MOrificePlug.evaluateCircleDia(oUcData.Diameter) Then
-                                Return oUcData.Diameter
+                                Return MOrificePlug.evaluateCircleDia(oUcData.Diameter)
                             End If
                         End If
                     End If

@@ -318,6 +318,66 @@ Public Class ConnectJobsTests
     End Sub
 
     ''' <summary>
+    ''' A wall thickness that is no number is refused with a message, beside the cavity and at its
+    ''' tip: the drill stays where it was and still connects.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectRefusesAWallThicknessThatIsNoNumber()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Drill(app, part, "Face A", "C1", "10", "100")
+        Dim cav2 As Feature = Drill(app, part, "Face B", "C2", "10", "30")
+        Drill(app, part, "Face E", "C3", "10", "120")
+        Dim refused As New List(Of String)
+        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).ConnectToCavity(),
+                  Sub() part.Pick("C2-DH face"),
+                  Sub() part.Pick("C1-DH face"),
+                  Sub() Find(Of TextBox)("frmConnectCavities", "txtWallThickness").Text = "abc",
+                  Sub() Find(Of CheckBox)("frmConnectCavities", "chkWallThciknessCavity1").Checked = True,
+                  Sub() part.Pick("C3-DH face"),
+                  Sub() Find(Of RadioButton)("frmConnectCavities", "optWithSide").Checked = True,
+                  Sub() refused.Add(AnswerMessageBox()),
+                  Sub() Find(Of RadioButton)("frmConnectCavities", "optWithTip").Checked = True,
+                  Sub() refused.Add(AnswerMessageBox()),
+                  Sub() Find(Of Button)("frmConnectCavities", "cmdOK").PerformClick())
+        Assert.Equal(2, refused.Where(Function(s) s IsNot Nothing).Count)
+        Dim c As MathPoint = Nothing
+        Assert.True(Read(app, part, cav2).CavityCenterModelCord(c))
+        Assert.Equal(-0.075, CType(c.ArrayData, Double())(1), 9)
+        Assert.Equal(51.0, Val(Read(app, part, cav2).GetDrillDepth), 4)
+    End Sub
+
+    ''' <summary>
+    ''' The drill has a built-in undercut (its diameter written as 15-1/2, 4 high about 19 deep)
+    ''' where the drill from face E crosses it, 20 deep: the wall thickness of 3 is kept from the
+    ''' undercut, so the drill moves 3 mm, the undercut's radius and the other drill's radius off.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectKeepsTheWallThicknessFromABuiltInUndercut()
+        Dim part As PartDoc = Nothing
+        Dim app As SldWorks = NewHost(part)
+        Drill(app, part, "Face A", "C1", "10", "100")
+        Dim cav2 As Feature = Drill(app, part, "Face B", "C2", "10", "30")
+        Drill(app, part, "Face E", "C3", "10", "120", {0, 0, 0.03})
+        Dim uc As Feature = Nothing
+        Call New VESTCreateSlot980.Slots(app, part, NoLicenceCheck).DrawUndercutFeature(cav2, "C2_UC_0", 0, 0.004, 0.019, 0.008, 0, "P", "GUID-UC", "?", False, uc, True, True)
+        Dim ucData As CavityData = Read(app, part, uc)
+        ucData.Circle0Dia = "15-1/2"
+        ucData.Update()
+        WhileOpen(Sub() Call New VelneNex.EditCavity(app, part, NoLicenceCheck).ConnectToCavity(),
+                  Sub() part.Pick("C2-DH face"),
+                  Sub() part.Pick("C1-DH face"),
+                  Sub() Find(Of TextBox)("frmConnectCavities", "txtWallThickness").Text = "3",
+                  Sub() Find(Of CheckBox)("frmConnectCavities", "chkWallThciknessCavity1").Checked = True,
+                  Sub() part.Pick("C3-DH face"),
+                  Sub() Find(Of RadioButton)("frmConnectCavities", "optWithSide").Checked = True,
+                  Sub() Find(Of Button)("frmConnectCavities", "cmdOK").PerformClick())
+        Dim c As MathPoint = Nothing
+        Assert.True(Read(app, part, cav2).CavityCenterModelCord(c))
+        Assert.Equal(-0.09075, CType(c.ArrayData, Double())(1), 9)
+    End Sub
+
+    ''' <summary>
     ''' The drills' axes cross 20 mm off the middle of face B in X and in Y, and face B is clicked in
     ''' its middle: the plug goes above the crossing, drilled down to the axes as when clicked there.
     ''' </summary>
