@@ -352,14 +352,18 @@ Friend Class frmChangeOrigin
         IsOK = True
     End Sub
     Private Sub cmdXAxis_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdXAxis.Click
-        ' Only X is negated; ZAxis keeps its value and is not recomputed.
+        ' X is negated and Z rebuilt as X × Y, so Z turns about with it and the axes stay
+        ' right-handed.
         oCoordinateSystem.XAxis = mdlUCS.CreateVector(swMathUtil, -oCoordinateSystem.XAxis.ArrayData(0), -oCoordinateSystem.XAxis.ArrayData(1), -oCoordinateSystem.XAxis.ArrayData(2))
+        oCoordinateSystem.ZAxis = oCoordinateSystem.XAxis.Cross(oCoordinateSystem.YAxis)
         oCoordinateSystem.showTriad()
     End Sub
 
     Private Sub cmdyAxis_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdYAxis.Click
-        ' Only Y is negated; ZAxis keeps its value and is not recomputed.
+        ' Y is negated and Z rebuilt as X × Y, so Z turns about with it and the axes stay
+        ' right-handed.
         oCoordinateSystem.YAxis = mdlUCS.CreateVector(swMathUtil, -oCoordinateSystem.YAxis.ArrayData(0), -oCoordinateSystem.YAxis.ArrayData(1), -oCoordinateSystem.YAxis.ArrayData(2))
+        oCoordinateSystem.ZAxis = oCoordinateSystem.XAxis.Cross(oCoordinateSystem.YAxis)
         oCoordinateSystem.showTriad()
     End Sub
 

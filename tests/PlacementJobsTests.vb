@@ -300,6 +300,35 @@ Public Class PlacementJobsTests
         Assert.Equal(-0.05, moved(2), 9)
     End Sub
 
+    ''' <summary>
+    ''' Change Origin: Flip X, then Flip Y, turns that axis about and Z with it, so the axes stay
+    ''' right-handed (Z = X x Y) as Automatic's corners give them.
+    ''' </summary>
+    <Fact>
+    Public Sub ChangeOriginFlipsKeepTheAxesRightHanded()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        Dim cavity As Feature = InsertDrill(swApp, part, "C1", "Face A", {0.1, 0, -0.05})
+        Dim axes As New List(Of Double()())
+        Dim take As Action = Sub()
+                                 Dim cs As VESTCavityGraphics980.CoordinateSystem = CType(Application.OpenForms("frmChangeOrigin"), VelneNex.frmChangeOrigin).oCoordinateSystem
+                                 axes.Add({CType(cs.XAxis.ArrayData, Double()), CType(cs.YAxis.ArrayData, Double()), CType(cs.ZAxis.ArrayData, Double())})
+                             End Sub
+
+        WhileMoveOpen(swApp, part, cavity,
+                      Sub() Find(Of Button)("frmMove", "cmdChangeOrigin").PerformClick(),
+                      Sub() Find(Of Button)("frmChangeOrigin", "cmdXAxis").PerformClick(),
+                      take,
+                      Sub() Find(Of Button)("frmChangeOrigin", "cmdYAxis").PerformClick(),
+                      take,
+                      Sub() Find(Of Button)("frmChangeOrigin", "cmdCancel").PerformClick())
+
+        Assert.Equal(2, axes.Count)
+        For Each a As Double()() In axes
+            AssertAt({a(0)(1) * a(1)(2) - a(0)(2) * a(1)(1), a(0)(2) * a(1)(0) - a(0)(0) * a(1)(2), a(0)(0) * a(1)(1) - a(0)(1) * a(1)(0)}, a(2))
+        Next
+    End Sub
+
     ' ---- the checks the jobs make ----
 
     ''' <summary>Copy's OK wants a component ID, and one not used yet: each is refused with a message and nothing is copied.</summary>
