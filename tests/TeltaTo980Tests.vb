@@ -165,6 +165,27 @@ Public Class TeltaTo980Tests
         Assert.False(swApp.GetApplySelectionFilter())
     End Sub
 
+    ''' <summary>
+    ''' Closed from the title bar while picking, the dialog cancels: nothing is handed back and
+    ''' the user's pick-through-transparency setting is given back.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectCavitiesClosedFromTheTitleBarCancels()
+        Dim part As PartDoc = Nothing
+        Dim swApp As SldWorks = NewHost(part)
+        InsertInclinedDrill(swApp, part, "B1")
+        Dim chosen As Collection = Nothing
+        swApp.SetUserPreferenceToggle(204, False)
+
+        WhileOpen(Sub() chosen = SelectObject(swApp, part, TeltaTo980.Utility.SelectionObject.Cavities, 3, Nothing),
+                  Sub() part.Pick("B1-DH"),
+                  Sub() Application.OpenForms("frmSelectMultipleCavities").Close())
+
+        Assert.Null(chosen)
+        Assert.Null(Application.OpenForms("frmSelectMultipleCavities"))
+        Assert.False(swApp.GetUserPreferenceToggle(204))
+    End Sub
+
     ' A feature that is no cavity is not listed; picking a listed cavity again takes it off.
     <Fact>
     Public Sub SelectCavitiesSkipsOtherFeaturesAndDropsARepick()
